@@ -1,0 +1,6 @@
+Imports System.Data.SqlClient
+
+
+Public Class clsCPostal_BLL
+
+End Class

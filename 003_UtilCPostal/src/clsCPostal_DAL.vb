@@ -1,0 +1,5 @@
+Imports System.Data.SqlClient
+
+
+Public Class clsCPostal_DAL
+End Class

@@ -1,0 +1,7 @@
+Imports System.Data.SqlClient
+
+
+Public Class clsUtilCPostal
+'--declaração variaveis globais
+
+End Class

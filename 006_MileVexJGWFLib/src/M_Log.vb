@@ -1,0 +1,33 @@
+Module M_Log
+
+  ''' <summary>
+  ''' Writes the error to a "Catchs" log named by theAppName in the LOG folder under the application
+  ''' directory, not PP.LogPath. Always returns False. If logging itself fails, the error is shown
+  ''' in a message box instead.
+  ''' </summary>
+  Function ProcessError(ByVal FunctionName As String, ByVal ErrorNumber As Long, ByVal ErrorDescription As String, ByVal ExceptionDescription As String, Optional ByVal theAppName As String = "") As Boolean
+
+    'Function to call ZaldaDex object to save a catchs information on a file for debugging purposes
+
+    Dim oLog As ZaldaDex.ClsJLog
+    oLog = New ZaldaDex.ClsJLog()
+    ProcessError = False
+
+    Try
+      oLog.LogFileName = theAppName
+      oLog.LogFilePath = My.Application.Info.DirectoryPath & "\LOG\"
+      oLog.LogProcessType = ZaldaDex.ClsJLog.LogProcessTypeEnum.Catchs
+      oLog.Go_ProcessLog(FunctionName, ErrorNumber, ErrorDescription, ExceptionDescription)
+    Catch ex As Exception
+      MsgBox("Erro (ProcessError) : " & Err.Number & " - " & Err.Description & vbNewLine & ex.ToString, MsgBoxStyle.Critical, "Atenção")
+    Finally
+      oLog = Nothing
+    End Try
+
+  End Function
+
+  Public Function Go_Log(ByVal FunctionName As String, ByVal info As String, Optional ByVal theAppName As String = "") As Boolean
+
+  End Function
+
+End Module
