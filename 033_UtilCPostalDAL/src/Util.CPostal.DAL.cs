@@ -362,9 +362,9 @@ namespace Util.CPostal.DAL {
                     // below and turns into a message box.
                     clsL._IPAddress = GetIPv4Address();
                     clsL._LoginUser = global::Util.CPostal.DAL.modVars.pv_UserName;
-                    clsL._LogType = LogType;
+                    clsL._LogType = (global::Util.Log.clsMain.eLogtype)LogType;
                     clsL._LogDesc = InfoText;
-                    clsL._RegShoeLogInfo = ShowLogInfo;
+                    clsL._RegShoeLogInfo = (global::Util.Log.clsMain.eRegShowLogInfo)ShowLogInfo;
                     clsL.Go_ProcessLog();
 
                     Writelog_AAR = true;

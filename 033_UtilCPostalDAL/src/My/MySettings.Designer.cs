@@ -1,0 +1,12 @@
+namespace Util.CPostal.DAL.My {
+
+    // The settings class that MySettingsProperty hands out; the part keeps no settings of its own.
+    internal sealed partial class MySettings : global::System.Configuration.ApplicationSettingsBase {
+
+        private static MySettings defaultInstance = (MySettings)global::System.Configuration.ApplicationSettingsBase.Synchronized(new MySettings());
+
+        public static MySettings Default {
+            get { return defaultInstance; }
+        }
+    }
+}
