@@ -16,7 +16,7 @@ Module M_Log
     Try
       oLog.LogFileName = theAppName
       oLog.LogFilePath = My.Application.Info.DirectoryPath & "\LOG\"
-      oLog.LogProcessType = ZaldaDex.ClsJLog.LogProcessTypeEnum.Catchs
+      oLog.LogProcessType = ZaldaDex.ClsJLog.eTipoErrorProcess.WriteLog
       oLog.Go_ProcessLog(FunctionName, ErrorNumber, ErrorDescription, ExceptionDescription)
     Catch ex As Exception
       MsgBox("Erro (ProcessError) : " & Err.Number & " - " & Err.Description & vbNewLine & ex.ToString, MsgBoxStyle.Critical, "Atenção")

@@ -12,7 +12,7 @@ Module M_Log
 
             JLOG.LogFileName = theAppName
             JLOG.LogFilePath = My.Application.Info.DirectoryPath & "\LOG\"
-            JLOG.LogProcessType = ZaldaDex.ClsJLog.eTipoErrorProcess.LOG_PROCESSING
+            JLOG.LogProcessType = ZaldaDex.ClsJLog.eTipoErrorProcess.WriteLog
 
             JLOG.Go_ProcessLog(FunctionName, ErrorNumber, ErrorDescription, ExceptionDescription)
 

@@ -70,7 +70,7 @@ Public Class ClsJLog
 
             ElseIf Me.LogProcessType = eTipoErrorProcess.WriteLog Then
 
-                M_Main.Write_LogFile(Me.LogFilePath, Me.LogFileName, "Erro (" & FunctionName & ") : " & ErrorNumber & " - " & ErrorDescription & vbCrLf & _
+                M_Log.Write_LogFile(Me.LogFilePath, Me.LogFileName, "Erro (" & FunctionName & ") : " & ErrorNumber & " - " & ErrorDescription & vbCrLf & _
                                                                             ExceptionDescription)
             End If
 

@@ -1,6 +1,6 @@
 Imports System.IO
 
-Module M_Main
+Public Module M_Log
 
 #Region " Write Functions "
 
