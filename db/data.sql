@@ -1,0 +1,2 @@
+-- Reference rows that the code expects to find.
+GO

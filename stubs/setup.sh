@@ -1,0 +1,40 @@
+#!/usr/bin/env bash
+# Setup for runs and tests on this machine: starts the SQL Server stand-in (stubs/SqlServer) on a
+# fresh database made from db/schema.sql and db/data.sql, and writes the settings the programs
+# read to reach it: the Mono registry values under HKLM\SOFTWARE\SELNEFEN\MILEVEX (and the
+# Wow6432Node twin) and the JCP.JCF / JGP.JCF property files, with a data folder for the paths.
+#   bash stubs/setup.sh            (data folder: ./data, port 14330)
+#   bash stubs/setup.sh stop       (stops the stand-in)
+set -euo pipefail
+root=$(cd "$(dirname "$0")/.." && pwd)
+data=${MILEVEX_DATA:-$root/data}
+port=${MILEVEX_SQL_PORT:-14330}
+pidfile="$data/sqlserver.pid"
+
+if [ -f "$pidfile" ]; then kill "$(cat "$pidfile")" 2>/dev/null || true; rm -f "$pidfile"; fi
+[ "${1:-}" = stop ] && exit 0
+
+dotnet build "$root/stubs/SqlServer/SqlServer.vbproj" -nologo -v q >/dev/null
+mkdir -p "$data/LOG" "$data/DOC"
+nohup dotnet "$root/stubs/SqlServer/bin/Debug/SqlServer.dll" --port "$port" --db "$data/milevex.db" \
+  --user milevex --password milevex --schema "$root/db/schema.sql" --data "$root/db/data.sql" --reset \
+  > "$data/sqlserver.log" 2>&1 &
+echo $! > "$pidfile"
+for _ in $(seq 1 100); do
+  grep -q listening "$data/sqlserver.log" 2>/dev/null && break
+  kill -0 "$(cat "$pidfile")" 2>/dev/null || { cat "$data/sqlserver.log"; exit 1; }
+  sleep 0.2
+done
+
+cnn="Data Source=127.0.0.1,$port;Initial Catalog=MILEVEX;User ID=milevex;Password=milevex;"
+for key in 'SOFTWARE\SELNEFEN\MILEVEX' 'SOFTWARE\Wow6432Node\SELNEFEN\MILEVEX'; do
+  csharp -e "var k = @\"HKEY_LOCAL_MACHINE\\$key\";
+    Microsoft.Win32.Registry.SetValue(k, \"ConnectionString\", \"$cnn\");
+    Microsoft.Win32.Registry.SetValue(k, \"RemotePath\", \"$data/\");
+    Microsoft.Win32.Registry.SetValue(k, \"RemoteServerName\", \"127.0.0.1,$port\");
+    Microsoft.Win32.Registry.SetValue(k, \"SQLLoginEnabled\", \"1\");
+    Microsoft.Win32.Registry.SetValue(k, \"PAIS\", \"PORTUGAL\");"
+done
+printf 'ConnectionString=%s\nRemotePath=%s/\nRemoteServerName=127.0.0.1,%s\nSQLLoginEnabled=1\n' "$cnn" "$data" "$port" > "$data/JCP.JCF"
+printf 'LogPath=%s/LOG/\n' "$data" > "$data/JGP.JCF"
+echo "SQL Server stand-in on 127.0.0.1:$port, data folder $data"
