@@ -1,8 +1,267 @@
 -- MileVex database schema (T-SQL), one table as the code uses it.
 -- The SQL Server stand-in (stubs/SqlServer) creates a fresh database from this file and data.sql.
 
+-- Office settings (NOME = 'MAIL_SERVER', 'DEFGERAIS', ...)
 CREATE TABLE ESCRITOR (
     NOME nvarchar(50) NOT NULL,
     DES nvarchar(4000) NULL
+)
+GO
+
+-- People, users, lawyers
+CREATE TABLE PESSOAS (
+    ID_PESSOA int NOT NULL PRIMARY KEY,
+    NOME nvarchar(250) NULL,
+    NUMCONT nvarchar(30) NULL
+)
+GO
+CREATE TABLE UTILIZA (
+    ID_UTILIZA int NOT NULL PRIMARY KEY,
+    ID_PESSOA int NULL,
+    EMAIL1 nvarchar(250) NULL,
+    INACTIVO int NULL DEFAULT 0
+)
+GO
+CREATE TABLE ADV (
+    ID_ADV int NOT NULL PRIMARY KEY,
+    ID_PESSOA int NULL,
+    NOMEPROFISSIONAL nvarchar(250) NULL,
+    INICIAIS nvarchar(10) NULL
+)
+GO
+CREATE TABLE ADV_SUB (
+    ID_ADV int NULL,
+    ID_CLIENTE int NULL,
+    ID_PASTA int NULL,
+    ID_PROC int NULL
+)
+GO
+CREATE TABLE REPORT_LOGINS (
+    ID_REPORT_LOGIN int NOT NULL PRIMARY KEY,
+    ID_UTILIZA int NULL,
+    ID_T_REPORT int NULL,
+    HOSTNAME nvarchar(100) NULL,
+    IPADDRESS nvarchar(50) NULL
+)
+GO
+
+-- Clients, folders, cases
+CREATE TABLE CLIENTES (
+    ID_CLIENTE int NOT NULL PRIMARY KEY,
+    ID_PESSOA int NULL,
+    NUMERO nvarchar(30) NULL,
+    ID_ADV int NULL,
+    ID_PARENT int NULL,
+    CONTENCIOSO int NULL DEFAULT 0
+)
+GO
+CREATE TABLE PASTAS (
+    ID_PASTA int NOT NULL PRIMARY KEY,
+    ID_CLIENTE int NULL,
+    NUMERO nvarchar(30) NULL,
+    DES nvarchar(250) NULL,
+    ID_ADV int NULL,
+    ID_CENTRO_CUSTO int NULL,
+    ID_DEPARTAMENTO int NULL
+)
+GO
+CREATE TABLE PASTAS_EXT (
+    ID_PASTA int NOT NULL,
+    NINTERNO nvarchar(50) NULL,
+    NRCONTRATO nvarchar(50) NULL
+)
+GO
+CREATE TABLE [PROC] (
+    ID_PROC int NOT NULL PRIMARY KEY,
+    ID_PASTA int NULL,
+    NUMERO nvarchar(50) NULL,
+    DES nvarchar(250) NULL,
+    ID_ADV int NULL,
+    ID_ENT int NULL,
+    ID_ESPECIE int NULL,
+    ID_TIPO int NULL,
+    VALOR money NULL
+)
+GO
+CREATE TABLE PROCTRIB (
+    ID_PROC int NOT NULL,
+    NUMTRIB nvarchar(50) NULL,
+    CONTRATO nvarchar(50) NULL
+)
+GO
+CREATE TABLE PROC_EXT (
+    ID_PROC int NOT NULL
+)
+GO
+CREATE TABLE HISTORIC (
+    ID_CLIENTE int NULL,
+    ID_PASTA int NULL,
+    ID_PROC int NULL
+)
+GO
+CREATE TABLE ENT (
+    ID_ENT int NOT NULL PRIMARY KEY,
+    NOME nvarchar(250) NULL
+)
+GO
+CREATE TABLE J_ENT (
+    ID_ENT int NOT NULL PRIMARY KEY,
+    NOME nvarchar(250) NULL
+)
+GO
+CREATE TABLE ESPECIES (
+    ID_ESPECIE int NOT NULL PRIMARY KEY,
+    DES nvarchar(250) NULL
+)
+GO
+CREATE TABLE TIPOPROC (
+    ID_TIPO int NOT NULL PRIMARY KEY,
+    DES nvarchar(250) NULL
+)
+GO
+CREATE TABLE CENTROS_CUSTO (
+    ID_CENTRO_CUSTO int NOT NULL PRIMARY KEY,
+    DES nvarchar(250) NULL
+)
+GO
+CREATE TABLE DEPARTAMENTOS (
+    ID_DEPARTAMENTO int NOT NULL PRIMARY KEY,
+    DES nvarchar(250) NULL
+)
+GO
+CREATE TABLE CAMPOSTIPO (
+    ID_CAMPOTIPO int NOT NULL PRIMARY KEY,
+    NOME nvarchar(100) NULL,
+    ORDEM int NULL,
+    ISPASTA int NULL
+)
+GO
+CREATE TABLE TIPOCAMPOS_VALORES (
+    ID_CAMPOTIPO int NOT NULL,
+    ID_TIPO int NOT NULL,
+    ISPASTA int NULL,
+    DES nvarchar(250) NULL
+)
+GO
+
+-- Tasks, acts, time entries, documents
+CREATE TABLE DET (
+    ID_DET int NOT NULL PRIMARY KEY,
+    ID_T_DET int NULL,
+    ID_PESSOA int NULL,
+    ID_DET_T_T int NULL,
+    ID_OBS int NULL,
+    TIPO int NULL,
+    DES nvarchar(4000) NULL,
+    ID_TEMPO int NULL,
+    DURACAOTOTAL float NULL,
+    VALORTOTAL float NULL,
+    T1DATAHORA float NULL,
+    T2DATAHORA float NULL,
+    T3DATAHORA float NULL,
+    T4DATAHORA float NULL,
+    DATAHORA float NULL
+)
+GO
+CREATE TABLE TAREFAS (
+    ID_TAREFA int NOT NULL PRIMARY KEY,
+    ID_PASTA int NULL,
+    ID_DET int NULL
+)
+GO
+CREATE TABLE ACTOS (
+    ID_ACTO int NOT NULL PRIMARY KEY,
+    ID_PROC int NULL,
+    ID_DET int NULL
+)
+GO
+CREATE TABLE T_DOC (
+    ID_T_DOC int NOT NULL PRIMARY KEY,
+    DES nvarchar(100) NULL
+)
+GO
+CREATE TABLE VISUAL (
+    ID_VISUAL int NOT NULL PRIMARY KEY,
+    EXTENSAO nvarchar(20) NULL
+)
+GO
+CREATE TABLE DOC (
+    ID_DOC int NOT NULL PRIMARY KEY,
+    ID_DET int NULL,
+    FULLPATH nvarchar(500) NULL,
+    ID_VISUAL int NULL,
+    ID_T_DOC int NULL,
+    DES nvarchar(500) NULL,
+    KEYWORDS nvarchar(500) NULL,
+    DATA float NULL,
+    PADRAO int NULL,
+    TRACKING int NULL,
+    ID_DOC_FINAL int NULL,
+    AUTO_TAGS int NULL,
+    AUTO_OPENXML int NULL
+)
+GO
+
+-- Workflows
+CREATE TABLE WF_WORKFLOWS (
+    ID_WF int NOT NULL PRIMARY KEY,
+    WF_DES nvarchar(100) NULL,
+    WF_CLASSNAME nvarchar(250) NULL,
+    WF_MAX int NULL,
+    IS_REPORTING int NULL
+)
+GO
+CREATE TABLE WF_STATUS (
+    ID_WF_STATUS int NOT NULL PRIMARY KEY,
+    ID_WF int NULL,
+    ID_UTILIZA int NULL,
+    START_DATAHORA float NULL,
+    STOP_DATAHORA float NULL,
+    ACTIVO int NULL,
+    ID_REPORT int NULL
+)
+GO
+CREATE TABLE WF_ACTIVITIES (
+    ID_GLOBAL_ACTIVITY int NOT NULL PRIMARY KEY,
+    ID_ACTIVITY int NULL,
+    ID_WF_STATUS int NULL,
+    ACTIVITY_COUNTER int NULL,
+    IS_DOC int NULL,
+    FULLPATH nvarchar(500) NULL,
+    ID_VISUAL int NULL,
+    DES nvarchar(500) NULL,
+    DATAHORA float NULL,
+    ID_UTILIZA int NULL,
+    TABELA nvarchar(50) NULL,
+    CAMPO nvarchar(50) NULL,
+    ID_CAMPO int NULL,
+    ID_T_CAMPO int NULL,
+    CLASSIFICADO int NULL,
+    ID_REGRA int NULL
+)
+GO
+CREATE TABLE WF_REGRAS (
+    ID_REGRA int NOT NULL PRIMARY KEY,
+    DES nvarchar(250) NULL,
+    KEYWORD nvarchar(250) NULL,
+    TIPO int NULL,
+    ID_UTILIZA int NULL,
+    ID_CLIENTE int NULL,
+    ID_PC int NULL,
+    ID_PASTA int NULL,
+    ID_PROC int NULL,
+    ID_TAREFA int NULL,
+    ID_ACTO int NULL,
+    ID_DET int NULL,
+    CRIARDET int NULL,
+    ACTIVA int NULL,
+    SEARCHFIELD int NULL,
+    EXECUTARDILIGENCIA int NULL,
+    TRATARNOMEAGRAVAR int NULL,
+    REPLACECHAR nvarchar(10) NULL,
+    SPLITCHAR nvarchar(10) NULL,
+    TASKNAME nvarchar(250) NULL,
+    ID_CLIENTE_FIND int NULL,
+    ID_PCT_FIND int NULL
 )
 GO

@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Setup for runs and tests on this machine: starts the SQL Server stand-in (stubs/SqlServer) on a
-# fresh database made from db/schema.sql and db/data.sql, and writes the settings the programs
+# fresh database made from db/schema.sql and db/data.sql and the SMTP stand-in (stubs/Smtp, on
+# port 25, keeping mail in <data>/MAIL), and writes the settings the programs
 # read to reach it: the Mono registry values under HKLM\SOFTWARE\SELNEFEN\MILEVEX (and the
 # Wow6432Node twin) and the JCP.JCF / JGP.JCF property files, with a data folder for the paths.
 #   bash stubs/setup.sh            (data folder: ./data, port 14330)
@@ -11,17 +12,24 @@ data=${MILEVEX_DATA:-$root/data}
 port=${MILEVEX_SQL_PORT:-14330}
 pidfile="$data/sqlserver.pid"
 
-if [ -f "$pidfile" ]; then kill "$(cat "$pidfile")" 2>/dev/null || true; rm -f "$pidfile"; fi
+for f in "$pidfile" "$data/smtp.pid"; do
+  if [ -f "$f" ]; then kill "$(cat "$f")" 2>/dev/null || true; rm -f "$f"; fi
+done
 [ "${1:-}" = stop ] && exit 0
 
 dotnet build "$root/stubs/SqlServer/SqlServer.vbproj" -nologo -v q >/dev/null
-mkdir -p "$data/LOG" "$data/DOC"
+dotnet build "$root/stubs/Smtp/Smtp.vbproj" -nologo -v q >/dev/null
+rm -rf "${data:?}"/*
+mkdir -p "$data/LOG" "$data/DOC/PENDENTES" "$data/DOC/PRECLASSIFICADOS" "$data/MAIL"
+cp -r "$root/db/RemotePath/." "$data/"
+nohup dotnet "$root/stubs/Smtp/bin/Debug/Smtp.dll" --port 25 --dir "$data/MAIL" > "$data/smtp.log" 2>&1 &
+echo $! > "$data/smtp.pid"
 nohup dotnet "$root/stubs/SqlServer/bin/Debug/SqlServer.dll" --port "$port" --db "$data/milevex.db" \
   --user milevex --password milevex --schema "$root/db/schema.sql" --data "$root/db/data.sql" --reset \
   > "$data/sqlserver.log" 2>&1 &
 echo $! > "$pidfile"
 for _ in $(seq 1 100); do
-  grep -q listening "$data/sqlserver.log" 2>/dev/null && break
+  grep -q listening "$data/sqlserver.log" 2>/dev/null && grep -q listening "$data/smtp.log" 2>/dev/null && break
   kill -0 "$(cat "$pidfile")" 2>/dev/null || { cat "$data/sqlserver.log"; exit 1; }
   sleep 0.2
 done

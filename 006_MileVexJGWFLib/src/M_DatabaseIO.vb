@@ -1485,7 +1485,7 @@ Public Module M_DatabaseIO
         Dim theID_WF_NEW As Long = 0
         Try
             ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, INTEGRATEDSECURITY)
-            sSQL = "SELECT ID_WF FROM WF_WORKFLOWS WHERE UPPER(RTRIM(CLASSNAME))='" & Replace(UCase(theWF_ClassName), "'", "''") & "'"
+            sSQL = "SELECT ID_WF FROM WF_WORKFLOWS WHERE UPPER(RTRIM(WF_CLASSNAME))='" & Replace(UCase(theWF_ClassName), "'", "''") & "'"
             dbDataReader = ClsSQL.JExecuteSQL(sSQL)
             If ClsSQL.ErrorNumber = 0 Then
                 If dbDataReader.HasRows Then

@@ -1,4 +1,4 @@
-Module M_Log
+Public Module M_Log
 
   ''' <summary>
   ''' Writes the error to a "Catchs" log named by theAppName in the LOG folder under the application
@@ -26,8 +26,16 @@ Module M_Log
 
   End Function
 
+  ''' <summary>
+  ''' Writes one information line, as ProcessError writes an error, to the theAppName log in the
+  ''' LOG folder under the application directory. Returns True when the line was written.
+  ''' </summary>
   Public Function Go_Log(ByVal FunctionName As String, ByVal info As String, Optional ByVal theAppName As String = "") As Boolean
-
+    Try
+      Go_Log = ZaldaDex.M_Log.Write_LogFile(My.Application.Info.DirectoryPath & "\LOG\", theAppName, "(" & FunctionName & ") : " & info)
+    Catch ex As Exception
+      Go_Log = False
+    End Try
   End Function
 
 End Module

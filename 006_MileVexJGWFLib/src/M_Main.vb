@@ -122,7 +122,7 @@ Public Module M_Main
 
     Try
 
-      If GET_PROP_FROM_FILE Then
+      If M_Main.GET_PROP_FROM_FILE Then
         Get_Prop_From_File = New clsMain()
         If Not Get_Prop_From_File Is Nothing Then
           Get_Prop_From_File.FilePropPath = PP.AppPath & "\"

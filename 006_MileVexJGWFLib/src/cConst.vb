@@ -310,6 +310,14 @@ Public Class cSQL
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Reads on a connection of its own, so the caller may keep the reader open while it runs
+    ''' other commands.
+    ''' </summary>
+    Public Function JExecuteSQL(ByVal theSQLCommand_ToReadFast As String) As SqlClient.SqlDataReader
+        Return JExecuteSQL(theSQLCommand_ToReadFast, True, False)
+    End Function
+
     Public Function JExecuteSQL(ByVal theSQLCommand_ToReadFast As String, ByVal TotalDataReadears As Integer) As SqlClient.SqlDataReader
         'FUNÇÃO PARA VER ALGO NA BASE DE DADOS
         ClearErro()

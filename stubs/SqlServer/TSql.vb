@@ -140,18 +140,43 @@ Module TSql
         Dim result As New List(Of String)
         Dim all As List(Of Token) = Tokenize(sql)
         Dim stmt As New List(Of Token)
+        Dim depth As Integer = 0
         For k As Integer = 0 To all.Count
             Dim isEnd As Boolean = k = all.Count OrElse all(k).Is(";") OrElse
                 (all(k).Is("GO") AndAlso (k = 0 OrElse all(k - 1).Kind = TK.Ws) AndAlso (k + 1 = all.Count OrElse all(k + 1).Kind = TK.Ws))
+            If Not isEnd AndAlso depth = 0 AndAlso StartsNewStatement(stmt, all(k)) Then
+                Dim s0 As String = TranslateStatement(stmt)
+                If s0 <> "" Then result.Add(s0)
+                stmt = New List(Of Token)
+            End If
             If Not isEnd Then
+                If all(k).Is("(") Then depth += 1
+                If all(k).Is(")") Then depth -= 1
                 stmt.Add(all(k))
                 Continue For
             End If
             Dim s As String = TranslateStatement(stmt)
             If s <> "" Then result.Add(s)
             stmt = New List(Of Token)
+            depth = 0
         Next
         Return result
+    End Function
+
+    ''' <summary>
+    ''' T-SQL needs no ";" between statements: a top-level SET outside an UPDATE, or a statement
+    ''' keyword after a complete INSERT ... VALUES, UPDATE, DELETE or SELECT, starts a new one.
+    ''' </summary>
+    Private Function StartsNewStatement(stmt As List(Of Token), t As Token) As Boolean
+        Dim first As Integer = NextSig(stmt, -1)
+        If first < 0 OrElse t.Kind <> TK.Ident Then Return False
+        Dim head As Token = stmt(first)
+        If t.Is("SET") Then Return Not head.Is("UPDATE")
+        If Not (t.Is("SELECT") OrElse t.Is("INSERT") OrElse t.Is("UPDATE") OrElse t.Is("DELETE") OrElse t.Is("DECLARE") OrElse t.Is("EXEC")) Then Return False
+        Dim prev As Integer = PrevSig(stmt, stmt.Count)
+        If prev >= 0 AndAlso (stmt(prev).Is("UNION") OrElse stmt(prev).Is("ALL") OrElse stmt(prev).Is("EXCEPT") OrElse stmt(prev).Is("INTERSECT")) Then Return False
+        If head.Is("INSERT") Then Return t.Is("SELECT") = False OrElse stmt.Any(Function(x) x.Is("VALUES"))
+        Return head.Is("UPDATE") OrElse head.Is("DELETE") OrElse head.Is("SELECT") OrElse head.Is("SET") OrElse head.Is("DECLARE")
     End Function
 
     Private Function TranslateStatement(l As List(Of Token)) As String

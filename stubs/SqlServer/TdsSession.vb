@@ -6,6 +6,8 @@ Imports System.IO
 Imports System.Net.Sockets
 Imports System.Numerics
 Imports System.Text
+Imports System.Text.RegularExpressions
+Imports System.Data
 Imports Microsoft.Data.Sqlite
 
 Friend Class TdsSession
@@ -21,6 +23,8 @@ Friend Class TdsSession
     Private _tran As SqliteTransaction
     Private _tranId As Long
     Private _out As New MemoryStream
+    ''' <summary>Set by SET NO_BROWSETABLE ON (the client's key-info reads): results carry their base tables and keys.</summary>
+    Private _browse As Boolean
 
     Private Enum Kind
         Int
@@ -454,6 +458,8 @@ Friend Class TdsSession
             statements = New List(Of String) From {sql}
         End Try
         Dim failed As Boolean = False
+        Dim browse As Match = Regex.Match(sql, "SET\s+NO_BROWSETABLE\s+(ON|OFF)", RegexOptions.IgnoreCase)
+        If browse.Success Then _browse = browse.Groups(1).Value.ToUpperInvariant() = "ON"
         For k As Integer = 0 To statements.Count - 1
             Dim last As Boolean = k = statements.Count - 1
             Dim more As Integer = If(last AndAlso Not inProc, 0, 1)
@@ -518,6 +524,7 @@ Friend Class TdsSession
     Private Function SendResults(r As SqliteDataReader) As Long
         Dim cols As New List(Of Column)
         Dim decl(r.FieldCount - 1) As String
+        Dim schema As DataTable = If(_browse, r.GetSchemaTable(), Nothing)
         For c As Integer = 0 To r.FieldCount - 1
             cols.Add(New Column With {.Name = r.GetName(c)})
         Next
@@ -557,6 +564,7 @@ Friend Class TdsSession
             End Select
             BVarChar(col.Name)
         Next
+        If schema IsNot Nothing Then BrowseInfo(schema)
         For Each row() As Object In rows
             B(&HD1)
             For c As Integer = 0 To cols.Count - 1
@@ -565,6 +573,37 @@ Friend Class TdsSession
         Next
         Return rows.Count
     End Function
+
+    ''' <summary>TABNAME and COLINFO: the base table of each column and which columns are its key.</summary>
+    Private Sub BrowseInfo(schema As DataTable)
+        Dim tables As New List(Of String)
+        For Each row As DataRow In schema.Rows
+            Dim t As String = If(IsDBNull(row("BaseTableName")), "", CStr(row("BaseTableName")))
+            If t <> "" AndAlso Not tables.Contains(t) Then tables.Add(t)
+        Next
+        B(&HA4)
+        U16(tables.Sum(Function(t) 1 + 2 + t.Length * 2))
+        For Each t As String In tables
+            B(1) : U16(t.Length) : B(Encoding.Unicode.GetBytes(t))
+        Next
+        Dim info As New MemoryStream
+        For Each row As DataRow In schema.Rows
+            Dim t As String = If(IsDBNull(row("BaseTableName")), "", CStr(row("BaseTableName")))
+            Dim baseName As String = If(IsDBNull(row("BaseColumnName")), "", CStr(row("BaseColumnName")))
+            Dim status As Integer = If(t = "", &H4, 0)
+            If t <> "" AndAlso Not IsDBNull(row("IsKey")) AndAlso CBool(row("IsKey")) Then status = status Or &H8
+            Dim renamed As Boolean = t <> "" AndAlso Not baseName.Equals(CStr(row("ColumnName")), StringComparison.OrdinalIgnoreCase)
+            If renamed Then status = status Or &H20
+            info.WriteByte(CByte(CInt(row("ColumnOrdinal")) + 1))
+            info.WriteByte(CByte(tables.IndexOf(t) + 1))
+            info.WriteByte(CByte(status))
+            If renamed Then
+                info.WriteByte(CByte(baseName.Length))
+                info.Write(Encoding.Unicode.GetBytes(baseName))
+            End If
+        Next
+        B(&HA5) : U16(CInt(info.Length)) : B(info.ToArray())
+    End Sub
 
     Private Shared Sub ChooseKind(col As Column, decl As String, values As IEnumerable(Of Object))
         Dim t As String = If(decl, "").ToLowerInvariant()

@@ -5,14 +5,7 @@ Imports NUnit.Framework
 <TestFixture>
 Public Class SqlServerStandInTests
 
-    Private Shared Function Cnn() As SqlConnection
-        Dim cs As String = New Util.o.GenericLib.Registry().Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", "ConnectionString")
-        Dim cn As New SqlConnection(cs)
-        cn.Open()
-        Return cn
-    End Function
-
-    Private Shared Function Exec(cn As SqlConnection, sql As String) As Integer
+    Private Shared Function Exec2(cn As SqlConnection, sql As String) As Integer
         Using cmd As New SqlCommand(sql, cn)
             Return cmd.ExecuteNonQuery()
         End Using
@@ -21,15 +14,15 @@ Public Class SqlServerStandInTests
     <OneTimeSetUp>
     Public Sub Tables()
         Using cn As SqlConnection = Cnn()
-            Exec(cn, "CREATE TABLE T_PESSOA (ID int NOT NULL, NOME nvarchar(50), SALDO money, NASC datetime, ACTIVO bit, PESO float, FOTO varbinary(max))")
-            Exec(cn, "CREATE TABLE T_CONTA (ID int NOT NULL, ID_PESSOA int, DES nvarchar(100))")
+            Exec2(cn, "CREATE TABLE T_PESSOA (ID int NOT NULL, NOME nvarchar(50), SALDO money, NASC datetime, ACTIVO bit, PESO float, FOTO varbinary(max))")
+            Exec2(cn, "CREATE TABLE T_CONTA (ID int NOT NULL, ID_PESSOA int, DES nvarchar(100))")
         End Using
     End Sub
 
     <Test>
     Public Sub InsertThenSelect_WithTopNolockBracketsAndJoin()
         Using cn As SqlConnection = Cnn()
-            Assert.AreEqual(3, Exec(cn, "INSERT INTO T_PESSOA (ID, NOME) VALUES (1, N'Ana'); INSERT INTO [T_PESSOA] (ID, NOME) VALUES (2, 'Rui'); INSERT T_CONTA VALUES (10, 2, 'Conta ' + 'Rui')"))
+            Assert.AreEqual(3, Exec2(cn, "INSERT INTO T_PESSOA (ID, NOME) VALUES (1, N'Ana'); INSERT INTO [T_PESSOA] (ID, NOME) VALUES (2, 'Rui'); INSERT T_CONTA VALUES (10, 2, 'Conta ' + 'Rui')"))
             Using cmd As New SqlCommand("SELECT TOP 1 P.NOME, C.DES FROM [T_PESSOA] P WITH (NOLOCK) INNER JOIN dbo.T_CONTA C ON C.ID_PESSOA = P.ID WHERE P.NOME = 'rui' ORDER BY P.ID DESC", cn)
                 Using r As SqlDataReader = cmd.ExecuteReader()
                     Assert.IsTrue(r.Read())
@@ -94,7 +87,7 @@ Public Class SqlServerStandInTests
     <Test>
     Public Sub BadSql_RaisesSqlException()
         Using cn As SqlConnection = Cnn()
-            Dim ex = Assert.Throws(Of SqlException)(Sub() Exec(cn, "SELECT NADA FROM TABELA_QUE_NAO_EXISTE"))
+            Dim ex = Assert.Throws(Of SqlException)(Sub() Exec2(cn, "SELECT NADA FROM TABELA_QUE_NAO_EXISTE"))
             Assert.AreEqual(208, ex.Number)
             StringAssert.Contains("TABELA_QUE_NAO_EXISTE", ex.Message)
         End Using
@@ -103,7 +96,7 @@ Public Class SqlServerStandInTests
     <Test>
     Public Sub DataAdapterFill_GivesColumnTypes()
         Using cn As SqlConnection = Cnn()
-            Exec(cn, "INSERT INTO T_PESSOA (ID, NOME, SALDO, NASC, ACTIVO, PESO) VALUES (40, 'Eva', 10, '2020-01-02', 0, 1.5)")
+            Exec2(cn, "INSERT INTO T_PESSOA (ID, NOME, SALDO, NASC, ACTIVO, PESO) VALUES (40, 'Eva', 10, '2020-01-02', 0, 1.5)")
             Dim dt As New DataTable
             Using da As New SqlDataAdapter("SELECT ID, NOME, SALDO, NASC, ACTIVO, PESO, COUNT(*) OVER () AS N FROM T_PESSOA WHERE ID = 40", cn)
                 da.Fill(dt)
@@ -117,8 +110,7 @@ Public Class SqlServerStandInTests
 
     <Test>
     Public Sub WrongPassword_IsRefused()
-        Dim cs As String = New Util.o.GenericLib.Registry().Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", "ConnectionString")
-        Using cn As New SqlConnection(cs.Replace("Password=milevex", "Password=errada"))
+        Using cn As New SqlConnection(ConnectionString().Replace("Password=milevex", "Password=errada"))
             Dim ex = Assert.Throws(Of SqlException)(Sub() cn.Open())
             Assert.AreEqual(18456, ex.Number)
         End Using
