@@ -5,7 +5,8 @@
 # read to reach it: the Mono registry values under HKLM\SOFTWARE\SELNEFEN\MILEVEX (and the
 # Wow6432Node twin) and the JCP.JCF / JGP.JCF property files, with a data folder for the paths.
 #   bash stubs/setup.sh            (data folder: ./data, port 14330)
-#   bash stubs/setup.sh stop       (stops the stand-in)
+#   bash stubs/setup.sh example    (the same, with the example rows of db/example.sql)
+#   bash stubs/setup.sh stop       (stops the stand-ins)
 set -euo pipefail
 root=$(cd "$(dirname "$0")/.." && pwd)
 data=${MILEVEX_DATA:-$root/data}
@@ -25,7 +26,7 @@ cp -r "$root/db/RemotePath/." "$data/"
 nohup dotnet "$root/stubs/Smtp/bin/Debug/Smtp.dll" --port 25 --dir "$data/MAIL" > "$data/smtp.log" 2>&1 &
 echo $! > "$data/smtp.pid"
 nohup dotnet "$root/stubs/SqlServer/bin/Debug/SqlServer.dll" --port "$port" --db "$data/milevex.db" \
-  --user milevex --password milevex --schema "$root/db/schema.sql" --data "$root/db/data.sql" --reset \
+  --user milevex --password milevex --schema "$root/db/schema.sql" --data "$root/db/data.sql$([ "${1:-}" = example ] && echo ",$root/db/example.sql")" --reset \
   > "$data/sqlserver.log" 2>&1 &
 echo $! > "$pidfile"
 for _ in $(seq 1 100); do

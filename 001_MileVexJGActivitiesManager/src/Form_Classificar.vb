@@ -324,10 +324,11 @@ Public Class Form_Classificar
                       "Deseja continuar?", _
                       vbQuestion + vbYesNo, _
                       "Atenção") = vbYes Then
-                ' Both paths are rebuilt from the text box and upper-case the extension, so with
-                ' "Contrato" in the box, "Contrato.pdf" lands in DocPendentes as "Contrato.PDF".
+                ' Both paths are rebuilt from the text box; the file keeps its extension as it is
+                ' stored (file names are case-sensitive here) and lands with it upper-cased, so
+                ' with "Contrato" in the box, "Contrato.pdf" lands in DocPendentes as "Contrato.PDF".
                 ' Send is disabled while editing, so the box is not mid-edit here.
-                File2Save = PP.Paths.DocPreClassificados & Trim(txtActividade.Text) & "." & UCase(GetExtensionFromFilename(lstWF_Activities(selectedActivity).theFULLPATH))
+                File2Save = PP.Paths.DocPreClassificados & Trim(txtActividade.Text) & "." & GetExtensionFromFilename(lstWF_Activities(selectedActivity).theFULLPATH)
                 FilePend2Save = PP.Paths.DocPendentes & Trim(txtActividade.Text) & "." & UCase(GetExtensionFromFilename(lstWF_Activities(selectedActivity).theFULLPATH))
                 If IO.File.Exists(FilePend2Save) = False Then
                     ' The row is deleted only after the move; a move that throws skips the delete.

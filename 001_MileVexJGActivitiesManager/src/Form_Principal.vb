@@ -51,7 +51,7 @@ Public Class Form_Principal
                 Exit Sub
             End If
 
-            If (selectedActivity > 0) And (lstWF_Activities.Item(selectedActivity).theCLASSIFICADO) Then
+            If (selectedActivity > 0) And (lstWF_Activities(selectedActivity).theCLASSIFICADO) Then
                 MsgBox("ATENÇÃO: A actividade seleccionada já está classificada." + vbCrLf + vbCrLf + _
                        "Operação cancelada sobre esta actividade.", MsgBoxStyle.Exclamation)
                 Exit Sub
@@ -87,7 +87,7 @@ Public Class Form_Principal
                 Exit Sub
             End If
 
-            If (selectedActivity > 0) And (lstWF_Activities.Item(selectedActivity).theCLASSIFICADO) Then
+            If (selectedActivity > 0) And (lstWF_Activities(selectedActivity).theCLASSIFICADO) Then
                 MsgBox("ATENÇÃO: A actividade seleccionada já está classificada." + vbCrLf + vbCrLf + _
                        "Operação cancelada sobre esta actividade.", MsgBoxStyle.Exclamation)
                 Exit Sub

@@ -1,5 +1,6 @@
 ' Stand-in for SQL Server: the SQLite side. Opens connections that know the T-SQL functions the
-' suite's SQL calls, and creates a fresh database from db/schema.sql and db/data.sql.
+' suite's SQL calls, and creates a fresh database from db/schema.sql and the data files
+' (db/data.sql, and db/example.sql for the example rows).
 Imports System.Globalization
 Imports Microsoft.Data.Sqlite
 
@@ -13,7 +14,7 @@ Module Database
         Dim dir As String = IO.Path.GetDirectoryName(IO.Path.GetFullPath(path))
         IO.Directory.CreateDirectory(dir)
         Using cn As SqliteConnection = Open(path)
-            For Each f As String In {schemaFile, dataFile}
+            For Each f As String In (schemaFile & "," & dataFile).Split(","c)
                 If f = "" OrElse Not IO.File.Exists(f) Then Continue For
                 For Each stmt As String In TSql.Translate(IO.File.ReadAllText(f), True)
                     Using cmd As SqliteCommand = cn.CreateCommand()
@@ -52,6 +53,7 @@ Module Database
         cn.CreateFunction(Of Object)("CHARINDEX", Function(a() As Object) CharIndex(a))
         cn.CreateFunction(Of Object)("ISNUMERIC", Function(a() As Object) CObj(If(a(0) IsNot Nothing AndAlso Double.TryParse(Str(a(0)), NumberStyles.Any, Inv, Nothing), 1L, 0L)))
         cn.CreateFunction(Of Object)("REPLICATE", Function(a() As Object) If(a(0) Is Nothing, Nothing, CObj(String.Concat(Enumerable.Repeat(Str(a(0)), Math.Max(0, CInt(a(1))))))))
+        cn.CreateFunction(Of Object)("NCHAR", Function(a() As Object) If(a(0) Is Nothing, Nothing, CObj(ChrW(CInt(a(0))).ToString())))
         cn.CreateFunction(Of Object)("SPACE", Function(a() As Object) CObj(New String(" "c, Math.Max(0, CInt(a(0))))))
         cn.CreateFunction(Of Object)("CONVERT_", Function(a() As Object) ConvertTo(Str(a(0)), a(1), If(a.Length > 2, a(2), Nothing)))
         Return cn

@@ -30,7 +30,7 @@ Module TSql
     Private ReadOnly TextColumns As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly TextTypes As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"char", "varchar", "nvarchar", "nchar", "text", "ntext"}
     Private ReadOnly StringFunctions As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
-        "CONVERT_", "LEFT_", "RIGHT_", "SUBSTRING", "SUBSTR", "LTRIM", "RTRIM", "UPPER", "LOWER", "REPLACE", "REPLICATE", "SPACE", "NEWID", "TRIM"}
+        "CONVERT_", "CHAR", "NCHAR", "LEFT_", "RIGHT_", "SUBSTRING", "SUBSTR", "LTRIM", "RTRIM", "UPPER", "LOWER", "REPLACE", "REPLICATE", "SPACE", "NEWID", "TRIM"}
     Private ReadOnly Hints As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"NOLOCK", "READUNCOMMITTED", "ROWLOCK", "UPDLOCK", "READPAST", "HOLDLOCK", "TABLOCK", "XLOCK", "NOWAIT"}
     Private ReadOnly ChainBreakers As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         ",", ";", "=", "<", ">", "<=", ">=", "<>", "!=", "AS", "FROM", "WHERE", "AND", "OR", "THEN", "ELSE", "WHEN", "END", "ON", "SET", "VALUES", "SELECT", "LIKE", "IN", "BY", "CASE", "NOT", "IS", "JOIN"}

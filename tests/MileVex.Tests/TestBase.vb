@@ -47,3 +47,28 @@ Public Module TestDb
     End Function
 
 End Module
+
+' Answers the message boxes that the code under test opens, as a user would.
+Public Module Dialogs
+
+    Public Function AnswerMessageBoxes(result As Windows.Forms.DialogResult) As Windows.Forms.Timer
+        Dim t As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
+                                   If f.GetType().Name.Contains("MessageBox") Then f.DialogResult = result
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ''' <summary>Runs a form's own event handler, as the click on its control would.</summary>
+    Public Sub Handle(form As Object, handler As String)
+        form.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(form, {form, EventArgs.Empty})
+    End Sub
+
+    Public Function Ctl(form As Windows.Forms.Control, name As String) As Windows.Forms.Control
+        Return form.Controls.Find(name, True)(0)
+    End Function
+
+End Module
