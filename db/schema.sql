@@ -193,12 +193,20 @@ CREATE TABLE DOC (
     ID_T_DOC int NULL,
     DES nvarchar(500) NULL,
     KEYWORDS nvarchar(500) NULL,
-    DATA float NULL,
+    DATA datetime NULL,
     PADRAO int NULL,
     TRACKING int NULL,
     ID_DOC_FINAL int NULL,
     AUTO_TAGS int NULL,
     AUTO_OPENXML int NULL
+)
+GO
+
+-- Enciphered search keys of people (ID_T_PESQUISA 1 = name, 2 = NIF), compared with CifrarMini
+CREATE TABLE PESQUISA (
+    ID_KEY int NOT NULL,
+    ID_T_PESQUISA int NOT NULL,
+    DES nvarchar(500) NULL
 )
 GO
 

@@ -33,6 +33,7 @@ Partial Class Form_Documentos
         Me.DATA = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.EXECUTANTE = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.DESCRICAO = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.TIPODOC = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.dateEnd = New System.Windows.Forms.DateTimePicker()
         Me.Label7 = New System.Windows.Forms.Label()
@@ -120,7 +121,7 @@ Partial Class Form_Documentos
         DataGridViewCellStyle1.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
         Me.DataGridViewDocuments.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle1
         Me.DataGridViewDocuments.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.DataGridViewDocuments.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ID_DOC, Me.DATA, Me.EXECUTANTE, Me.DESCRICAO})
+        Me.DataGridViewDocuments.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ID_DOC, Me.DATA, Me.EXECUTANTE, Me.DESCRICAO, Me.TIPODOC})
         Me.DataGridViewDocuments.Location = New System.Drawing.Point(370, 114)
         Me.DataGridViewDocuments.MultiSelect = False
         Me.DataGridViewDocuments.Name = "DataGridViewDocuments"
@@ -169,6 +170,12 @@ Partial Class Form_Documentos
         Me.DESCRICAO.Name = "DESCRICAO"
         Me.DESCRICAO.ReadOnly = True
         Me.DESCRICAO.Width = 159
+        '
+        'TIPODOC (the document type that LoadGridDocuments hands as each row's fifth value)
+        '
+        Me.TIPODOC.HeaderText = "Tipo"
+        Me.TIPODOC.Name = "TIPODOC"
+        Me.TIPODOC.ReadOnly = True
         '
         'Label8
         '
@@ -928,6 +935,7 @@ Partial Class Form_Documentos
     Friend WithEvents DATA As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents EXECUTANTE As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents DESCRICAO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents TIPODOC As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox

@@ -60,7 +60,7 @@ Public Class Form_Documentos
             ' them as one type.
             M_DatabaseIO.LoadTable2Combo(cmbTribunais, M_DatabaseIO.arrayTribunais, "SELECT [PROC].ID_ENT, COALESCE(CAST(ENT.NOME AS VARCHAR(300)) COLLATE Latin1_General_CI_AS,CAST(J_ENT.NOME AS VARCHAR(300)) COLLATE Latin1_General_CI_AS) AS DES FROM [PROC] LEFT OUTER JOIN ENT ON [PROC].ID_ENT=ENT.ID_ENT LEFT OUTER JOIN J_ENT ON [PROC].ID_ENT=J_ENT.ID_ENT WHERE [PROC].ID_ENT>0 AND (J_ENT.ID_ENT IS NOT NULL OR ENT.ID_ENT IS NOT NULL) GROUP BY [PROC].ID_ENT,COALESCE(CAST(ENT.NOME AS VARCHAR(300)) COLLATE Latin1_General_CI_AS,CAST(J_ENT.NOME AS VARCHAR(300)) COLLATE Latin1_General_CI_AS) ", M_DatabaseIO.totTribunais, M_DatabaseIO.lstTribunais, M_DatabaseIO.isLoadingTribunais, False, 0)
             M_DatabaseIO.LoadTable2Combo(cmbEspecies, M_DatabaseIO.arrayEspecies, "SELECT ID_ESPECIE, DES FROM ESPECIES", M_DatabaseIO.totEspecies, M_DatabaseIO.lstEspecies, M_DatabaseIO.isLoadingEspecies, False, 0)
-            M_DatabaseIO.LoadTable2Combo(cmbTiposProc, M_DatabaseIO.arrayTiposProc, "SELECT ID_TIPO, DES FROM TIPOSPROC", M_DatabaseIO.totTiposProc, M_DatabaseIO.lstTiposProc, M_DatabaseIO.isLoadingTiposProc, False, 0)
+            M_DatabaseIO.LoadTable2Combo(cmbTiposProc, M_DatabaseIO.arrayTiposProc, "SELECT ID_TIPO, DES FROM TIPOPROC", M_DatabaseIO.totTiposProc, M_DatabaseIO.lstTiposProc, M_DatabaseIO.isLoadingTiposProc, False, 0)
 
             SqlOrder = "SELECT ID_CAMPOTIPO, NOME FROM CAMPOSTIPO WHERE ISPASTA=0 ORDER BY ORDEM"
             'carrega Campos Dinamicos

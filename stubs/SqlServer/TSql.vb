@@ -221,6 +221,9 @@ Module TSql
                 If i >= 2 AndAlso l(i - 1).Is(".") AndAlso (l(i - 2).Kind = TK.Ident OrElse l(i - 2).Kind = TK.Bracket) Then l.RemoveRange(i - 2, 2) : i -= 2
                 Continue While
             End If
+            If t.Is("COLLATE") AndAlso n >= 0 AndAlso l(n).Text.ToUpperInvariant().Contains("_CI") Then
+                l(n) = New Token(TK.Ident, "NOCASE")
+            End If
             If t.Kind = TK.Var AndAlso t.Text = "@@IDENTITY" Then
                 l(i) = New Token(TK.Ident, "last_insert_rowid()")
             ElseIf t.Is("SCOPE_IDENTITY") OrElse t.Is("IDENT_CURRENT") Then
