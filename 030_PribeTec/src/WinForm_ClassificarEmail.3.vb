@@ -598,31 +598,6 @@ Trap_VerificarTres_eDET:
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Case-insensitive prefix match: "ab" matches an item "ABC - x". The first match wins, and -1
-    ''' is returned when nothing matches or on an exception. An empty find matches the first item,
-    ''' if there is one.
-    ''' </summary>
-    Public Function get_IdxFromCmbtxt( _
-        ByRef ocmb As ComboBox, _
-        ByVal find As String _
-        ) As Integer
-        Dim idx As Integer = -1
-        Try
-            find = UCase(find)
-            For i As Integer = 0 To ocmb.Items.Count - 1
-                If find = UCase(Mid$(ocmb.Items(i).ToString, 1, Len(find))) Then
-                    idx = i
-                    Exit For
-                End If
-                Application.DoEvents()
-            Next
-        Catch ex As Exception
-            MsgBox(ex.ToString, MsgBoxStyle.Critical, "Atenção")
-        End Try
-
-        Return idx
-    End Function
 
     Private Sub butFindTarefas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim ofrmFind As New frmFind
