@@ -1,5 +1,5 @@
 Module modMain
-    Public f As Util.o.Excel.frmMain
+    Public f As Util.o.Excel.Frm_Main
     Public xls_FilePath As String
     Public xls_FileName As String
     Public xls_Orientation As Int32
@@ -9,9 +9,4 @@ Module modMain
     Public xls_Log_LogPath As String
     Public xls_Log_LoginUser As String
     Public xls_Log_IdUser As Int64
-    ''' <summary>
-    ''' No type given, so this is an Object and member calls bind late.
-    ''' </summary>
-    Public LabProgress
-    Public AbortExport As Boolean
 End Module
