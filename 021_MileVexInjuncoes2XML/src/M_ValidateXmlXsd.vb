@@ -14,7 +14,8 @@ Module M_ValidateXmlXsd
         Try
 
             validator.ValidationType = ValidationType.Schema
-            validator.XmlResolver = Nothing
+            ' The reader keeps its default resolver: under Mono a validating reader whose
+            ' XmlResolver is Nothing finds no schema information at all.
 
             AddHandler validator.ValidationEventHandler, AddressOf ValidationHandler
             ' This namespace must equal the schema's targetNamespace, or Add throws.

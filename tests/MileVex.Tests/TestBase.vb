@@ -48,14 +48,19 @@ Public Module TestDb
 
 End Module
 
-' Answers the message boxes that the code under test opens, as a user would.
+' Answers the message boxes that the code under test opens, as a user would, and cancels its
+' file dialogs.
 Public Module Dialogs
 
     Public Function AnswerMessageBoxes(result As Windows.Forms.DialogResult) As Windows.Forms.Timer
         Dim t As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
-                                   If f.GetType().Name.Contains("MessageBox") Then f.DialogResult = result
+                                   If f.GetType().Name.Contains("MessageBox") Then
+                                       f.DialogResult = result
+                                   ElseIf f.Modal AndAlso f.GetType().Assembly Is GetType(Windows.Forms.Form).Assembly Then
+                                       f.DialogResult = Windows.Forms.DialogResult.Cancel
+                                   End If
                                Next
                            End Sub
         t.Start()
