@@ -22,6 +22,7 @@ Public Class cSQL
     Private dbConnectionRead() As SqlClient.SqlConnection
     Private dbMaxConnectionsRead As Long
     Private m_dbConnectionString As String
+    Private m_dbGivenConnectionString As String
     Const CMDTIMEOUT = 60
 #End Region
 
@@ -123,6 +124,13 @@ Public Class cSQL
             jdbConnectionString = m_dbConnectionString
         End Get
         Set(ByVal value As String)
+            ' A full connection string, once given, is the one used from then on; any other
+            ' value rebuilds the string from SetSQLServer's settings.
+            If InStr(value, "=") > 0 Then m_dbGivenConnectionString = value
+            If m_dbGivenConnectionString <> "" Then
+                m_dbConnectionString = m_dbGivenConnectionString
+                Exit Property
+            End If
             If Not UseIntegratedSecurity Then
                 m_dbConnectionString = "Data Source=" + m_Server + ";Initial Catalog=" + m_Database + ";User ID=" + m_Login + ";Password=" + m_Password
             Else

@@ -886,7 +886,7 @@ Public Class frmMain
 
         Try
             Go_ExportKO = False
-            fFullName = M_Base._RemotePath & txtOrigFilePath.Text & txtOrigFileName.Text
+            fFullName = M_Base._DocPath & txtOrigFilePath.Text & txtOrigFileName.Text
 
             ' When both boxes are empty nothing happens and False is returned.
             If txtOrigFilePath.Text & txtOrigFileName.Text <> "" Then

@@ -72,6 +72,11 @@ Public Module Dialogs
         form.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(form, {form, EventArgs.Empty})
     End Sub
 
+    ''' <summary>Calls a form's own private member, as its other handlers do.</summary>
+    Public Function CallMember(obj As Object, name As String, ParamArray args() As Object) As Object
+        Return obj.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(obj, args)
+    End Function
+
     Public Function Ctl(form As Windows.Forms.Control, name As String) As Windows.Forms.Control
         Return form.Controls.Find(name, True)(0)
     End Function
