@@ -143,13 +143,45 @@ CREATE TABLE CAMPOSTIPO (
     ID_CAMPOTIPO int NOT NULL PRIMARY KEY,
     NOME nvarchar(100) NULL,
     ORDEM int NULL,
-    ISPASTA int NULL
+    ISPASTA int NULL,
+    TIPO_CAMPO int NULL,
+    ISLISTA int NULL
 )
 GO
 CREATE TABLE TIPOCAMPOS_VALORES (
     ID_CAMPOTIPO int NOT NULL,
     ID_TIPO int NOT NULL,
     ISPASTA int NULL,
+    DES nvarchar(250) NULL
+)
+GO
+-- The choices of a list field (CAMPOSTIPO.ISLISTA = 1, whose value is an ID_CAMPOTIPO_VALOR)
+CREATE TABLE CAMPOTIPO_VALORES (
+    ID_CAMPOTIPO_VALOR int NOT NULL PRIMARY KEY,
+    ID_CAMPOTIPO int NULL,
+    DES nvarchar(250) NULL
+)
+GO
+-- Dynamic fields of folders and cases: their types and values
+CREATE TABLE TIPOS_PAS (
+    ID_TIPO int NOT NULL PRIMARY KEY,
+    DES nvarchar(100) NULL
+)
+GO
+CREATE TABLE TIPOS_PRO (
+    ID_TIPO int NOT NULL PRIMARY KEY,
+    DES nvarchar(100) NULL
+)
+GO
+CREATE TABLE TIPOS_PAS_VALORES (
+    ID_PASTA int NOT NULL,
+    ID_TIPO int NOT NULL,
+    DES nvarchar(250) NULL
+)
+GO
+CREATE TABLE TIPOS_PRO_VALORES (
+    ID_PROC int NOT NULL,
+    ID_TIPO int NOT NULL,
     DES nvarchar(250) NULL
 )
 GO

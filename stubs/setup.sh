@@ -21,7 +21,7 @@ done
 dotnet build "$root/stubs/SqlServer/SqlServer.vbproj" -nologo -v q >/dev/null
 dotnet build "$root/stubs/Smtp/Smtp.vbproj" -nologo -v q >/dev/null
 rm -rf "${data:?}"/*
-mkdir -p "$data/LOG" "$data/DOC/PENDENTES" "$data/DOC/PRECLASSIFICADOS" "$data/MAIL"
+mkdir -p "$data/LOG" "$data/DOC/PENDENTES" "$data/DOC/PRECLASSIFICADOS" "$data/MAIL" "$data/TMPWORDTAGSEXPORTED"
 cp -r "$root/db/RemotePath/." "$data/"
 nohup dotnet "$root/stubs/Smtp/bin/Debug/Smtp.dll" --port 25 --dir "$data/MAIL" > "$data/smtp.log" 2>&1 &
 echo $! > "$data/smtp.pid"

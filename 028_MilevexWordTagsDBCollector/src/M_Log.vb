@@ -1,7 +1,7 @@
 Imports Util.o.Log.clsMain.eLogtype
 Imports Util.o.GenericLib
 
-Module M_Log
+Public Module M_Log
 
     ''' <summary>
     ''' Writes one entry to the log. Any failure is shown in a message box and never rethrown, so a
@@ -29,7 +29,7 @@ Module M_Log
             Logpath = System.IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & "\Log\"
             ' The file name is the current date as yyyyMMdd plus ".log", so there is one log file
             ' per day.
-            Log._FileName = Format(Now(), "yyyyMMdd") & ".log"
+            Log._FileName = Strings.Format(Now(), "yyyyMMdd") & ".log"
             '
             If Logpath = "" Then Logpath = System.IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & "\Log\"
             Log._LogType = LogType

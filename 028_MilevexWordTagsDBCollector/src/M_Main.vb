@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Holds the program-wide settings and builds them from a settings file or from the registry.
 ''' </summary>
-Module M_Main
+Public Module M_Main
 
     Public PP As ProgramProperties
     Public DBInfo As sDBInfo
@@ -171,6 +171,7 @@ Module M_Main
         Dim FileName_UserDefinedTags_DB As String
         Dim FileName_UserDefinedTags_User As String
         Dim FileName_UserConfig As String
+        Dim INTEGRATEDSECURITY As Boolean
     End Structure
     '----------------------------------------------------------------------------------
     '----------------------------------------------------------------------------------

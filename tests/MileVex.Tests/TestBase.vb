@@ -49,7 +49,7 @@ Public Module TestDb
 End Module
 
 ' Answers the message boxes that the code under test opens, as a user would, and cancels its
-' file dialogs.
+' file dialogs and the log's error window.
 Public Module Dialogs
 
     Public Function AnswerMessageBoxes(result As Windows.Forms.DialogResult) As Windows.Forms.Timer
@@ -58,7 +58,7 @@ Public Module Dialogs
                                For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
                                    If f.GetType().Name.Contains("MessageBox") Then
                                        f.DialogResult = result
-                                   ElseIf f.Modal AndAlso f.GetType().Assembly Is GetType(Windows.Forms.Form).Assembly Then
+                                   ElseIf f.Modal AndAlso (f.GetType().Assembly Is GetType(Windows.Forms.Form).Assembly OrElse f.GetType().Name = "frmLogInfo") Then
                                        f.DialogResult = Windows.Forms.DialogResult.Cancel
                                    End If
                                Next
