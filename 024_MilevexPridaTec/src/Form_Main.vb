@@ -23,6 +23,7 @@ Public Class Form_Main
             SafTPtBase.TotalIVA = 0
             SafTPtBase.TotalComIVA = 0
             SafTPtBase.TotalDocs = 0
+            SAFTPT_103 = Nothing
             PP.SAFTVersion = "1.03"
             ' The end month is required. Leaving here means nothing has been read or written yet.
             If cmbMesFiscalFim.SelectedItem = "" Then
@@ -136,6 +137,7 @@ Public Class Form_Main
             SafTPtBase.TotalIVA = 0
             SafTPtBase.TotalComIVA = 0
             SafTPtBase.TotalDocs = 0
+            SAFTPT_104 = Nothing
             PP.SAFTVersion = "1.04"
             If cmbMesFiscalFim.SelectedItem = "" Then
                 MsgBox("Por favor, indique o mês final", MsgBoxStyle.Information)
@@ -230,6 +232,40 @@ Public Class Form_Main
             WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Error, False)
         Finally
             myClsSAFTPT2XML = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Fills the program properties and the form: the fiscal years up to the current one, the
+    ''' months (two digits, as the period queries need), the last start month and export folder
+    ''' saved (else the current month and the default folder), the newest SAF-T version and a file
+    ''' name prefixed with the date and time.
+    ''' </summary>
+    Private Sub Form_Main_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Try
+            Fill_ProgramProperties()
+            SafTPtBase.VersaoMilevex = My.Application.Info.Version.ToString
+            For Ano As Integer = Now.Year - 10 To Now.Year
+                cmbAnoFiscal.Items.Add(CStr(Ano))
+                cmbAnoFiscalFim.Items.Add(CStr(Ano))
+            Next
+            For Mes As Integer = 1 To 12
+                cmbMesFiscal.Items.Add(Format(Mes, "00"))
+                cmbMesFiscalFim.Items.Add(Format(Mes, "00"))
+            Next
+            Dim MesFiscal As String = Get_MileVexProperty("SAFTPT_MesFiscal", False)
+            If Not cmbMesFiscal.Items.Contains(MesFiscal) Then MesFiscal = Format(Now.Month, "00")
+            cmbMesFiscal.SelectedItem = MesFiscal
+            cmbMesFiscalFim.SelectedItem = MesFiscal
+            cmbAnoFiscal.SelectedItem = CStr(Now.Year)
+            cmbSAFTVersion.SelectedItem = "1.04"
+            LabNomePref.Text = Format(Now, "yyyyMMddHHmmss") & "_"
+            txtFileName.Text = "SAFT-PT"
+            SafTPtBase.ExportPath = Get_MileVexProperty("SAFTPT_ExportPath", False)
+            If SafTPtBase.ExportPath = "" Then SafTPtBase.ExportPath = PP.SAFTPT_DefaultExportPath
+            txtExportPath.Text = SafTPtBase.ExportPath
+        Catch ex As Exception
+            WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Error, False)
         End Try
     End Sub
 

@@ -130,7 +130,7 @@ err_:
         Dim strSQL As String = ""
         If theID_FACTURACAO = 0 Then Return ""
         SAFT_Get_OrderDate = ""
-        mySQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, True)
+        mySQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
         strSQL = "SELECT NUMERO, TIPO, DATA FROM FACTURACAO WHERE ID_FACTURACAO=" & theID_FACTURACAO
         myDR = mySQL.JExecuteSQL(strSQL, True, False)
         If mySQL.ErrorNumber = 0 Then
@@ -268,7 +268,7 @@ err_:
     Public Function FormatStrDate(ByVal theDATE As String) As String
         theDATE = Trim(theDATE)
         If IsDate(theDATE) Then
-            FormatStrDate = Trim(Year(theDATE)) & "-" & IIf(Month(theDATE) < 10, "0", "") & Trim(Month(theDATE)) & "-" & IIf(Day(theDATE) < 10, "0", "") & Trim(Day(theDATE))
+            FormatStrDate = Trim(Year(theDATE)) & "-" & IIf(Month(theDATE) < 10, "0", "") & Trim(Month(theDATE)) & "-" & IIf(DateAndTime.Day(theDATE) < 10, "0", "") & Trim(DateAndTime.Day(theDATE))
         Else
             If Mid(theDATE, 6, 1) = "/" Or Mid(theDATE, 6, 1) = "-" Or Mid(theDATE, 6, 1) = "." Then
                 FormatStrDate = Trim(Right(theDATE, 4)) & "-" & Mid(theDATE, 4, 2) & "-" & Left(theDATE, 2)
@@ -279,12 +279,12 @@ err_:
     End Function
     Public Sub Go_JHLP(ByVal FILE2OPEN As String)
         On Error Resume Next
-        ' PP.RemotePath must end with a backslash. If the local PDF is missing, the web copy is
-        ' opened instead. Failures to start a viewer are ignored.
+        ' PP.RemotePath must end with a backslash. If the local PDF is missing, the user is told so.
+        ' Failures to start a viewer are ignored.
         If Dir$(PP.RemotePath & "JHLP\" & FILE2OPEN & ".PDF") <> "" Then
             System.Diagnostics.Process.Start(PP.RemotePath & "JHLP\" & FILE2OPEN & ".PDF")
         Else
-            System.Diagnostics.Process.Start("http:\\www.help-portal.example\JHLP\" & FILE2OPEN & ".PDF")
+            MsgBox("Ficheiro de ajuda não encontrado!" & vbNewLine & "«" & PP.RemotePath & "JHLP\" & FILE2OPEN & ".PDF»", MsgBoxStyle.Exclamation, "Atenção")
         End If
 
     End Sub

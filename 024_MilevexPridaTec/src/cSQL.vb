@@ -229,11 +229,11 @@ Public Class cSQL
         If xPos > 0 Then
             ' Estou a contar com : DATE(yyyy,mm,dd)
             anoStr = Val(Mid$(SQLPrepareDate2String, xPos + 5, 4))
-            ii = InStr(xPos, SQLPrepareDate2String, ",")
+            ii = InStr(CInt(xPos), SQLPrepareDate2String, ",")
             mesStr = Val(Mid$(SQLPrepareDate2String, ii + 1, 2))
-            ii = InStr(ii + 1, SQLPrepareDate2String, ",")
+            ii = InStr(CInt(ii + 1), SQLPrepareDate2String, ",")
             diaStr = Val(Mid$(SQLPrepareDate2String, ii + 1, 2))
-            xPosFim = InStr(xPos, SQLPrepareDate2String, ")")
+            xPosFim = InStr(CInt(xPos), SQLPrepareDate2String, ")")
             theDateStr = Mid$(SQLPrepareDate2String, xPos, xPosFim - xPos + 1)
             theDate = "'" & Format(anoStr, "0000") & "-" & Format(mesStr, "00") & "-" & Format(diaStr, "00") & "'"
             SQLPrepareDate2String = Replace(SQLPrepareDate2String, theDateStr, theDate)

@@ -897,6 +897,32 @@ Partial Public Class ClsSAFTPT2XML_103
         End Try
     End Function
     ''' <summary>
+    ''' Writes one References element (Reference, and Reason when set) per credit-note reference of
+    ''' line IdxLine of invoice IdxInvoice; a line without them gets none.
+    ''' </summary>
+    Private Function Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice_Line_References(ByRef DocXML As System.Xml.XmlDocument, ByRef Root As System.Xml.XmlElement, ByVal IdxInvoice As Long, ByVal IdxLine As Long) As Boolean
+        Try
+            Dim xsdXmlElement As Xml.XmlElement
+            Dim idx_ref As Long
+
+            Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice_Line_References = False
+
+            With SAFTPT.SourceDocuments.SalesInvoices.Invoice(IdxInvoice).Line(IdxLine).References
+                If Not .CreditNote Is Nothing Then
+                    For idx_ref = 0 To UBound(.CreditNote)
+                        xsdXmlElement = Add_XmlElement(DocXML, Root, "References", "", True)
+                        Add_XmlElement(DocXML, xsdXmlElement, "Reference", .CreditNote(idx_ref).Reference, True)
+                        Add_XmlElement(DocXML, xsdXmlElement, "Reason", .CreditNote(idx_ref).Reason, False)
+                    Next
+                End If
+            End With
+
+            Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice_Line_References = True
+        Catch ex As Exception
+            M_Log.WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Error, False)
+        End Try
+    End Function
+    ''' <summary>
     ''' 1.02 layout, with a plain SelfBillingIndicator element after InvoiceType. Apart from that,
     ''' the presence rules match Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice_3.
     ''' </summary>

@@ -390,6 +390,28 @@ Public Class ClsSAFTPT2XML_104
             WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Erro, False)
         End Try
     End Function
+    ''' <summary>
+    ''' One References element (Reference, and Reason when set) per credit-note reference of the
+    ''' invoice line; a line without them gets none.
+    ''' </summary>
+    Private Function Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice_Line_References(ByRef DocXML As XmlDocument, ByRef Root As XmlElement, ByVal IdxInvoice As Long, ByVal IdxLine As Long) As Boolean
+        Try
+            Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice_Line_References = False
+            Dim Tag As XmlElement
+            With SAFTPT.SourceDocuments.SalesInvoices.Invoice(IdxInvoice).Line(IdxLine).References
+                If .CreditNote IsNot Nothing Then
+                    For ContaRef As Long = 0 To UBound(.CreditNote)
+                        Tag = Add_XmlElement(DocXML, Root, "References", "", True)
+                        Add_XmlElement(DocXML, Tag, "Reference", .CreditNote(ContaRef).Reference, True)
+                        Add_XmlElement(DocXML, Tag, "Reason", .CreditNote(ContaRef).Reason, False)
+                    Next
+                End If
+            End With
+            Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice_Line_References = True
+        Catch ex As Exception
+            WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Erro, False)
+        End Try
+    End Function
 
     Private Function Go_Memory2Xml_SourceDocuments_SalesInvoices_Invoice(ByRef DocXML As XmlDocument, ByRef Root As XmlElement) As Boolean
         Try
@@ -611,6 +633,16 @@ Public Class ClsSAFTPT2XML_104
                         If Dir(Go_Memory2XmlFile, FileAttribute.ReadOnly Or FileAttribute.Archive) = "" Or Go_Memory2XmlFile = "" Then
                             MsgBox("Ocorreu um erro ao gravar o ficheiro «Ficheiro não detectado no disco»!", MsgBoxStyle.Exclamation, "Atenção")
                             Go_Memory2XmlFile = ""
+                        End If
+                        ' The saved file is checked against the 1.04 schema, as the 1.03 export checks its own;
+                        ' the errors go to LOG\<name>.LOG beside the file.
+                        If Go_Memory2XmlFile <> "" AndAlso Dir(PP.ModelosPath & PP.XSDFileName, FileAttribute.Archive Or FileAttribute.ReadOnly) <> "" Then
+                            M_ValidateXML.AuxStrXMLvsXSDValidation = ""
+                            ValidateIt_XMLXSD(Go_Memory2XmlFile, PP.ModelosPath & PP.XSDFileName)
+                            If M_ValidateXML.AuxStrXMLvsXSDValidation <> "" Then
+                                MsgBox("Foram encontrados erros na validação do ficheiro XML!", MsgBoxStyle.Critical, "Atenção")
+                                WriteFile(FilePath2Export & "LOG\" & Replace(FileName2Export, ".XML", ".LOG"), M_ValidateXML.AuxStrXMLvsXSDValidation, True)
+                            End If
                         End If
                     End If
                 End If
@@ -904,6 +936,49 @@ Public Class ClsSAFTPT2XML_104
 
             Go_Memory2Xml_WorkingDocuments_WorkDocument_Line = True
             If flg_Erro Then Go_Memory2Xml_WorkingDocuments_WorkDocument_Line = False
+        Catch ex As Exception
+            WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Erro, False)
+        End Try
+    End Function
+    ''' <summary>
+    ''' One References element (Reference, and Reason when set) per reference of the work-document
+    ''' line.
+    ''' </summary>
+    Private Function Go_Memory2Xml_WorkingDocuments_WorkDocument_Line_References(ByRef DocXML As XmlDocument, ByRef Root As XmlElement, ByVal IdxWorkDocument As Long, ByVal IdxLine As Long) As Boolean
+        Try
+            Go_Memory2Xml_WorkingDocuments_WorkDocument_Line_References = False
+            Dim Tag As XmlElement
+            With SAFTPT.WorkingDocuments.WorkDocument(IdxWorkDocument).Line(IdxLine)
+                If .References IsNot Nothing Then
+                    For ContaRef As Long = 0 To UBound(.References)
+                        Tag = Add_XmlElement(DocXML, Root, "References", "", True)
+                        Add_XmlElement(DocXML, Tag, "Reference", .References(ContaRef).Reference, True)
+                        Add_XmlElement(DocXML, Tag, "Reason", .References(ContaRef).Reason, False)
+                    Next
+                End If
+            End With
+            Go_Memory2Xml_WorkingDocuments_WorkDocument_Line_References = True
+        Catch ex As Exception
+            WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Erro, False)
+        End Try
+    End Function
+    ''' <summary>
+    ''' One ProductSerialNumber element holding a SerialNumber per serial number of the
+    ''' work-document line; a line without them gets none.
+    ''' </summary>
+    Private Function Go_Memory2Xml_WorkingDocuments_WorkDocument_Line_ProductSerialNumber(ByRef DocXML As XmlDocument, ByRef Root As XmlElement, ByVal IdxWorkDocument As Long, ByVal IdxLine As Long) As Boolean
+        Try
+            Go_Memory2Xml_WorkingDocuments_WorkDocument_Line_ProductSerialNumber = False
+            Dim Tag As XmlElement
+            With SAFTPT.WorkingDocuments.WorkDocument(IdxWorkDocument).Line(IdxLine)
+                If .ProductSerialNumber IsNot Nothing Then
+                    Tag = Add_XmlElement(DocXML, Root, "ProductSerialNumber", "", True)
+                    For ContaSerial As Long = 0 To UBound(.ProductSerialNumber)
+                        Add_XmlElement(DocXML, Tag, "SerialNumber", .ProductSerialNumber(ContaSerial).SerialNumber, True)
+                    Next
+                End If
+            End With
+            Go_Memory2Xml_WorkingDocuments_WorkDocument_Line_ProductSerialNumber = True
         Catch ex As Exception
             WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Erro, False)
         End Try

@@ -14,9 +14,8 @@ Module M_ValidateXML
         Dim xsc As New System.Xml.Schema.XmlSchemaCollection
         Dim xml As New System.Xml.XmlDocument
         Try
-            ' With no resolver, external DTDs, entities and schema imports are not fetched.
-            tr.XmlResolver = Nothing
-            vr.XmlResolver = Nothing
+            ' The readers keep their default resolver: under Mono a validating reader whose
+            ' XmlResolver is Nothing finds no schema information at all.
             vr.ValidationType = System.Xml.ValidationType.Schema
             AddHandler vr.ValidationEventHandler, AddressOf ValidationHandler
             ' The XSD must declare this target namespace for the schema to be added.

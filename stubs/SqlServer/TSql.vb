@@ -259,6 +259,8 @@ Module TSql
                     l.Insert(n + 2, New Token(TK.Op, ","))
                     t.Text = "CONVERT_"
                 End If
+            ElseIf t.Kind = TK.Str AndAlso RegularExpressions.Regex.IsMatch(t.Text, "^'\d+'$") AndAlso ComparedWithComputedValue(l, i) Then
+                l(i) = New Token(TK.Num, t.Text.Trim("'"c) & " ")
             ElseIf isCreate AndAlso t.Kind = TK.Ident AndAlso TextTypes.Contains(t.Text) Then
                 Dim e As Integer = i
                 If n >= 0 AndAlso l(n).Is("(") Then e = MatchParen(l, n)
@@ -282,6 +284,21 @@ Module TSql
         ApplyTop(l)
         ApplyConcat(l)
         Return String.Concat(l.Select(Function(x) x.Text)).Trim()
+    End Function
+
+    ''' <summary>
+    ''' A digit string compared with a computed value (after ")"), which SQL Server compares as a
+    ''' number: YEAR(d)*10000+MONTH(d)*100+DAY(d) BETWEEN '20250301' AND '20250331'.
+    ''' </summary>
+    Private Function ComparedWithComputedValue(l As List(Of Token), i As Integer) As Boolean
+        Dim p As Integer = PrevSig(l, i)
+        If p >= 0 AndAlso l(p).Is("AND") Then
+            p = PrevSig(l, PrevSig(l, p))
+            If p < 0 OrElse Not l(p).Is("BETWEEN") Then Return False
+        End If
+        If p < 0 OrElse Not (l(p).Is("BETWEEN") OrElse {"=", "<", ">", "<=", ">=", "<>"}.Contains(l(p).Text)) Then Return False
+        Dim o As Integer = PrevSig(l, p)
+        Return o >= 0 AndAlso l(o).Is(")")
     End Function
 
     ''' <summary>SELECT TOP n ... becomes SELECT ... LIMIT n at the end of the same level.</summary>
