@@ -22,14 +22,25 @@ CREATE TABLE PESSOAS (
     FAX nvarchar(50) NULL,
     EMAIL nvarchar(250) NULL,
     PAIS nvarchar(100) NULL,
-    COUNTRYCODE nvarchar(2) NULL
+    COUNTRYCODE nvarchar(2) NULL,
+    TIPO nvarchar(1) NULL,
+    NACIONAL int NULL DEFAULT 0,
+    TARIFARIO money NULL
 )
 GO
 CREATE TABLE UTILIZA (
     ID_UTILIZA int NOT NULL PRIMARY KEY,
     ID_PESSOA int NULL,
     EMAIL1 nvarchar(250) NULL,
-    INACTIVO int NULL DEFAULT 0
+    INACTIVO int NULL DEFAULT 0,
+    LOGIN nvarchar(50) NULL,
+    PASSWORD nvarchar(50) NULL,
+    DOMINIO_AD nvarchar(100) NULL,
+    ESCALAO_NUMERO int NULL,
+    TARIFA_NI money NULL,
+    TARIFA_NC money NULL,
+    TARIFA_EI money NULL,
+    TARIFA_EC money NULL
 )
 GO
 CREATE TABLE ADV (
@@ -38,7 +49,12 @@ CREATE TABLE ADV (
     NOMEPROFISSIONAL nvarchar(250) NULL,
     INICIAIS nvarchar(10) NULL,
     NUMERO nvarchar(30) NULL,
-    INACTIVO int NULL DEFAULT 0
+    INACTIVO int NULL DEFAULT 0,
+    ESCALAO_NUMERO int NULL,
+    TARIFA_NI money NULL,
+    TARIFA_NC money NULL,
+    TARIFA_EI money NULL,
+    TARIFA_EC money NULL
 )
 GO
 CREATE TABLE ADV_SUB (
@@ -53,7 +69,10 @@ CREATE TABLE REPORT_LOGINS (
     ID_UTILIZA int NULL,
     ID_T_REPORT int NULL,
     HOSTNAME nvarchar(100) NULL,
-    IPADDRESS nvarchar(50) NULL
+    IPADDRESS nvarchar(50) NULL,
+    USERNAME nvarchar(100) NULL,
+    DATA nvarchar(10) NULL,
+    HORA nvarchar(8) NULL
 )
 GO
 
@@ -64,7 +83,8 @@ CREATE TABLE CLIENTES (
     NUMERO nvarchar(30) NULL,
     ID_ADV int NULL,
     ID_PARENT int NULL DEFAULT 0,
-    CONTENCIOSO int NULL DEFAULT 0
+    CONTENCIOSO int NULL DEFAULT 0,
+    ESCALOES_CLI int NULL
 )
 GO
 CREATE TABLE PASTAS (
@@ -74,7 +94,9 @@ CREATE TABLE PASTAS (
     DES nvarchar(250) NULL,
     ID_ADV int NULL,
     ID_CENTRO_CUSTO int NULL,
-    ID_DEPARTAMENTO int NULL
+    ID_DEPARTAMENTO int NULL,
+    TARIFARIO money NULL,
+    ESCALOES_PAS int NULL
 )
 GO
 CREATE TABLE PASTAS_EXT (
@@ -205,7 +227,8 @@ CREATE TABLE DET (
     T2DATAHORA float NULL,
     T3DATAHORA float NULL,
     T4DATAHORA float NULL,
-    DATAHORA float NULL
+    DATAHORA float NULL,
+    NOT_RELEVANT int NULL DEFAULT 0
 )
 GO
 CREATE TABLE TAREFAS (
@@ -541,7 +564,18 @@ CREATE TABLE CERTIFICADOS (
 GO
 CREATE TABLE HONOR (
     ID_HONOR int NOT NULL PRIMARY KEY,
-    ID_FACTURA nvarchar(30) NOT NULL DEFAULT ''
+    ID_FACTURA nvarchar(30) NOT NULL DEFAULT '',
+    ID_CLIENTE int NULL,
+    DATA nvarchar(10) NULL,
+    SERIE nvarchar(20) NULL,
+    NRDOC int NULL,
+    VALOR money NULL,
+    IC float NULL,
+    DDIC float NULL,
+    DNDIC float NULL,
+    HONIC float NULL,
+    TIPO_REGULA int NULL DEFAULT 0,
+    ARQUIVADO nvarchar(1) NULL
 )
 GO
 CREATE TABLE PCOLEC (
@@ -570,5 +604,265 @@ CREATE TABLE SAFT_EXPORT (
     TOTALCREDIT_WD money NULL,
     TOTALIVA_WD money NULL,
     CONTENT nvarchar(max) NULL
+)
+GO
+
+-- Users' settings, privileges and groups, sessions, the activation code (025 DAL, 010, 017)
+CREATE TABLE UTIL_DEF (
+    ID_UTILIZA int NOT NULL,
+    NOME nvarchar(50) NOT NULL,
+    VALOR_STR nvarchar(4000) NULL,
+    VALOR float NULL
+)
+GO
+CREATE TABLE PRIV (
+    ID_PRIV int NOT NULL PRIMARY KEY,
+    DES nvarchar(250) NULL
+)
+GO
+CREATE TABLE GRUPOS (
+    ID_GRUPO int NOT NULL PRIMARY KEY,
+    DES nvarchar(100) NULL
+)
+GO
+CREATE TABLE R_GRU_PR (
+    ID_GRUPO int NOT NULL,
+    ID_PRIV int NOT NULL
+)
+GO
+CREATE TABLE GR_UTIL (
+    ID_GRUPO int NOT NULL,
+    ID_UTILIZA int NOT NULL
+)
+GO
+CREATE TABLE DYNAMIC_LOGINS (
+    ID_LOGIN int NOT NULL PRIMARY KEY,
+    IPADDRESS nvarchar(50) NULL,
+    USERNAME nvarchar(100) NULL,
+    HOSTNAME nvarchar(100) NULL,
+    JG_ID_UTILIZA int NULL,
+    JG_USERNAME nvarchar(100) NULL,
+    ISSERVER int NOT NULL DEFAULT 0,
+    LOGINDATE nvarchar(10) NULL,
+    LOGINTIME nvarchar(8) NULL,
+    LASTACCESSTIME nvarchar(8) NULL,
+    LASTACCESSDATE nvarchar(10) NULL
+)
+GO
+CREATE TABLE COD_ACT (
+    CODIGO nvarchar(500) NULL
+)
+GO
+
+-- Task types and their costs and deadlines
+CREATE TABLE T_DET (
+    ID_T_DET int NOT NULL PRIMARY KEY,
+    DES nvarchar(250) NULL,
+    REF nvarchar(50) NULL,
+    PADRAO int NULL DEFAULT 0
+)
+GO
+CREATE TABLE D_PRAZO (
+    ID_DET int NOT NULL,
+    PRAZO int NULL,
+    PREAVISO int NULL
+)
+GO
+CREATE TABLE T_CUSTOS (
+    ID_T_CUSTO int NOT NULL,
+    TIPO int NOT NULL,
+    ID_TEMPO int NULL,
+    ID_T_MOV int NULL,
+    VALOR money NULL,
+    FIXO int NULL,
+    IVA float NULL,
+    DATAHORA float NULL
+)
+GO
+CREATE TABLE TCUSTAUX (
+    ID_T_CUSTO int NOT NULL,
+    TIPO int NOT NULL,
+    QT float NULL,
+    TOTAL money NULL,
+    FACTURADO int NULL,
+    EXECUTADO int NULL,
+    DATAHORA float NULL
+)
+GO
+CREATE TABLE RTDETTCU (
+    ID_T_DET int NOT NULL,
+    ID_T_CUSTO int NOT NULL,
+    DES nvarchar(250) NULL
+)
+GO
+
+-- Costs and values of time entries, movements, rate bands (CUSTOS.TIPO 1 = cost, 2 = to bill)
+CREATE TABLE T_MOV (
+    ID_T_MOV int NOT NULL PRIMARY KEY,
+    DES nvarchar(100) NULL
+)
+GO
+CREATE TABLE T_VALOR (
+    ID_TIPO int NOT NULL PRIMARY KEY,
+    DES nvarchar(100) NULL
+)
+GO
+CREATE TABLE CUSTOS (
+    ID_CUSTO int NOT NULL,
+    TIPO int NOT NULL,
+    ID_TEMPO int NULL,
+    ID_MOV int NULL,
+    ID_T_MOV int NULL,
+    VALOR money NULL,
+    FIXO int NULL,
+    IVA float NULL,
+    DATA nvarchar(10) NULL,
+    ID_PASTA int NULL,
+    ID_CLIENTE int NULL,
+    DURACAOTOTAL float NULL,
+    VALORTOTAL money NULL,
+    DATAHORA float NULL
+)
+GO
+CREATE TABLE CUSTOAUX (
+    ID_CUSTO int NOT NULL,
+    TIPO int NOT NULL,
+    ID_TEMPO int NULL,
+    QT float NULL,
+    TOTAL money NULL,
+    FACTURADO int NULL,
+    EXECUTADO int NULL,
+    DATAHORA float NULL
+)
+GO
+CREATE TABLE CUSTOS_EXT (
+    ID_CUSTO int NOT NULL,
+    TIPO int NOT NULL,
+    VALOR money NULL,
+    ID_DEFREGMON int NULL,
+    VALORCONVERSAO float NULL,
+    VALORTOTAL money NULL
+)
+GO
+CREATE TABLE R_DET_CU (
+    ID_DET int NOT NULL,
+    ID_CUSTO int NOT NULL,
+    DES nvarchar(500) NULL
+)
+GO
+CREATE TABLE R_PAS_CU (
+    ID_PASTA int NOT NULL,
+    ID_CUSTO int NOT NULL
+)
+GO
+CREATE TABLE MOV (
+    ID_MOV int NOT NULL PRIMARY KEY,
+    ID_T_MOV int NULL,
+    ID_PASTA int NULL,
+    ID_CLIENTE int NULL,
+    DATA nvarchar(10) NULL,
+    VALOR money NULL,
+    IVA float NULL,
+    IRS float NULL,
+    IC float NULL,
+    DES nvarchar(500) NULL,
+    DEBITO nvarchar(1) NULL
+)
+GO
+CREATE TABLE ESCALOES (
+    NUMERO int NOT NULL,
+    TARIFA money NULL,
+    TARIFA1 money NULL,
+    TARIFA2 money NULL,
+    TARIFA3 money NULL
+)
+GO
+CREATE TABLE ESCALOES_CLI (
+    NUMERO int NOT NULL,
+    ID_CLIENTE int NULL,
+    ID_PASTA int NULL,
+    TARIFA money NULL,
+    TARIFA1 money NULL,
+    TARIFA2 money NULL,
+    TARIFA3 money NULL
+)
+GO
+CREATE TABLE ESCALOES_TAXAS (
+    ID_ETAXA int NOT NULL,
+    ID_DESC_T_CLI int NULL,
+    ID_DESC_T_PAS int NULL,
+    ID_DESC_T_PRO int NULL
+)
+GO
+CREATE TABLE CLITIPOS (
+    ID_CLIENTE int NOT NULL,
+    ID_DESC_T int NOT NULL
+)
+GO
+CREATE TABLE PASTIPOS (
+    ID_PASTA int NOT NULL,
+    ID_DESC_T int NOT NULL
+)
+GO
+CREATE TABLE PROTIPOS (
+    ID_PROC int NOT NULL,
+    ID_DESC_T int NOT NULL
+)
+GO
+
+-- Billing documents of the billing maps: invoices, annulments, fee movements, credit notes,
+-- receipts, provisions
+CREATE TABLE FACTURAS (
+    ID_FACTURA int NOT NULL PRIMARY KEY,
+    DATA nvarchar(10) NULL,
+    SERIE nvarchar(20) NULL,
+    NRDOC int NULL
+)
+GO
+CREATE TABLE FACTNULA (
+    ID_FACTURA int NOT NULL,
+    DATA nvarchar(10) NULL
+)
+GO
+CREATE TABLE R_MOV_HO (
+    ID_MOV int NOT NULL,
+    ID_HONOR int NOT NULL,
+    ID_TIPO int NULL,
+    MOVDEBITO nvarchar(1) NULL,
+    VALOR money NULL
+)
+GO
+CREATE TABLE NCREDITO (
+    ID_NCRED int NOT NULL PRIMARY KEY,
+    ID_CLIENTE int NULL,
+    TIPO int NULL,
+    DATA nvarchar(10) NULL,
+    SERIE nvarchar(20) NULL,
+    NRDOC int NULL,
+    VALOR money NULL,
+    VALORTOTAL money NULL,
+    TIC float NULL,
+    ICTOTAL money NULL,
+    ANULADA nvarchar(10) NULL
+)
+GO
+CREATE TABLE PAGA (
+    ID_PAGA int NOT NULL PRIMARY KEY,
+    ID_CLIENTE int NULL,
+    DATA nvarchar(10) NULL,
+    SERIE nvarchar(20) NULL,
+    NRDOC int NULL,
+    VALOR money NULL,
+    INCIDENCIAIC money NULL,
+    TXIC float NULL,
+    VALORIC money NULL,
+    DATA_ANULA nvarchar(10) NULL
+)
+GO
+CREATE TABLE PROV (
+    ID_PROV int NOT NULL PRIMARY KEY,
+    ID_MOV int NULL,
+    SERIE nvarchar(20) NULL,
+    NRDOC int NULL
 )
 GO

@@ -73,7 +73,7 @@ Public Class clsCnnProp_DAL
                 .CnnStrProp.Database = ""
                 .CnnStrProp.Login = ""
                 .CnnStrProp.Password = ""
-                SQLParameters = Split(Trim(.ConnectionString), ";")
+                SQLParameters = Split(Trim(SQLParameterInUse), ";")
                 For pntr = 0 To SQLParameters.Length - 1
                     ' A recognised key written without "=" has no element 1, so reading it throws
                     ' and the whole read returns False. An unrecognised key without "=" is

@@ -37,8 +37,8 @@ Public Class ElsaTixTests
         CallMember(f, "Reset_SepRequeridos")
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
-                               For Each o In Application.OpenForms.OfType(Of frmOpcoesExportacao).ToList()
-                                   o.Close()
+                               For Each opcoes In Application.OpenForms.OfType(Of frmOpcoesExportacao).ToList()
+                                   opcoes.Close()
                                Next
                            End Sub
         t.Start()
