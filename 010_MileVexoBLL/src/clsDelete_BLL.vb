@@ -79,14 +79,14 @@ Public Class clsDelete_BLL
                     Dim DataAtual As String = Now.ToString("yyyy-MM-dd")
 
                     Dim DataUltFact As String = MyDalFact.Read_MAXDataFacturas
-                    DataUltFact = DataUltFact.ToString("yyyy-MM-dd")
+                    DataUltFact = Format(CDate(DataUltFact), "yyyy-MM-dd")
 
                     ' The dates are yyyy-MM-dd strings, so comparing them as strings follows date
                     ' order. The reference date is never earlier than the last invoice date.
                     If DataAtual < DataUltFact Then DataAtual = DataUltFact
 
                     Dim DataValor As String = MyDALMov.Read_Custo_Data(IdCusto)
-                    DataValor = DataValor.ToString("yyyy-MM-dd")
+                    DataValor = Format(CDate(DataValor), "yyyy-MM-dd")
 
                     If (DataValor >= (DataAtual + NrDiasEditar)) Or (DataValor = DataAtual) Then
                         Get_AllowChangingValoresCobrarData = True

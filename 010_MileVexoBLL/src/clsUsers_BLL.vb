@@ -46,6 +46,7 @@ Public Class clsUsers_BLL
         ' -1 is returned when the read throws.
         Get_CtrRegUserConnected = -1
         Try
+            obj_DAO.SQLConnectionString = Me._SQLConnectionString
             Get_CtrRegUserConnected = obj_DAO.Read_CtrRegUserConnected()
         Catch ex As Exception
             WriteLog("", ex.ToString, clsMain.eLogtype.Erro, False)

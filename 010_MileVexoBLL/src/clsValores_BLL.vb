@@ -253,6 +253,7 @@ Public Class clsValores_BLL
                 MyDAL.SQLConnectionString = _SQLConnectionString
                 Set_Valores = MyDAL.Write_MOV(cValorData)
                 If Set_Valores >= 0 Then
+                    cValorData.CustoIdMov = Set_Valores
                     Set_Valores = MyDAL.Write_CUSTOS(cValorData)
                     cValorData.IdCusto = Set_Valores
                     ' Each later write overwrites the return value. The function returns

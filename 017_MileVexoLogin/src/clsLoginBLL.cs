@@ -368,7 +368,7 @@ namespace MileVex.o.Login
                 tDAL.SQLConnectionString = modMain._SQLConnectionString;
                 tDAL.logPath = modMain._LogPath;
                 ID_Utilizador = tDAL.Read_IdUtilizaFromLogin(Login);
-                if ((ID_Utilizador > 0) && (tDAL.Read_DomainFromLogin(Login).ToUpper() != Domain))
+                if ((ID_Utilizador > 0) && (tDAL.Read_DomainFromLogin(Login).ToUpper() != Domain.ToUpper()))
                     ID_Utilizador = 0;
             }
             catch (Exception e)

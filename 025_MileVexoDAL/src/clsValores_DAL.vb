@@ -1327,7 +1327,7 @@ Public Class clsValores_DAL
                 ' closed.
                 If cSQLT.Go_SqlCreateCommand(True) Then
                     Dim IdCusto As Long
-                    Dim IdMovCusto As Long
+                    Dim IdMovCusto As Long = cValoresData_VO.CustoIdMov
                     Dim tSucess As Boolean
 
                     'nova cobranca

@@ -282,6 +282,7 @@ Module TSql
         End While
 
         ApplyTop(l)
+        ApplyQualifiedNames(l)
         ApplyConcat(l)
         Return String.Concat(l.Select(Function(x) x.Text)).Trim()
     End Function
@@ -300,6 +301,37 @@ Module TSql
         Dim o As Integer = PrevSig(l, p)
         Return o >= 0 AndAlso l(o).Is(")")
     End Function
+
+    ''' <summary>
+    ''' A select item "table.column" gets "AS column", so that ORDER BY column names the result
+    ''' column as in SQL Server (SQLite would find the column ambiguous among the joined tables).
+    ''' </summary>
+    Private Sub ApplyQualifiedNames(l As List(Of Token))
+        For i As Integer = 0 To l.Count - 1
+            If Not l(i).Is("SELECT") Then Continue For
+            Dim items As New List(Of Integer)
+            Dim depth As Integer = 0
+            Dim k As Integer = NextSig(l, i)
+            If k >= 0 AndAlso (l(k).Is("DISTINCT") OrElse l(k).Is("ALL")) Then k = NextSig(l, k)
+            Dim start As Integer = k
+            While k >= 0
+                If l(k).Is("(") Then depth += 1
+                If l(k).Is(")") Then depth -= 1
+                If depth < 0 Then Exit While
+                If depth = 0 AndAlso (l(k).Is(",") OrElse l(k).Is("FROM")) Then
+                    Dim a As Integer = start, b As Integer = NextSig(l, a), c As Integer = NextSig(l, b)
+                    If c >= 0 AndAlso NextSig(l, c) = k AndAlso l(b).Is(".") AndAlso
+                        (l(a).Kind = TK.Ident OrElse l(a).Kind = TK.Bracket) AndAlso (l(c).Kind = TK.Ident OrElse l(c).Kind = TK.Bracket) Then items.Add(c)
+                    If l(k).Is("FROM") Then Exit While
+                    start = NextSig(l, k)
+                End If
+                k = NextSig(l, k)
+            End While
+            For n As Integer = items.Count - 1 To 0 Step -1
+                l.Insert(items(n) + 1, New Token(TK.Ident, " AS " & l(items(n)).Text.Trim("["c, "]"c)))
+            Next
+        Next
+    End Sub
 
     ''' <summary>SELECT TOP n ... becomes SELECT ... LIMIT n at the end of the same level.</summary>
     Private Sub ApplyTop(l As List(Of Token))
@@ -378,16 +410,21 @@ Module TSql
         Return False
     End Function
 
-    ''' <summary>Turns + into || along a chain of + where one operand is a string.</summary>
+    ''' <summary>
+    ''' Turns + into || along a chain of + where one operand is a string, unless * or / take part
+    ''' in it (SUBSTRING(d, 1, 4) * 372 + SUBSTRING(d, 6, 2) is arithmetic in SQL Server).
+    ''' </summary>
     Private Sub ApplyConcat(l As List(Of Token))
         Dim chains As New List(Of List(Of Integer))
         Dim open As New Dictionary(Of Integer, List(Of Integer))
+        Dim arithmetic As New HashSet(Of Integer)
+        Dim numeric As New HashSet(Of List(Of Integer))
         Dim depth As Integer = 0
         For i As Integer = 0 To l.Count - 1
             Dim t As Token = l(i)
             If t.Is("(") Then depth += 1 : Continue For
             If t.Is(")") Then
-                open.Remove(depth) : depth -= 1 : Continue For
+                open.Remove(depth) : arithmetic.Remove(depth) : depth -= 1 : Continue For
             End If
             If t.Is("+") Then
                 If Not open.ContainsKey(depth) Then
@@ -395,12 +432,16 @@ Module TSql
                     chains.Add(open(depth))
                 End If
                 open(depth).Add(i)
+                If arithmetic.Contains(depth) Then numeric.Add(open(depth))
+            ElseIf t.Is("*") OrElse t.Is("/") Then
+                arithmetic.Add(depth)
+                If open.ContainsKey(depth) Then numeric.Add(open(depth))
             ElseIf (t.Kind = TK.Ident OrElse t.Kind = TK.Op) AndAlso ChainBreakers.Contains(t.Text) Then
-                open.Remove(depth)
+                open.Remove(depth) : arithmetic.Remove(depth)
             End If
         Next
         For Each chain As List(Of Integer) In chains
-            If chain.Any(Function(p) IsStringOperand(l, PrevSig(l, p), True) OrElse IsStringOperand(l, NextSig(l, p), False)) Then
+            If Not numeric.Contains(chain) AndAlso chain.Any(Function(p) IsStringOperand(l, PrevSig(l, p), True) OrElse IsStringOperand(l, NextSig(l, p), False)) Then
                 For Each p As Integer In chain
                     l(p) = New Token(TK.Op, "||")
                 Next
