@@ -135,14 +135,58 @@ CREATE TABLE HISTORIC (
     ID_PROC int NULL
 )
 GO
+-- Entity types (a tree by ID_PARENT; ALLOWEXTINTO/ALLOWDIVERSOS add the "Extinto" and "Diversos"
+-- groups) and entities: the users' (ENT, positive ids) and the shared ones (J_ENT, negative ids)
+CREATE TABLE T_ENT (
+    ID_T_ENT int NOT NULL PRIMARY KEY,
+    ID_PARENT int NOT NULL DEFAULT 0,
+    DES nvarchar(100) NULL,
+    TOOLTIP nvarchar(250) NOT NULL DEFAULT '',
+    SEQUENCIA int NULL,
+    ALLOWEXTINTO int NOT NULL DEFAULT 0,
+    ALLOWDIVERSOS int NOT NULL DEFAULT 0
+)
+GO
 CREATE TABLE ENT (
     ID_ENT int NOT NULL PRIMARY KEY,
-    NOME nvarchar(250) NULL
+    ID_T_ENT int NULL,
+    NOME nvarchar(250) NULL,
+    MORADA nvarchar(250) NULL,
+    LOCALMORADA nvarchar(250) NULL,
+    CONTACTO nvarchar(250) NULL,
+    CPOSTAL nvarchar(100) NULL,
+    LOCALIDADE nvarchar(100) NULL,
+    TELEFONE1 nvarchar(50) NULL,
+    TELEFONE2 nvarchar(50) NULL,
+    FAX nvarchar(50) NULL,
+    EMAIL nvarchar(250) NULL,
+    EMAIL2 nvarchar(250) NULL,
+    WEBPAGE nvarchar(250) NULL,
+    OBSERVA nvarchar(2000) NULL,
+    EXTINTO int NOT NULL DEFAULT 0,
+    DATAINSERCAO nvarchar(10) NULL,
+    DATAALTERACAO nvarchar(10) NULL
 )
 GO
 CREATE TABLE J_ENT (
     ID_ENT int NOT NULL PRIMARY KEY,
-    NOME nvarchar(250) NULL
+    ID_T_ENT int NULL,
+    NOME nvarchar(250) NULL,
+    MORADA nvarchar(250) NULL,
+    LOCALMORADA nvarchar(250) NULL,
+    CONTACTO nvarchar(250) NULL,
+    CPOSTAL nvarchar(100) NULL,
+    LOCALIDADE nvarchar(100) NULL,
+    TELEFONE1 nvarchar(50) NULL,
+    TELEFONE2 nvarchar(50) NULL,
+    FAX nvarchar(50) NULL,
+    EMAIL nvarchar(250) NULL,
+    EMAIL2 nvarchar(250) NULL,
+    WEBPAGE nvarchar(250) NULL,
+    OBSERVA nvarchar(2000) NULL,
+    EXTINTO int NOT NULL DEFAULT 0,
+    DATAINSERCAO nvarchar(10) NULL,
+    DATAALTERACAO nvarchar(10) NULL
 )
 GO
 CREATE TABLE ESPECIES (
@@ -370,7 +414,8 @@ CREATE TABLE CONTEXECUCOES (
     ID_CONTEXECUCAO int NOT NULL PRIMARY KEY,
     TIPO int NULL,
     ID_SOLMAND int NULL,
-    DOMCONVENCIONADO int NULL
+    DOMCONVENCIONADO int NULL,
+    ID_ENT int NULL
 )
 GO
 CREATE TABLE SOLMAND (

@@ -9,6 +9,9 @@ Module modPrincipal
     Public pv_IdUser As Long
     Public pv_UserName As String
     Public _ConnectionString, _IpAddress, _ComputerName, _AppVersion, _PAIS, _RemotePath As String
+    ''' <summary>What the picker returns ("id|name"), and the user it works for.</summary>
+    Public fResult As String
+    Public IdUtilizador As Long
 
     ''' <summary>
     ''' Returns an empty string when the user is not found or the query fails. IdUtiliza is a Long,

@@ -194,6 +194,22 @@ Module TSql
             Dim n As Integer = NextSig(l, first)
             If n >= 0 AndAlso Not l(n).Is("FROM") Then l.Insert(n, New Token(TK.Ident, "FROM")) : l.Insert(n + 1, New Token(TK.Ws, " "))
         End If
+        If l(first).Is("SELECT") Then
+            ' SELECT ... INTO table FROM ... becomes CREATE TABLE table AS SELECT ... FROM ...
+            Dim depth As Integer = 0
+            For k As Integer = first To l.Count - 1
+                If l(k).Is("(") Then depth += 1
+                If l(k).Is(")") Then depth -= 1
+                If depth = 0 AndAlso l(k).Is("FROM") Then Exit For
+                If depth = 0 AndAlso l(k).Is("INTO") Then
+                    Dim n As Integer = NextSig(l, k)
+                    Dim table As String = l(n).Text
+                    l.RemoveRange(k, n - k + 1)
+                    l.Insert(first, New Token(TK.Ident, "CREATE TABLE " & table & " AS "))
+                    Exit For
+                End If
+            Next
+        End If
         Dim isCreate As Boolean = l(first).Is("CREATE")
 
         ' N'text', table hints, dbo., functions and types
