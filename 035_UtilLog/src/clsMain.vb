@@ -15,12 +15,16 @@ Public Class clsMain
         Remover = 3
         Alterar = 4
         Adicionar = 5
+        Erro = 6
+        __Erro = 6
     End Enum
 
     Public Enum eRegShowLogInfo
         RegInFile = 0
         ShowInScreen = 1
         RegInFileShowInScreen = 2
+        RegistarLog = 0
+        __Log = 0
     End Enum
 
     Public Property _FilePath As String
