@@ -144,7 +144,7 @@ Public Class FRMCampos
 
                     IDCampo_R_FTE = tmpRS("ID_CAMPO")
 
-                    Do While tmpRS.Read = True
+                    Do
 
                         Select Case Trim(tmpRS("NOME"))
                             Case "DataVencimento"
@@ -166,7 +166,7 @@ Public Class FRMCampos
                                 TxtEmailEscritorio.Text = Trim(tmpRS("VALOR"))
                         End Select
 
-                    Loop
+                    Loop While tmpRS.Read = True
                 End If
             End If
 
@@ -212,7 +212,7 @@ Public Class FRMCampos
 
                     IDCampo_R_FTE = tmpRS("ID_CAMPO")
 
-                    Do While tmpRS.Read = True
+                    Do
 
                         Select Case Trim(tmpRS("NOME"))
                             Case "DataVencimento"
@@ -231,7 +231,7 @@ Public Class FRMCampos
                                 CampoExtra_EmailFornecedor = Trim(tmpRS("VALOR"))
                         End Select
 
-                    Loop
+                    Loop While tmpRS.Read = True
                 End If
             End If
 

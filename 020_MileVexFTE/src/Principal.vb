@@ -220,6 +220,9 @@ Public Module Principal
             PP.WinUserDomain = Environment.UserDomainName
             PP.ComputerName = System.Net.Dns.GetHostName()
 
+            ' The database calls connect with the Ref_my* values.
+            Ref_myDataSource = PP.DataSource : Ref_myDataBase = PP.Database : Ref_myUserName = PP.UserName : Ref_myPassword = PP.Password : Ref_myIntegratedSecurity = PP.IntegratedSecurity
+
             ' This is set only after every step has run; any exception above leaves the result
             ' False.
             Fill_ProgramProperties = True
