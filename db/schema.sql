@@ -557,7 +557,9 @@ CREATE TABLE FACTURACAO (
     REGULARIZASEMIVAIRS money NOT NULL DEFAULT 0,
     REGULARIZAIVA money NOT NULL DEFAULT 0,
     IRS float NOT NULL DEFAULT 0,
-    TOTALIRS money NOT NULL DEFAULT 0
+    TOTALIRS money NOT NULL DEFAULT 0,
+    TOTALCOMIVAIRS money NOT NULL DEFAULT 0,
+    ESCRITOR_NCONTRIBUINTE nvarchar(30) NOT NULL DEFAULT ''
 )
 GO
 CREATE TABLE FACTURACAO_CERT (
@@ -921,5 +923,36 @@ CREATE TABLE R_FTE (
     ID_CAMPO int NOT NULL,
     NOME nvarchar(50) NOT NULL,
     VALOR nvarchar(250) NULL
+)
+GO
+
+-- E-invoice sending (031): the customers' contacts (DOCSFACTURACAO: one 0/1 flag per document
+-- type, position 1 invoices, 3 credit notes, 4 debit notes), the outbound id of each document
+-- sent, and the billing series (Form2)
+CREATE TABLE CONTACTOS (
+    IDCONTACTO int NOT NULL PRIMARY KEY,
+    NOME nvarchar(250) NULL,
+    EMAIL nvarchar(250) NULL,
+    DOCSFACTURACAO nvarchar(10) NOT NULL DEFAULT '0000'
+)
+GO
+CREATE TABLE R_CONTACTOS_CLIENTES (
+    IDCONTACTO int NOT NULL,
+    ID_CLIENTE int NOT NULL
+)
+GO
+CREATE TABLE DOCFACTAPI (
+    TIPO nvarchar(1) NOT NULL,
+    ID_DOCFACTURACAO int NOT NULL,
+    SERIE nvarchar(20) NULL,
+    NRDOC nvarchar(20) NULL,
+    OUTBOUNDID nvarchar(100) NULL,
+    TIPOFICHEIRO nvarchar(10) NOT NULL
+)
+GO
+CREATE TABLE SERIESFACTURACAO (
+    SERIE nvarchar(20) NOT NULL,
+    ID_TDOCFACTURACAO int NOT NULL,
+    DATAFIM nvarchar(10) NOT NULL DEFAULT ''
 )
 GO

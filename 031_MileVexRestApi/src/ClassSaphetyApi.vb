@@ -14,20 +14,23 @@ Imports System.Diagnostics
 ''' </summary>
 Public Class ClassSaphetyApi
 
-    Const server_base_adress As String = "dcn-solution.saphety.com/Dcn.Business.WebApi"
+    ' The service's address: the registry value SaphetyServer when set (a local stand-in), else
+    ' the production address.
+    Shared ReadOnly server_base_adress As String = New Registry().Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", "SaphetyServer") & ""
+    Shared ReadOnly server_api As String = If(server_base_adress <> "", server_base_adress, "https://dcn-solution.saphety.com/Dcn.Business.WebApi") & "/api/"
 
     'producao:
-    Const TokenUri As String = "https://dcn-solution.saphety.com/Dcn.Business.WebApi/api/Account/getToken"
+    Shared ReadOnly TokenUri As String = server_api & "Account/getToken"
 
-    Const SendFileUri As String = "https://dcn-solution.saphety.com/Dcn.Business.WebApi/api/CountryFormatAsyncRequest/processDocument/{IssuerNIF}/{DocumentType}/PT"
+    Shared ReadOnly SendFileUri As String = server_api & "CountryFormatAsyncRequest/processDocument/{IssuerNIF}/{DocumentType}/PT"
 
-    Const GetStatusByRequestIDUri As String = "https://dcn-solution.saphety.com/Dcn.Business.WebApi/api/CountryFormatAsyncRequest/{RequestId}"
+    Shared ReadOnly GetStatusByRequestIDUri As String = server_api & "CountryFormatAsyncRequest/{RequestId}"
 
-    Const GetStatusPDFRequestID As String = "https://dcn-solution.saphety.com/Dcn.Business.WebApi/api/PdfAsyncRequest/{RequestId}"
+    Shared ReadOnly GetStatusPDFRequestID As String = server_api & "PdfAsyncRequest/{RequestId}"
 
-    Const GetStatusByDocumentPDF As String = "https://dcn-solution.saphety.com/Dcn.Business.WebApi/api/OutboundFinancialDocument/{RequestId}"
+    Shared ReadOnly GetStatusByDocumentPDF As String = server_api & "OutboundFinancialDocument/{RequestId}"
 
-    Const GetStatusByDocumentKeyUri As String = "https://dcn-solution.saphety.com/Dcn.Business.WebApi/api/OutboundFinancialDocument/documentFormats/{RequestId}"
+    Shared ReadOnly GetStatusByDocumentKeyUri As String = server_api & "OutboundFinancialDocument/documentFormats/{RequestId}"
 
     Public Const V As String = "Authorization"
 
@@ -319,7 +322,7 @@ Public Class ClassSaphetyApi
 
             Dim thetoken As New ClassSaphetyApi()
 
-            Dim strURL As String = "https://dcn-solution.saphety.com/Dcn.Business.WebApi/api/PdfAsyncRequest/processDocument"
+            Dim strURL As String = server_api & "PdfAsyncRequest/processDocument"
 
             Dim destinationEmails As New List(Of Object)
 

@@ -132,7 +132,7 @@ Public Class Form_InterfaceMileVex
             ' not called.
             myOutboundID = GetOutboundIDFromTable(myIDDocument, myDocTypeSaphety, "pdf", PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
             If myOutboundID <> "" Then
-                myResposta = ClassSaphetyApi.EstadoDocumentoSaphety(myOutboundID, myUserAuthentication, myPwdAuthentication)
+                ClassSaphetyApi.EstadoDocumentoSaphety(myOutboundID, myUserAuthentication, myPwdAuthentication)
             End If
 
             Cursor = Cursors.Default
@@ -166,7 +166,7 @@ Public Class Form_InterfaceMileVex
 
             myOutboundID = GetOutboundIDFromTable(myIDDocument, myDocTypeSaphety, "pdf", PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
             If myOutboundID <> "" Then
-                myResposta = ClassSaphetyApi.LinkPDFSaphety(myOutboundID, myUserAuthentication, myPwdAuthentication)
+                ClassSaphetyApi.LinkPDFSaphety(myOutboundID, myUserAuthentication, myPwdAuthentication)
             End If
 
             Cursor = Cursors.Default

@@ -2,7 +2,8 @@
 ' protocol that Mono's System.Data.SqlClient uses, keeping the data in a SQLite file.
 '
 ' SqlServer --port 14330 --db data/milevex.db --user milevex --password milevex
-'           --schema db/schema.sql [--data db/data.sql] [--reset]
+'           --schema db/schema.sql [--data db/data.sql] [--reset] [--winuser DOMAIN\user --winpassword pw]
+' --winuser/--winpassword: the Windows account that integrated-security logins (NTLM) may use.
 ' --reset deletes the database file and creates it anew from the schema and data files.
 Imports System.Net
 Imports System.Net.Sockets

@@ -1,5 +1,5 @@
 ' Stand-in for SQL Server: one client connection speaking TDS 7.4 (pre-login without encryption,
-' LOGIN7 with SQL authentication, SQL batches, RPC sp_executesql, transaction requests, result
+' LOGIN7 with SQL or Windows (NTLM) authentication, SQL batches, RPC sp_executesql, transaction requests, result
 ' sets, row counts and errors), each statement run on SQLite.
 Imports System.Globalization
 Imports System.IO
@@ -224,7 +224,18 @@ Friend Class TdsSession
         Dim dbName As String = Field(p, 68)
         If dbName = "" Then dbName = Program.Options("database")
 
-        If Not user.Equals(Program.Options("user"), StringComparison.OrdinalIgnoreCase) OrElse password <> Program.Options("password") Then
+        Dim ok As Boolean = user.Equals(Program.Options("user"), StringComparison.OrdinalIgnoreCase) AndAlso password = Program.Options("password")
+        If (p(25) And &H80) <> 0 AndAlso BitConverter.ToUInt16(p, 80) > 0 AndAlso Program.Options.ContainsKey("winuser") Then
+            ' Integrated security: NTLM's CHALLENGE in an SSPI token, its AUTHENTICATE in an SSPI message.
+            Dim serverChallenge(7) As Byte
+            Security.Cryptography.RandomNumberGenerator.Fill(serverChallenge)
+            Dim msg() As Byte = Ntlm.Challenge(p.Skip(BitConverter.ToUInt16(p, 78)).Take(BitConverter.ToUInt16(p, 80)).ToArray(), serverChallenge)
+            B(&HED) : U16(msg.Length) : B(msg) : Flush()
+            Dim type As Byte, reset As Boolean
+            user = If(Ntlm.Authenticate(ReadMessage(type, reset), serverChallenge), "")
+            ok = user <> ""
+        End If
+        If Not ok Then
             ErrorToken(18456, 14, "Login failed for user '" & user & "'.")
             Done(&HFD, &H2, 0, 0)
             Flush()
