@@ -18,9 +18,9 @@ Public Class frmMain
             With m
                 .OptZip64Option = Zip64Option.AsNecessary
                 .OptCompressionLevel = Zlib.CompressionLevel.Default
-                .OptCompressionMethod = Zlib.CompressionMethod.DEFLATE
+                .OptCompressionMethod = Zip.CompressionMethod.DEFLATE
                 .OptUseUnicodeAsNecessary = True
-                .OptEncryption = Zlib.EncryptionAlgorithm.None
+                .OptEncryption = Zip.EncryptionAlgorithm.None
                 .OptPassword = Nothing
                 .OptShowProgress = cbShowProgress.Checked
                 .OptLogPath = My.Application.Info.DirectoryPath & "\LOGBR\"
