@@ -54,6 +54,12 @@ for key in 'SOFTWARE\SELNEFEN\MILEVEX' 'SOFTWARE\Wow6432Node\SELNEFEN\MILEVEX'; 
     Microsoft.Win32.Registry.SetValue(k, \"ADServer\", \"127.0.0.1:3890\");
     Microsoft.Win32.Registry.SetValue(k, \"SaphetyServer\", \"http://127.0.0.1:8089/Dcn.Business.WebApi\");"
 done
+# 026's service: MileVex's install folder (Uninstall entry), .NET's InstallRoot (the regasm
+# stand-ins of stubs/Windows) and the RemotePath it logs.
+mkdir -p "$data/INSTALL"
+csharp -e "Microsoft.Win32.Registry.SetValue(@\"HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Uninstall\\MileVex\", \"DisplayName\", \"Selnefen MileVex\");
+  Microsoft.Win32.Registry.SetValue(@\"HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Uninstall\\MileVex\", \"InstallLocation\", \"$data/INSTALL/\");
+  Microsoft.Win32.Registry.SetValue(@\"HKEY_LOCAL_MACHINE\\SOFTWARE\\Microsoft\\.NETFramework\", \"InstallRoot\", \"$root/stubs/Windows/Framework/\");"
 printf 'ConnectionString=%s\nRemotePath=%s/\nRemoteServerName=127.0.0.1,%s\nSQLLoginEnabled=1\n' "$cnn" "$data" "$port" > "$data/JCP.JCF"
 printf 'LogPath=%s/LOG/\n' "$data" > "$data/JGP.JCF"
 # The Windows account of integrated-security logins, for GSSAPI's NTLM mechanism (gss-ntlmssp):

@@ -51,7 +51,7 @@ Module mod_Generic
 
                         If Not (File.Exists(DllPath & Strings.Replace(DLLName, ".dll", ".tlb")) And File.Exists(DllPath & DLLName)) Then GoTo NotFound
 
-                        result = result + Go_ExecuteCmd(PP.FrameworkInstallPath_v2_0_50727 & "regasm.exe /u" & Chr(34) & DllPath & DLLName & Chr(34) & " /tlb:" & Chr(34) & DllPath & Strings.Replace(DLLName, ".dll", ".tlb") & Chr(34))
+                        result = result + Go_ExecuteCmd(PP.FrameworkInstallPath_v2_0_50727 & "regasm.exe /u " & Chr(34) & DllPath & DLLName & Chr(34) & " /tlb:" & Chr(34) & DllPath & Strings.Replace(DLLName, ".dll", ".tlb") & Chr(34))
                         result = result + Go_ExecuteCmd(PP.FrameworkInstallPath_v2_0_50727 & "regasm.exe " & Chr(34) & DllPath & DLLName & Chr(34) & " /tlb:" & Chr(34) & DllPath & Strings.Replace(DLLName, ".dll", ".tlb") & Chr(34) & " /codebase")
 
                         If result = 0 Then iReturnValue = 0
@@ -63,7 +63,7 @@ Module mod_Generic
                     Case 4
                         If (File.Exists(DllPath & Strings.Replace(DLLName, ".dll", ".tlb")) And File.Exists(DllPath & DLLName)) Then
 
-                            result = result + Go_ExecuteCmd(PP.FrameworkInstallPath_v4_0_30319 & "regasm.exe /u" & Chr(34) & DllPath & DLLName & Chr(34) & " /tlb:" & Chr(34) & DllPath & Strings.Replace(DLLName, ".dll", ".tlb") & Chr(34))
+                            result = result + Go_ExecuteCmd(PP.FrameworkInstallPath_v4_0_30319 & "regasm.exe /u " & Chr(34) & DllPath & DLLName & Chr(34) & " /tlb:" & Chr(34) & DllPath & Strings.Replace(DLLName, ".dll", ".tlb") & Chr(34))
                             result = result + Go_ExecuteCmd(PP.FrameworkInstallPath_v4_0_30319 & "regasm.exe " & Chr(34) & DllPath & DLLName & Chr(34) & " /tlb:" & Chr(34) & DllPath & Strings.Replace(DLLName, ".dll", ".tlb") & Chr(34) & " /codebase")
 
                             If result = 0 Then iReturnValue = 0
@@ -113,7 +113,7 @@ NotFound:
                         If sCommand IsNot Nothing AndAlso sCommand.Length = 3 Then
 
                             'Operação a ser executada
-                            Result += RegDll(sCommand(1), sCommand(2), CInt(sCommand(0)), False)
+                            Result = RegDll(sCommand(1), sCommand(2), CInt(sCommand(0)), False)
 
                             TotalResult = TotalResult + Result
 
@@ -171,7 +171,7 @@ NotFound:
                         If sCommand IsNot Nothing AndAlso sCommand.Length = 2 Then
 
                             'Operação a ser executada
-                            Result += RegDll(sCommand(1), PP.LocalDirectoryPath, CInt(sCommand(0)), False)
+                            Result = RegDll(sCommand(1), PP.LocalDirectoryPath, CInt(sCommand(0)), False)
 
                             TotalResult = TotalResult + Result
 
@@ -238,7 +238,7 @@ NotFound:
 
                     For i As Integer = 0 To sText.Length - 1
 
-                        Result += Go_ExecuteCmd(sText(i))
+                        Result = Go_ExecuteCmd(sText(i))
 
                         TotalResult = TotalResult + Result
 
