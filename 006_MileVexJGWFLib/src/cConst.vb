@@ -1,4 +1,5 @@
 Public Class cSQL
+    Implements IDisposable
 
     Private m_ErrorNumber As Long
     Private m_ErrorDescription As String
@@ -158,7 +159,7 @@ Public Class cSQL
         End Try
     End Sub
 
-    Private Function SQLOpenConnectionBefore() As Boolean
+    Public Function SQLOpenConnectionBefore() As Boolean
         Try
             SQLOpenConnectionBefore = False
             If IsNothing(m_dbConnection) Then
@@ -186,7 +187,6 @@ Public Class cSQL
             m_ErrorNumber = -1
             m_ErrorDescription = ex.ToString
         End Try
-        SqlOpenConnection = False
     End Function
 
     Public ReadOnly Property ErrorNumber() As Long
@@ -514,6 +514,10 @@ JGetValueFromStr_EXIT:
 JGetValueFromStr_ERR:
         Resume JGetValueFromStr_EXIT
     End Function
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SqlCloseConnection()
+    End Sub
+
 End Class
 
 Public Class ValueDescriptionPair

@@ -245,7 +245,7 @@ Cleanup:
         If myExecutante = 0 Then
             mySQL = "SELECT ID_PESSOA FROM UTILIZA WHERE ID_UTILIZA=" & ID_UTILIZADOR_CORRENTE
 
-            sdr = SQLConnection.JExecuteSQL(mySQL, True)
+            sdr = SQLConnection.JExecuteSQL(mySQL, True, False)
 
             If SQLConnection.ErrorNumber = 0 Then
 
@@ -352,7 +352,7 @@ Cleanup:
                         ' The extension is matched against VISUAL with quotes doubled. idVisual
                         ' stays 0 when no row matches.
                         mySQL = "select * from VISUAL where extensao='" & Replace(ext, "'", "''") & "'"
-                        sdr = SQLConnection.JExecuteSQL(mySQL, True)
+                        sdr = SQLConnection.JExecuteSQL(mySQL, True, False)
                         If Not IsNothing(sdr) Then
                             sdr.Read()
                             If sdr.HasRows Then

@@ -154,7 +154,7 @@ Partial Public Module Principal
                         ClsSQL = New cSQL
                         ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                         Dim myDataDoc As String = ""
-                        myDataDoc = Format(Year(Now), "0000") & "-" & Format(Month(Now), "00") & "-" & Format(Day(Now), "00")
+                        myDataDoc = Format(Year(Now), "0000") & "-" & Format(Month(Now), "00") & "-" & Format(DateAndTime.Day(Now), "00")
                         mySQL = ""
                         mySQL = "insert into DOC(ID_DOC,ID_DET,FULLPath,ID_VISUAL,DES,DATA,PADRAO,TRACKING,ID_DOC_FINAL,AUTO_TAGS,AUTO_OPENXML,KEYWORDS,ID_T_DOC) values(" & idoc & "," & myId_Det & ",'" & PreparaSQLString(FullPath) & "'," & idVisual & ",'" & PreparaSQLString(oMsg.Attachments.Item(i + 1).FileName) & "','" & myDataDoc & "',0,0,0,0,0,'',0)"
                         ClsSQL.JExecuteSQL(mySQL, True, False)
@@ -178,7 +178,7 @@ Partial Public Module Principal
             'Grava EMAIL Documento
             Try
                 Dim myDataDoc As String = ""
-                myDataDoc = Format(Year(Now), "0000") & "-" & Format(Month(Now), "00") & "-" & Format(Day(Now), "00")
+                myDataDoc = Format(Year(Now), "0000") & "-" & Format(Month(Now), "00") & "-" & Format(DateAndTime.Day(Now), "00")
                 idoc = 0
                 idoc = JGetNextValue("DOC", "ID_DOC")
                 If idoc > 0 Then

@@ -121,8 +121,8 @@ Partial Public Module Principal
                         myTagPasNContrato = Trim(myDataReader("TAG_PASTANCONTRATO"))
                         If myTagPasNContrato <> "0" Then
                             ProcessError("SearchCriteriaFor", 0, "TAG_PASTANCONTRATO " & myTagPasNContrato, "", True, "")
-                            If Not IsDBNull(myDataReader("TAG_PIR_Pas_Contrato")) Then
-                                myTagPIRPasNCont = Trim(myDataReader("TAG_PIR_Pas_Contrato"))
+                            If Not IsDBNull(myDataReader("TAG_PIR_PasContrato")) Then
+                                myTagPIRPasNCont = Trim(myDataReader("TAG_PIR_PasContrato"))
                             End If
                         End If
 
