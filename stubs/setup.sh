@@ -43,6 +43,9 @@ for _ in $(seq 1 100); do
   sleep 0.2
 done
 
+# Mono's csharp now and then dies at exit in its timer thread, after its work is done: try again.
+csharp() { for _ in 1 2 3; do command csharp "$@" && return 0; done; return 1; }
+
 cnn="Data Source=127.0.0.1,$port;Initial Catalog=MILEVEX;User ID=milevex;Password=milevex;"
 for key in 'SOFTWARE\SELNEFEN\MILEVEX' 'SOFTWARE\Wow6432Node\SELNEFEN\MILEVEX'; do
   csharp -e "var k = @\"HKEY_LOCAL_MACHINE\\$key\";
