@@ -8,7 +8,7 @@ Partial Public Module Principal
     ''' linked through ACTOS). Returns the DET id, or 0 when GravarDET fails or an exception occurs
     ''' first.
     ''' </summary>
-    Public Function Grava_EmailClassificado(ByVal myID As Long, ByVal myDes As String, ByVal myData As String, ByVal ETAREFA As Boolean, Optional ByVal myHora1 As Long = 0, Optional ByVal myMin1 As Long = 0, Optional ByVal mySeg1 As Long = 0) As Long
+    Public Function Grava_EmailClassificado(ByVal myID As Long, ByVal myDes As String, ByVal myData As String, Optional ByVal ETAREFA As Boolean = False, Optional ByVal myHora1 As Long = 0, Optional ByVal myMin1 As Long = 0, Optional ByVal mySeg1 As Long = 0) As Long
         Dim SQLConnection As cSQL = New cSQL
         Dim DtHoje As DateTime = Date.Now
         Dim lid As Long = 0

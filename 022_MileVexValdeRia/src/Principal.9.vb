@@ -264,7 +264,7 @@ Partial Public Module Principal
     ''' Resolves an SMTP address only for senders of type "EX". Every other sender type and any
     ''' error return "", because the Catch is empty.
     ''' </summary>
-    Private Function GetSenderSMTPAddress(objMsg) As String
+    Public Function GetSenderSMTPAddress(objMsg) As String
         ' This local string form hides the module-level Integer PR_EMAIL, because PropertyAccessor
         ' takes the schema name and not the numeric tag.
         Const PR_EMAIL As String = "http://schemas.microsoft.com/mapi/proptag/0x39FE001E"

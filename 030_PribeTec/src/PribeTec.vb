@@ -545,7 +545,7 @@ Public NotInheritable Class PribeTec
                         'GRAVAR EMAIL NO MILEVEX
                         MileVex.ValdeRia.Principal.GravaEmailRule(IDDET, myKey, "",
                                                                    Trim(MileVex.ValdeRia.Principal.
-                                                                       myItemConversationTopic))
+                                                                       myItemConversationTopic), myEmailFROM, 1)
                     End If
 
 
@@ -931,6 +931,13 @@ NextrulePosItem:
         Catch ex As Exception
             MileVex.ValdeRiaLog.M_Log.ProcessError("Login_Click", 0, ex.Message, ex.ToString, True)
         End Try
+    End Sub
+
+    ''' <summary>Set once Outlook's window closes; Shutdown then leaves the database and Outlook alone.</summary>
+    Private myExplorer_Closed As Boolean
+
+    Private Sub Explorer_Close() Handles Explorer.Close
+        myExplorer_Closed = True
     End Sub
 
     Private Sub Explorer_Activate() Handles Explorer.Activate

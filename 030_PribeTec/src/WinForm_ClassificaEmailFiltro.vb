@@ -621,7 +621,7 @@ Quit:       tOK = False
                     Exit Sub
                 End If
 
-                Principal.SaveMessageAsMsg(myIDEmail, myIdTarefaActo, Principal.myDataEmail)
+                Principal.SaveMessageAsMsg(myIDEmail, myIdTarefaActo, Date.ParseExact(Principal.myDataEmail, "yyyyMMddHHmmss", Nothing))
 
                 If Principal.myItem.Attachments.Count > 0 Then
                     For x1 As Int32 = 1 To Principal.myItem.Attachments.Count

@@ -602,7 +602,7 @@ Trap_VerificarTres_eDET:
     Private Sub butFindTarefas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim ofrmFind As New frmFind
         Try
-            Dim oKey As String = ofrmFind.Go_frmMRCFind("Tarefas «Desc  (Executada; Iniciada; Avisar; Executar)»", cmbTarefas, 0)
+            Dim oKey As String = ofrmFind.Go_frmMELRAVEXFind("Tarefas «Desc  (Executada; Iniciada; Avisar; Executar)»", cmbTarefas, 0)
             If Trim(oKey) <> "" Then
                 ' Takes the key up to the first "-": "123 - Desc" gives "123". With no "-", Mid$
                 ' gets a length of -1 and throws, which the Catch shows. A -1 from

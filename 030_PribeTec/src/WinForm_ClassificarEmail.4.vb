@@ -13,7 +13,7 @@ Partial Public Class WinForm_ClassificarEmail
         Dim s_ As String
         myfind = New frmFind
         Try
-            s_ = myfind.Go_frmMRCFind("Actos «Desc  (Executada; Iniciada; Avisar; Executar)»", cmbActos, 0)
+            s_ = myfind.Go_frmMELRAVEXFind("Actos «Desc  (Executada; Iniciada; Avisar; Executar)»", cmbActos, 0)
             ' A blank result leaves the current act selected. Otherwise the key is the trimmed
             ' text before the first "-", so "42 - Notify" looks up "42".
             If Trim(s_) <> "" Then

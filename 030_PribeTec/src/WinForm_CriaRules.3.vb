@@ -294,7 +294,7 @@ trataerro:
 
     End Sub
 
-    Private Sub chkTagProcesso_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkTagProcesso_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkTagProcesso.CheckedChanged
         ' desactivar as possibilidade de escolher Pasta
 
         eTagProcesso = True
@@ -339,7 +339,7 @@ trataerro:
 
     End Sub
 
-    Private Sub chkTagPasta_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkTagPasta_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkTagPasta.CheckedChanged
         ' desactivar as possibilidade de escolher Processo
 
         eTagPasta = True

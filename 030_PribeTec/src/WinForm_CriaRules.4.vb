@@ -250,7 +250,7 @@ Partial Public Class WinForm_CriaRules
         myForm.Show()
     End Sub
 
-    Private Sub txtEnderecoRule_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtEnderecoRule_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtEnderecoRule.TextChanged
         cmdClassificar.Enabled = True
     End Sub
 
@@ -299,7 +299,7 @@ Partial Public Class WinForm_CriaRules
     ''' sender is read late-bound through selectedtab. This needs Option Strict Off and fails at run
     ''' time if sender has no such member.
     ''' </summary>
-    Private Sub TabControl1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TabControl1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tab.Click
         If sender.selectedtab.tabindex = 1 Then
             If chkExitRule.Checked Then
                 cmbRecipienteType.SelectedIndex = 1 'Enviados
@@ -309,7 +309,7 @@ Partial Public Class WinForm_CriaRules
         End If
     End Sub
 
-    Private Sub chkProcNContrato_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkProcNContrato_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkProcNContrato.CheckedChanged
         eProcNContrato = True
         myTAG_PROCNCONTRATO = 0
         If eNProcesso = False Then

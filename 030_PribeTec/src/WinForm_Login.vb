@@ -329,7 +329,8 @@ Fim:
         Dim Rval As Boolean = False
 
         Try
-            Using myDirectoryEntry As New DirectoryEntry("LDAP://" & Domain, UserName, pwd)
+            ' The directory server is the registry value ADServer ("host:port"), else the domain itself.
+            Using myDirectoryEntry As New DirectoryEntry("LDAP://" & If(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\SELNEFEN\MILEVEX", "ADServer", Nothing), Domain), UserName, pwd)
                 Using mydirectorysearcher As DirectorySearcher = New DirectorySearcher(myDirectoryEntry) With {
                     .SearchScope = SearchScope.OneLevel
                 }

@@ -567,6 +567,7 @@ Partial Public Class WinForm_Movimentos
                 ' the stored .msg file.
                 Dim openItem As Outlook.MailItem = CType(app.CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
                 myItem = CType(openItem.Application.Session.OpenSharedItem(myPath), Outlook.MailItem)
+                AddHandler CType(myItem, Outlook.ItemEvents_10_Event).Close, AddressOf myItem_Close
                 myItem.Display()
             End If
         Catch ex As Exception

@@ -84,6 +84,25 @@ Public Class WinForm_Pesquisa1
         myDados2 = myForm
     End Sub
 
+    ''' <summary>
+    ''' Hands the chosen client, folder and case to the window that opened the search: the classify
+    ''' window and the task window through their ResultadoPesquisa, the rule window by selecting them
+    ''' in its lists.
+    ''' </summary>
+    Private Sub EntregaResultado(ByVal ECliente As Boolean)
+        If Not myDados Is Nothing Then myDados.ResultadoPesquisa(ECliente)
+        If Not myDados1 Is Nothing Then myDados1.ResultadoPesquisaTask(ECliente)
+        If Not myDados2 Is Nothing Then
+            For Each myPar In {New KeyValuePair(Of ComboBox, Long)(myDados2.cmbClientesRule, myIDCLIENTE),
+                               New KeyValuePair(Of ComboBox, Long)(myDados2.cmbPastasRule, myIDPASTA),
+                               New KeyValuePair(Of ComboBox, Long)(myDados2.cmbProcessosRule, myIDPROC)}
+                For i As Integer = 0 To myPar.Key.Items.Count - 1
+                    If CType(myPar.Key.Items(i), ValueDescriptionPair).Value = myPar.Value Then myPar.Key.SelectedIndex = i : Exit For
+                Next
+            Next
+        End If
+    End Sub
+
     Public Sub CarregaCmbClientePC()
         cmbClientePC1.Items.Clear()
         cmbClientePC1.Items.Add(New ValueDescriptionPair(0, "Clientes"))
@@ -665,11 +684,9 @@ Public Class WinForm_Pesquisa1
             If eGroupClientePC = True Then
                 ' Val returns 0 for text that is not a number, so a blank ID gives myIDCLIENTE 0.
                 myIDCLIENTE = CType(Val(aLista(myIndice).myColuna0), Long)
-                ' myDados is only set by SetForm_ClassificarEmail, while Load always sets
-                ' Vem_ClassificarEmail to True. The caller must call SetForm_ClassificarEmail
-                ' before OK, or this call throws and the Catch logs it.
+                ' The result goes to the window that opened the search (SetForm_*).
                 If Vem_ClassificarEmail = True Then
-                    myDados.ResultadoPesquisa(ECliente)
+                    EntregaResultado(ECliente)
                 End If
             End If
             If eGroupPastas = True Then
@@ -681,10 +698,10 @@ Public Class WinForm_Pesquisa1
                 If Vem_ClassificarEmail = True Then
                     If xContencioso = 0 Then
                         'Tem de ser Cliente
-                        myDados.ResultadoPesquisa(True)
+                        EntregaResultado(True)
                     Else
                         'Tem de ser PC
-                        myDados.ResultadoPesquisa(False)
+                        EntregaResultado(False)
                     End If
                 End If
             End If
@@ -699,10 +716,10 @@ Public Class WinForm_Pesquisa1
                 If Vem_ClassificarEmail = True Then
                     If xContencioso = 0 Then
                         'Tem de ser Cliente
-                        myDados.ResultadoPesquisa(True)
+                        EntregaResultado(True)
                     Else
                         'Tem de ser PC
-                        myDados.ResultadoPesquisa(False)
+                        EntregaResultado(False)
                     End If
                 End If
             End If

@@ -11,6 +11,17 @@ Namespace Microsoft.Office.Interop.Excel
     <ProgId("Excel.Application"), ComVisible(True)>
     Public Class Application
         Public ReadOnly Property Workbooks As New Workbooks(Me)
+        Public Property Visible As Boolean
+
+        ''' <summary>A cell of the active sheet: the one of the workbook added or opened last.</summary>
+        Public Property Cells(ByVal row As Integer, ByVal column As Integer) As Object
+            Get
+                Return Workbooks(Workbooks.Count).ActiveSheet.Cells(row, column)
+            End Get
+            Set(value As Object)
+                Workbooks(Workbooks.Count).ActiveSheet.Cells(row, column) = value
+            End Set
+        End Property
 
         Public Sub Quit()
             Workbooks.Clear()
@@ -46,6 +57,25 @@ Namespace Microsoft.Office.Interop.Excel
             Return wb
         End Function
 
+        ''' <summary>Reads a saved workbook's sheets and cell values.</summary>
+        Public Function Open(ByVal fileName As Object) As Workbook
+            Dim wb As New Workbook(_app, CStr(fileName))
+            Using fs As New Global.System.IO.FileStream(CStr(fileName), Global.System.IO.FileMode.Open, Global.System.IO.FileAccess.Read)
+                Dim book As IWorkbook = WorkbookFactory.Create(fs)
+                For i As Integer = 0 To book.NumberOfSheets - 1
+                    Dim ws As Worksheet = wb.Worksheets.Add()
+                    ws.Name = book.GetSheetAt(i).SheetName
+                    For Each r As IRow In book.GetSheetAt(i)
+                        For Each cell As ICell In r.Cells
+                            ws.Cells(r.RowNum + 1, cell.ColumnIndex + 1) = If(cell.CellType = CellType.Numeric, CObj(cell.NumericCellValue), cell.ToString())
+                        Next
+                    Next
+                Next
+            End Using
+            _books.Add(wb)
+            Return wb
+        End Function
+
         Friend Sub Remove(wb As Workbook)
             _books.Remove(wb)
         End Sub
@@ -63,6 +93,12 @@ Namespace Microsoft.Office.Interop.Excel
         Private ReadOnly _app As Application
         Public ReadOnly Property Worksheets As New Sheets(Me)
         Public ReadOnly Property FullName As String
+
+        Public ReadOnly Property ActiveSheet As Worksheet
+            Get
+                Return Worksheets(1)
+            End Get
+        End Property
 
         Friend Sub New(app As Application, fileName As String)
             _app = app
@@ -280,5 +316,17 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property RightMargin As Object
         Public Property Orientation As Object
     End Class
+
+    Public Enum XlBorderWeight
+        xlHairline = 1
+        xlThin = 2
+        xlMedium = -4138
+        xlThick = 4
+    End Enum
+
+    Public Enum XlColorIndex
+        xlColorIndexAutomatic = -4105
+        xlColorIndexNone = -4142
+    End Enum
 
 End Namespace

@@ -96,6 +96,15 @@ Namespace Microsoft.Office.Interop.Outlook
             _explorer = New Explorer(Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox))
         End Sub
 
+        Public Sub Quit()
+        End Sub
+
+        Public ReadOnly Property Application As Application
+            Get
+                Return Me
+            End Get
+        End Property
+
         Public Function GetNamespace(Type As String) As [NameSpace]
             Return Session
         End Function
@@ -150,6 +159,9 @@ Namespace Microsoft.Office.Interop.Outlook
                            New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderDrafts, "Drafts"),
                            New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderDeletedItems, "Deleted Items")}
                 _defaults(f.Key) = store.Folders.Add(f.Value)
+                If f.Key = OlDefaultFolders.olFolderCalendar Then _defaults(f.Key).DefaultMessageClass = "IPM.Appointment"
+                If f.Key = OlDefaultFolders.olFolderContacts Then _defaults(f.Key).DefaultMessageClass = "IPM.Contact"
+                If f.Key = OlDefaultFolders.olFolderTasks Then _defaults(f.Key).DefaultMessageClass = "IPM.Task"
             Next
         End Sub
 
@@ -172,6 +184,47 @@ Namespace Microsoft.Office.Interop.Outlook
             Throw New COMException("The item does not exist.")
         End Function
 
+        Public Function CreateRecipient(RecipientName As String) As Recipient
+            Return New Recipient With {.Name = RecipientName, .Address = RecipientName}
+        End Function
+
+        ''' <summary>A default folder of another mailbox: a store of this session named after the recipient.</summary>
+        Public Function GetSharedDefaultFolder(Recipient As Recipient, FolderType As OlDefaultFolders) As MAPIFolder
+            Dim store As MAPIFolder = Folders.Cast(Of MAPIFolder).FirstOrDefault(Function(f) String.Equals(f.Name, Recipient.Name, StringComparison.OrdinalIgnoreCase))
+            If store Is Nothing Then Throw New COMException("The mailbox " & Recipient.Name & " is not shared with you.")
+            Return store.Folders(_defaults(FolderType).Name)
+        End Function
+
+        ''' <summary>The mail a file written by SaveAs (or any MIME message) holds.</summary>
+        Public Function OpenSharedItem(Path As String) As Object
+            Dim msg As MimeKit.MimeMessage = MimeKit.MimeMessage.Load(Path)
+            Dim mail As New MailItem(Application) With {.Subject = If(msg.Subject, ""), .Body = If(msg.TextBody, ""),
+                .SentOn = msg.Date.LocalDateTime, .ReceivedTime = msg.Date.LocalDateTime, .ConversationTopic = If(msg.Subject, "")}
+            Dim from As MimeKit.MailboxAddress = msg.From.Mailboxes.FirstOrDefault()
+            If from IsNot Nothing Then mail.SenderName = If(from.Name, "") : mail.SenderEmailAddress = from.Address
+            For Each list In {New KeyValuePair(Of Integer, MimeKit.InternetAddressList)(OlMailRecipientType.olTo, msg.To),
+                              New KeyValuePair(Of Integer, MimeKit.InternetAddressList)(OlMailRecipientType.olCC, msg.Cc)}
+                For Each m In list.Value.Mailboxes
+                    Dim r As Recipient = mail.Recipients.Add(m.Address)
+                    r.Type = list.Key
+                Next
+            Next
+            For Each a As MimeKit.MimePart In msg.Attachments.OfType(Of MimeKit.MimePart)()
+                Using ms As New MemoryStream
+                    a.Content.DecodeTo(ms)
+                    mail.Attachments.AddContent(a.FileName, ms.ToArray())
+                End Using
+            Next
+            Return mail
+        End Function
+
+        ''' <summary>One account per store of the session.</summary>
+        Public ReadOnly Property Accounts As Accounts
+            Get
+                Return New Accounts(Folders.Cast(Of MAPIFolder).Select(Function(f) New Account With {.DisplayName = f.Name}))
+            End Get
+        End Property
+
         Friend Shared Function AllFolders(root As Folders) As IEnumerable(Of MAPIFolder)
             Return root.Cast(Of MAPIFolder).SelectMany(Function(f) {f}.Concat(AllFolders(f.Folders)))
         End Function
@@ -181,6 +234,8 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Property Name As String
         Public ReadOnly Property EntryID As String = Guid.NewGuid().ToString("N")
         Public ReadOnly Property StoreID As String
+        ''' <summary>The kind of item the folder holds: mail unless it is the calendar, contacts or tasks.</summary>
+        Public Property DefaultMessageClass As String = "IPM.Note"
         Public ReadOnly Property Parent As MAPIFolder
         Public ReadOnly Property Folders As Folders
         Public ReadOnly Property Items As Items
@@ -198,6 +253,37 @@ Namespace Microsoft.Office.Interop.Outlook
                 Return If(Parent Is Nothing, "\\" & Name, Parent.FolderPath & "\" & Name)
             End Get
         End Property
+    End Class
+
+    Public Class Folder
+        Inherits MAPIFolder
+
+        Friend Sub New(name As String, parent As MAPIFolder)
+            MyBase.New(name, parent)
+        End Sub
+    End Class
+
+    Public Class Account
+        Public Property DisplayName As String = ""
+    End Class
+
+    Public Class Accounts
+        Implements IEnumerable
+        Private ReadOnly _list As List(Of Account)
+
+        Friend Sub New(list As IEnumerable(Of Account))
+            _list = list.ToList()
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _list.Count
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return _list.GetEnumerator()
+        End Function
     End Class
 
     Public Class Folders
@@ -228,7 +314,7 @@ Namespace Microsoft.Office.Interop.Outlook
         End Property
 
         Public Function Add(Name As String, Optional Type As Object = Nothing) As MAPIFolder
-            Dim f As New MAPIFolder(Name, _owner)
+            Dim f As New Folder(Name, _owner)
             _list.Add(f)
             Return f
         End Function
@@ -270,13 +356,59 @@ Namespace Microsoft.Office.Interop.Outlook
             _list.Remove(item)
         End Sub
 
+        ''' <summary>The items that meet every "[Property] op 'value'" term joined by AND; dates compare as dates.</summary>
+        Public Function Restrict(Filter As String) As Items
+            Dim result As New Items(_folder)
+            Dim terms = Text.RegularExpressions.Regex.Matches(Filter, "\[(\w+)\]\s*(<=|>=|<>|=|<|>)\s*'([^']*)'").Cast(Of Text.RegularExpressions.Match)()
+            For Each it As OutlookItem In _list
+                Dim keep As Boolean = True
+                For Each t In terms
+                    Dim v As Object = CallByName(it, t.Groups(1).Value, CallType.Get)
+                    Dim c As Integer
+                    If TypeOf v Is Date Then
+                        c = CDate(v).CompareTo(CDate(t.Groups(3).Value))
+                    Else
+                        c = String.Compare(CStr(v), t.Groups(3).Value, StringComparison.OrdinalIgnoreCase)
+                    End If
+                    Select Case t.Groups(2).Value
+                        Case "=" : keep = c = 0
+                        Case "<>" : keep = c <> 0
+                        Case "<" : keep = c < 0
+                        Case "<=" : keep = c <= 0
+                        Case ">" : keep = c > 0
+                        Case ">=" : keep = c >= 0
+                    End Select
+                    If Not keep Then Exit For
+                Next
+                If keep Then result._list.Add(it)
+            Next
+            Return result
+        End Function
+
+        ''' <summary>Orders the items by a property ("[Start]" or "Start").</summary>
+        Public Sub Sort([Property] As String, Optional Descending As Object = False)
+            Dim name As String = [Property].Trim("["c, "]"c)
+            Dim sorted = _list.OrderBy(Function(i) CallByName(i, name, CallType.Get)).ToList()
+            If CBool(Descending) Then sorted.Reverse()
+            _list.Clear()
+            _list.AddRange(sorted)
+        End Sub
+
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _list.ToList().GetEnumerator()
         End Function
     End Class
 
+    Public Delegate Sub ItemEvents_10_CloseEventHandler(ByRef Cancel As Boolean)
+
+    ''' <summary>The item events (Close) that Outlook's item types carry beside their Close method.</summary>
+    Public Interface ItemEvents_10_Event
+        Event Close As ItemEvents_10_CloseEventHandler
+    End Interface
+
     ''' <summary>What every item kind has: its id, folder, subject, body, recipients and attachments.</summary>
     Public MustInherit Class OutlookItem
+        Implements ItemEvents_10_Event
         Public ReadOnly Property EntryID As String = Guid.NewGuid().ToString("N")
         Public Property Application As Application
         Public Property Parent As MAPIFolder
@@ -300,11 +432,20 @@ Namespace Microsoft.Office.Interop.Outlook
             Save()
         End Sub
 
+        ''' <summary>Closes the item's window; when one is open (Display), its Close event is raised first.</summary>
         Public Sub Close(SaveMode As OlInspectorClose)
             If SaveMode = OlInspectorClose.olSave Then Save()
+            If _displayed Then
+                _displayed = False
+                RaiseEvent ItemClose(False)
+            End If
         End Sub
 
+        Private _displayed As Boolean
+        Private Event ItemClose As ItemEvents_10_CloseEventHandler Implements ItemEvents_10_Event.Close
+
         Public Sub Display(Optional Modal As Object = Nothing)
+            _displayed = True
         End Sub
 
         Public Function Move(DestFldr As MAPIFolder) As Object
@@ -327,6 +468,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Property SentOn As Date
         Public Property ConversationTopic As String = ""
         Public Property ConversationID As String = Guid.NewGuid().ToString("N")
+        Public Property ConversationIndex As String = Guid.NewGuid().ToString("N").ToUpperInvariant()
 
         Public Sub New(Optional app As Application = Nothing)
             Application = app
@@ -613,8 +755,17 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
     End Class
 
+    Public Delegate Sub ExplorerEvents_10_CloseEventHandler()
+
     Public Class Explorer
         Public Property CurrentFolder As MAPIFolder
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars
+        Public Event Close As ExplorerEvents_10_CloseEventHandler
+
+        ''' <summary>Host side: the user closes the window.</summary>
+        Public Sub HostClose()
+            RaiseEvent Close()
+        End Sub
         ''' <summary>The items the user has selected; a host or test sets them.</summary>
         Public ReadOnly Property Selection As New Selection
 
@@ -622,8 +773,16 @@ Namespace Microsoft.Office.Interop.Outlook
             CurrentFolder = folder
         End Sub
 
-        Public Sub Activate()
+        Public Event Activate As ExplorerEvents_10_CloseEventHandler
+
+        ''' <summary>Host side: the window comes to the front.</summary>
+        Public Sub HostActivate()
+            RaiseEvent Activate()
         End Sub
+    End Class
+
+    Public Class Inspector
+        Public Property CurrentItem As Object
     End Class
 
     Public Class Selection

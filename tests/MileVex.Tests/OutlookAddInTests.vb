@@ -1,0 +1,144 @@
+Imports NUnit.Framework
+Imports System.IO
+Imports System.Windows.Forms
+Imports MileVex.ValdeRia
+Imports Outlook = Microsoft.Office.Interop.Outlook
+
+' 030 PribeTec, the Outlook add-in, started on the stand-in Outlook as its host starts it (the
+' factory, the add-in's startup, its ribbon) and driven through its own windows and handlers.
+<TestFixture>
+Public Class OutlookAddInTests
+    Inherits TestBase
+
+    Private App As Outlook.Application
+    Private Ribbon As PribeTec.Ribbon1
+
+    <OneTimeSetUp>
+    Public Sub StartAddIn()
+        Dim cifra = Function(text As String) "'" & MileVex.JGWFLib.M_Cifrar.Cifrar(text).Replace("'", "''") & "'"
+        Exec("INSERT INTO PESSOAS (ID_PESSOA, NOME, EMAIL) VALUES (3001, " & cifra("Rita Sousa") & ", 'rita@escritorio.example'), (3002, " & cifra("Lopes Lda") & ", 'geral@lopes.example')")
+        Exec("INSERT INTO UTILIZA (ID_UTILIZA, ID_PESSOA, EMAIL1, INACTIVO, LOGIN, PASSWORD) VALUES (3001, 3001, 'rita@escritorio.example', 0, 'rita', " & cifra("Segredo1") & ")")
+        Exec("INSERT INTO GR_UTIL (ID_GRUPO, ID_UTILIZA) VALUES (3001, 3001)")
+        Exec("INSERT INTO ADV (ID_ADV, ID_PESSOA, INACTIVO) VALUES (3001, 3001, 0)")
+        Exec("INSERT INTO R_GRU_PR (ID_GRUPO, ID_PRIV) VALUES (3001, 13)")
+        Exec("INSERT INTO CLIENTES (ID_CLIENTE, ID_PESSOA, NUMERO, CONTENCIOSO, ID_PARENT, ID_ADV, ID_BLOQUE) VALUES (3001, 3002, 'C3001', 0, 0, 3001, 0)")
+        Exec("INSERT INTO PASTAS (ID_PASTA, ID_CLIENTE, NUMERO, DES) VALUES (3001, 3001, 'P3001', 'Arrendamento')")
+        App = New Outlook.Application()
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        Dim addIn As New PribeTec.PribeTec(New Microsoft.Office.Tools.Outlook.Factory(App), Nothing)
+        addIn.HostStartup()
+        Ribbon = New PribeTec.ThisRibbonCollection(PribeTec.Globals.Factory.GetRibbonFactory()).Ribbon1
+        Ribbon.HostLoad()
+        t.Stop()
+    End Sub
+
+    ''' <summary>Logs in through the ribbon's Login window.</summary>
+    Private Sub LogIn(password As String)
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        Ribbon.btnLogin.PerformClick()
+        Dim login = Application.OpenForms.OfType(Of PribeTec.WinForm_Login).Single()
+        login.txtNome.Text = "rita"
+        login.txtPwd.Text = password
+        login.cmdOk.PerformClick()
+        t.Stop()
+    End Sub
+
+    Private Function Mail(subject As String, from As String, ParamArray [to]() As String) As Outlook.MailItem
+        Dim m As New Outlook.MailItem(App) With {.Subject = subject, .ConversationTopic = subject, .SenderName = from, .SenderEmailAddress = from, .ReceivedTime = Now, .SentOn = Now, .Body = "Texto"}
+        For Each a In [to]
+            m.Recipients.Add(a).Type = Outlook.OlMailRecipientType.olTo
+        Next
+        Return m
+    End Function
+
+    <Test>
+    Public Sub Login_WithTheRightPassword_OpensTheSession_AndAWrongOneDoesNot_NorInTheDirectory()
+        LogIn("errada")
+        Assert.IsFalse(Principal.Login_OK)
+        LogIn("Segredo1")
+        Assert.IsTrue(Principal.Login_OK)
+        Assert.AreEqual(3001, Principal.ID_UTILIZADOR_CORRENTE)
+        Assert.AreEqual("RITA", Principal.GetLoginUtilizador)
+
+        ' With a domain chosen, the login is checked against the directory (ADServer).
+        Using login As New PribeTec.WinForm_Login
+            Assert.IsTrue(login.ValidateLogin("ESCRITORIO", "ana", "Segredo1"))
+            Assert.IsFalse(login.ValidateLogin("ESCRITORIO", "ana", "errada"))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub RuleCreatedInItsWindow_ThenProcessRulesNow_FilesTheMatchingMail()
+        LogIn("Segredo1")
+        Dim hit = Mail("Pedido de parecer", "geral@lopes.example")
+        App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Add(hit)
+        App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Add(Mail("Pedido de parecer", "outro@outro.example"))
+
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        Dim rule As New PribeTec.WinForm_CriaRules
+        rule.Show()
+        rule.cmbPastaOutlook.Text = "Mailbox\Inbox"
+        Handle(rule, "BTNAtualizar_Click")
+        rule.cmbClientesRule.SelectedItem = rule.cmbClientesRule.Items.Cast(Of ValueDescriptionPair).Single(Function(v) v.Value = 3001)
+        rule.cmbPastasRule.SelectedItem = rule.cmbPastasRule.Items.Cast(Of ValueDescriptionPair).Single(Function(v) v.Value = 3001)
+        rule.txtEnderecoRule.Text = "geral@lopes.example"
+        rule.cmbRecipienteType.SelectedIndex = 0
+        Handle(rule, "btnSaveEnderecoEmail_Click")
+        rule.chkCriarDiligencia.Checked = True
+        Handle(rule, "cmdClassificar_Click")
+        Assert.AreEqual("geral@lopes.example", Scalar("SELECT TAG_EMAILDE FROM REGRAS_MILEVEXEMAILS WHERE ID_UTILIZADOR = 3001 AND TAG_IDPASTA = 3001"))
+
+        Ribbon.btnRegrasGo.PerformClick()
+        t.Stop()
+        Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Pedido de parecer' AND T.ID_PASTA = 3001"))
+        Assert.AreEqual("geral@lopes.example", Scalar("SELECT DE_ENDERECO FROM EMAILS WHERE ASSUNTO = 'Pedido de parecer'"))
+    End Sub
+
+    <Test>
+    Public Sub SendingAMailToARulesAddress_FilesItWithItsAttachmentAndItsMsg()
+        Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_IDPASTA, TAG_CRIADILIGENCIA, TAG_ITEMSENT, TAG_ITEMSENTDURATION, TAG_ITEMTYPE) " &
+             "VALUES (3001, 'Enviados Lopes', 3001, 'contas@lopes.example', 3001, 1, 1, 0, 2)")
+        LogIn("Segredo1")
+        Dim sent = Mail("Nota de honorarios", "rita@escritorio.example", "contas@lopes.example")
+        File.WriteAllText(WorkDir & "nota.txt", "Honorarios de dezembro")
+        sent.Attachments.Add(WorkDir & "nota.txt")
+        Assert.IsTrue(App.Send(sent))
+
+        Dim id = Scalar("SELECT E.ID_EMAIL FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Nota de honorarios' AND T.ID_PASTA = 3001 AND E.ENVIADO = 1")
+        Assert.IsNotNull(id)
+        Dim docs As New List(Of String)
+        Using cn = Cnn(), cmd As New System.Data.SqlClient.SqlCommand("SELECT D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " ORDER BY D.ID_DOC", cn), r = cmd.ExecuteReader()
+            While r.Read() : docs.Add(r.GetString(0)) : End While
+        End Using
+        Assert.AreEqual(2, docs.Count)
+        Assert.AreEqual("Honorarios de dezembro", File.ReadAllText(Principal.PP.DocPath & docs(0)))
+        StringAssert.Contains("Subject: Nota de honorarios", File.ReadAllText(Principal.PP.DocPath & docs(1)))
+        Assert.AreEqual(docs(1), Scalar("SELECT FULLPATH_MSG FROM EMAILS WHERE ID_EMAIL = " & id))
+    End Sub
+
+    <Test>
+    Public Sub ClassifyByFilter_FilesTheSelectedMailWithItsAttachmentUnderANewTaskOfTheFoundFolder()
+        LogIn("Segredo1")
+        Dim m = Mail("Contrato revisto", "geral@lopes.example", "rita@escritorio.example")
+        File.WriteAllText(WorkDir & "contrato.txt", "Clausula 1")
+        m.Attachments.Add(WorkDir & "contrato.txt")
+        App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Add(m)
+        App.ActiveExplorer().Selection.SetItems(m)
+
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        Ribbon.btnClassificarEmailFiltro.PerformClick()
+        Dim f = Application.OpenForms.OfType(Of PribeTec.WinForm_ClassificaEmailFiltro).Single()
+        f.txtFiltro.Text = "P3001"
+        Handle(f, "cmdSearch_Click")
+        CallMember(f, "UltraGridFiltro_CellContentClick", f.UltraGridFiltro, New DataGridViewCellEventArgs(0, 0))
+        Handle(f, "cmdClassificar_Click")
+        t.Stop()
+
+        Dim id = Scalar("SELECT E.ID_EMAIL FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Contrato revisto' AND T.ID_PASTA = 3001")
+        Assert.IsNotNull(id)
+        Assert.AreEqual(m.SentOn.ToString("yyyyMMddHHmmss"), Scalar("SELECT TDATA FROM EMAILS WHERE ID_EMAIL = " & id))
+        Dim path = Scalar("SELECT D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " AND D.DES = 'contrato.txt'")
+        Assert.AreEqual("Clausula 1", File.ReadAllText(Principal.PP.DocPath & path))
+    End Sub
+
+End Class
