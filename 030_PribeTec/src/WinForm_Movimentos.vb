@@ -776,7 +776,7 @@ Partial Public Class WinForm_Movimentos
 
         'seleciona path:
         If Dir(PP.RemotePath & "EXPORTAR\", vbDirectory) = "" Then
-            MkDir(PP.DocPath & "EXPORTAR\")
+            MkDir(PP.RemotePath & "EXPORTAR\")
         End If
 
         ' The timestamp makes the name unique per second, in the form

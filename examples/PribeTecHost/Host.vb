@@ -16,6 +16,11 @@ Module Host
 
     Sub Main(ByVal args() As String)
         Application.EnableVisualStyles()
+        ' Outlook runs in the office's regional format (dates yyyy-MM-dd, times HH:mm), in which the
+        ' add-in's task window reads its date and time pickers.
+        Dim culture = CType(Globalization.CultureInfo.CurrentCulture.Clone(), Globalization.CultureInfo)
+        culture.DateTimeFormat.ShortDatePattern = "yyyy-MM-dd" : culture.DateTimeFormat.LongTimePattern = "HH:mm"
+        Threading.Thread.CurrentThread.CurrentCulture = culture
         App = New Outlook.Application()
         Dim inbox As Outlook.MAPIFolder = App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox)
         Dim mailbox As String = If(args.Length > 0, args(0), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "Mailbox"))

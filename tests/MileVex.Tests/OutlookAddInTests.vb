@@ -23,6 +23,8 @@ Public Class OutlookAddInTests
         Exec("INSERT INTO R_GRU_PR (ID_GRUPO, ID_PRIV) VALUES (3001, 13)")
         Exec("INSERT INTO CLIENTES (ID_CLIENTE, ID_PESSOA, NUMERO, CONTENCIOSO, ID_PARENT, ID_ADV, ID_BLOQUE) VALUES (3001, 3002, 'C3001', 0, 0, 3001, 0)")
         Exec("INSERT INTO PASTAS (ID_PASTA, ID_CLIENTE, NUMERO, DES) VALUES (3001, 3001, 'P3001', 'Arrendamento')")
+        Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_IDPASTA, TAG_CRIADILIGENCIA, TAG_ITEMSENT, TAG_ITEMSENTDURATION, TAG_ITEMTYPE) " &
+             "VALUES (3001, 'Enviados Lopes', 3001, 'contas@lopes.example', 3001, 1, 1, 0, 2)")
         App = New Outlook.Application()
         Dim t = AnswerMessageBoxes(DialogResult.OK)
         Dim addIn As New PribeTec.PribeTec(New Microsoft.Office.Tools.Outlook.Factory(App), Nothing)
@@ -86,7 +88,7 @@ Public Class OutlookAddInTests
         Handle(rule, "btnSaveEnderecoEmail_Click")
         rule.chkCriarDiligencia.Checked = True
         Handle(rule, "cmdClassificar_Click")
-        Assert.AreEqual("geral@lopes.example", Scalar("SELECT TAG_EMAILDE FROM REGRAS_MILEVEXEMAILS WHERE ID_UTILIZADOR = 3001 AND TAG_IDPASTA = 3001"))
+        Assert.AreEqual("geral@lopes.example", Scalar("SELECT TAG_EMAILDE FROM REGRAS_MILEVEXEMAILS WHERE ID_UTILIZADOR = 3001 AND TAG_IDPASTA = 3001 AND TAG_ITEMSENT = 0"))
 
         Ribbon.btnRegrasGo.PerformClick()
         t.Stop()
@@ -96,8 +98,6 @@ Public Class OutlookAddInTests
 
     <Test>
     Public Sub SendingAMailToARulesAddress_FilesItWithItsAttachmentAndItsMsg()
-        Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_IDPASTA, TAG_CRIADILIGENCIA, TAG_ITEMSENT, TAG_ITEMSENTDURATION, TAG_ITEMTYPE) " &
-             "VALUES (3001, 'Enviados Lopes', 3001, 'contas@lopes.example', 3001, 1, 1, 0, 2)")
         LogIn("Segredo1")
         Dim sent = Mail("Nota de honorarios", "rita@escritorio.example", "contas@lopes.example")
         File.WriteAllText(WorkDir & "nota.txt", "Honorarios de dezembro")
@@ -114,6 +114,62 @@ Public Class OutlookAddInTests
         Assert.AreEqual("Honorarios de dezembro", File.ReadAllText(Principal.PP.DocPath & docs(0)))
         StringAssert.Contains("Subject: Nota de honorarios", File.ReadAllText(Principal.PP.DocPath & docs(1)))
         Assert.AreEqual(docs(1), Scalar("SELECT FULLPATH_MSG FROM EMAILS WHERE ID_EMAIL = " & id))
+    End Sub
+
+    <Test>
+    Public Sub ClassifiedEmails_ListsASentMail_ExportsTheGridToExcel_AndOpensItsMsg()
+        LogIn("Segredo1")
+        Assert.IsTrue(App.Send(Mail("Parecer final", "rita@escritorio.example", "contas@lopes.example")))
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        Ribbon.btnEmailsClassificados.PerformClick()
+        Dim f = Application.OpenForms.OfType(Of PribeTec.WinForm_Movimentos).Single()
+        Handle(f, "cmdActualizar_Click")
+        Dim row = f.UltraGrid1.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) "Parecer final".Equals(c.Value)))
+        Handle(f, "cmdExportar_Click")
+        CallMember(f, "UltraGrid1_RowHeaderMouseDoubleClick", f.UltraGrid1, New DataGridViewCellMouseEventArgs(-1, row.Index, 0, 0, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
+        t.Stop()
+        Assert.AreEqual("Parecer final", f.myItem.Subject)
+        Dim xls = Directory.GetFiles(Path.Combine(DataFolder(), "EXPORTAR"), "EmailsClassificados_*.xls").Single()
+        Using fs = File.OpenRead(xls)
+            Dim sheet = New NPOI.HSSF.UserModel.HSSFWorkbook(fs).GetSheetAt(0)
+            Assert.IsTrue(Enumerable.Range(5, sheet.LastRowNum - 4).Any(Function(i) sheet.GetRow(i).Cells.Any(Function(c) c.ToString() = "Parecer final")))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub NewTask_WithAParticipantFromExportContacts_IsSavedInTheFolderAndInOutlook()
+        ' The office's regional format, which the task window's date and time pickers are read in.
+        Dim culture = CType(Globalization.CultureInfo.CurrentCulture.Clone(), Globalization.CultureInfo)
+        culture.DateTimeFormat.ShortDatePattern = "yyyy-MM-dd" : culture.DateTimeFormat.LongTimePattern = "HH:mm"
+        Dim before = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+        LogIn("Segredo1")
+        Dim contact = DirectCast(App.CreateItem(Outlook.OlItemType.olContactItem), Outlook.ContactItem)
+        contact.FileAs = "Joao Lopes" : contact.Email1Address = "joao@lopes.example" : contact.Save()
+        Dim tasks As String = "SELECT COUNT(*) FROM TAREFAS WHERE ID_PASTA = 3001"
+        Dim count As Integer = CInt(Scalar(tasks))
+
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        Ribbon.btnNovaTarefa.PerformClick()
+        Dim f = Application.OpenForms.OfType(Of PribeTec.WinForm_Task).Single()
+        f.cmdGetContactos.PerformClick()
+        Dim contacts = Application.OpenForms.OfType(Of PribeTec.WinForm_ExportarContactos).Single()
+        For Each i As ListViewItem In contacts.ListView1.Items
+            i.Checked = (i.Text = "Joao Lopes")
+        Next
+        contacts.cmdOk.PerformClick()
+        Handle(f, "BTNAtualizar_Click")
+        f.cmbClientes.SelectedItem = f.cmbClientes.Items.Cast(Of ValueDescriptionPair).Single(Function(v) v.Value = 3001)
+        f.cmbPastas.SelectedItem = f.cmbPastas.Items.Cast(Of ValueDescriptionPair).Single(Function(v) v.Value = 3001)
+        f.txtDescricao.Text = "Reuniao com cliente"
+        f.chkCalendar.Checked = True
+        f.cmdGravar.PerformClick()
+        t.Stop()
+        Threading.Thread.CurrentThread.CurrentCulture = before
+
+        Assert.AreEqual(count + 1, CInt(Scalar(tasks)))
+        Dim appt = App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar).Items.Cast(Of Outlook.AppointmentItem).Single(Function(a) a.Subject = "Reuniao com cliente")
+        Assert.AreEqual("joao@lopes.example", appt.Recipients(1).Address)
     End Sub
 
     <Test>
