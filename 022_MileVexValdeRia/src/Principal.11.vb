@@ -225,6 +225,8 @@ Partial Module Principal
             sSQL = "select VALOR_REGRAJEMAILS from DEF_MILEVEXEMAILS where " & _
                 "NR_REGRAJEMAILS=1 AND (ID_UTILIZADOR=" & myIDUserCorrente & ")"
 
+            ClsSQL = New cSQL
+            ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
             SDR = ClsSQL.JExecuteSQL(sSQL, True, False)
 
             If ClsSQL.ErrorDescription <> "" Then

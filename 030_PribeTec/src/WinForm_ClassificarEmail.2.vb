@@ -8,7 +8,7 @@ Partial Public Class WinForm_ClassificarEmail
     ''' A new folder invalidates tasks, processes and acts, so all three lists and their IDs are
     ''' cleared before reloading.
     ''' </summary>
-    Private Sub cmbPastas_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbPastas_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbPastas.SelectedIndexChanged
         cmbTarefas.Items.Clear()
         cmbTarefas.SelectedIndex = -1
         cmbTarefas.Text = String.Empty
@@ -76,7 +76,7 @@ Partial Public Class WinForm_ClassificarEmail
     End Sub
 
     '12Set2013
-    Private Sub cmbProcessos_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbProcessos_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbProcessos.SelectedIndexChanged
         Proc_ItemSelected = 0
         Act_ItemSelected = 0
 
@@ -114,7 +114,7 @@ Partial Public Class WinForm_ClassificarEmail
         End Try
     End Sub
 
-    Private Sub cmbTarefas_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbTarefas_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbTarefas.SelectedIndexChanged
         Try
             cmdClassificar.Enabled = True
             ' Reset before the cast so that a failed cast leaves 0, not the previous task.
@@ -134,7 +134,7 @@ Partial Public Class WinForm_ClassificarEmail
         End Try
     End Sub
 
-    Private Sub cmbActos_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbActos_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbActos.SelectedIndexChanged
         Try
             cmdClassificar.Enabled = True
             Act_ItemSelected = 0
@@ -153,7 +153,7 @@ Partial Public Class WinForm_ClassificarEmail
     '
     ' ORDENACAO DOS ELEMENTOS NA COMBO DOS CLIENTES 
     '
-    Private Sub cmbOrdenaClientes_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbOrdenaClientes_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbOrdenaClientes.SelectedIndexChanged
         ' Skips reloading while the form is still populating its combos.
         If isFormLoading Then Exit Sub
 
@@ -163,7 +163,7 @@ Partial Public Class WinForm_ClassificarEmail
             Dim myNQUEM As Integer = CMBQuem.SelectedIndex
 
             ' "Por Nome" gives order 0; any other text gives 1.
-            If cmbOrdenaClientes.SelectedItem = "Por Nome" _
+            If cmbOrdenaClientes.SelectedItem.ToString = "Por Nome" _
          Then OrdenaItem = 0 Else OrdenaItem = 1
 
             Cursor.Current = Cursors.WaitCursor
@@ -183,7 +183,7 @@ Partial Public Class WinForm_ClassificarEmail
     '
     ' ORDENACAO DOS ELEMENTOS NA COMBO DAS PASTAS 
     '
-    Private Sub cmbOrdenaPastas_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cmbOrdenaPastas_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbOrdenaPastas.SelectedIndexChanged
         If isFormLoading Then Exit Sub
         Try
             Cli_ItemSelected = 0
@@ -196,7 +196,7 @@ Partial Public Class WinForm_ClassificarEmail
 
             If Cli_ItemSelected = 0 Then Cli_ItemSelected = CType(cmbClientes.SelectedItem, ValueDescriptionPair).Value
 
-            If cmbOrdenaPastas.SelectedItem = "Por Nome" _
+            If cmbOrdenaPastas.SelectedItem.ToString = "Por Nome" _
  Then OrdenaItem = 0 Else OrdenaItem = 1
             Cursor.Current = Cursors.WaitCursor
             Application.DoEvents()
@@ -215,7 +215,7 @@ Partial Public Class WinForm_ClassificarEmail
     '
     ' ORDENACAO DOS ELEMENTOS NA COMBO DOS PROCESSOS 
     '
-    Private Sub cmbOrdenaProcessos_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cmbOrdenaProcessos_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbOrdenaProcessos.SelectedIndexChanged
         If isFormLoading Then Exit Sub
         ' Reordering processes runs only while OrdenaCombo is True.
         If OrdenaCombo = False Then Exit Sub
@@ -423,7 +423,7 @@ Partial Public Class WinForm_ClassificarEmail
     ''' <summary>
     ''' Shown modeless; the search window receives this form so its result can be applied here.
     ''' </summary>
-    Private Sub cmdPesquisar_Click(sender As Object, e As EventArgs)
+    Private Sub cmdPesquisar_Click(sender As Object, e As EventArgs) Handles cmdPesquisar.Click
         Dim myForm_PESQ As New WinForm_Pesquisa1
         myForm_PESQ.SetForm_ClassificarEmail(Me)
         myForm_PESQ.Show()
@@ -435,7 +435,7 @@ Partial Public Class WinForm_ClassificarEmail
         Application.DoEvents()
     End Sub
 
-    Private Sub cmdCancelar_Click(sender As Object, e As EventArgs)
+    Private Sub cmdCancelar_Click(sender As Object, e As EventArgs) Handles cmdCancelar.Click
 
         Me.Dispose()
         Application.DoEvents()

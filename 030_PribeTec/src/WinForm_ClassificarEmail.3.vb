@@ -10,7 +10,7 @@ Partial Public Class WinForm_ClassificarEmail
     ''' the task or act when none is chosen, stores the message and checked attachments, and logs
     ''' three steps. The form always ends cleared and closed.
     ''' </summary>
-    Private Sub cmdClassificar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdClassificar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClassificar.Click
         Dim mySql As cSQL
         mySql = New cSQL
         Dim eDET As Long 'Detalhe/Tarefa p/classificar o Email
@@ -321,8 +321,9 @@ Trap_VerificarTres_eDET:
 
                     MsgBox("Mensagem Classificada com Sucesso", MsgBoxStyle.Information)
 
-                    ' Releases the Outlook item's COM reference, but only on the success path.
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(myItem)
+                    ' Releases the Outlook item's COM reference, but only on the success path (an item
+                    ' that is no COM object, as the stand-in Outlook's, has none to release).
+                    If System.Runtime.InteropServices.Marshal.IsComObject(myItem) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(myItem)
                 End If
             End If
 
@@ -599,7 +600,7 @@ Trap_VerificarTres_eDET:
     End Sub
 
 
-    Private Sub butFindTarefas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub butFindTarefas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butFindTarefas.Click
         Dim ofrmFind As New frmFind
         Try
             Dim oKey As String = ofrmFind.Go_frmMELRAVEXFind("Tarefas «Desc  (Executada; Iniciada; Avisar; Executar)»", cmbTarefas, 0)

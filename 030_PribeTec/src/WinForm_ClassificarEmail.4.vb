@@ -8,7 +8,7 @@ Partial Public Class WinForm_ClassificarEmail
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub ButFindActos_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ButFindActos_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButFindActos.Click
         Dim myfind As frmFind
         Dim s_ As String
         myfind = New frmFind
@@ -27,7 +27,7 @@ Partial Public Class WinForm_ClassificarEmail
         End Try
     End Sub
 
-    Private Sub cmbPCT_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbPCT_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbPCT.SelectedIndexChanged
         ' IsProcessingEvent blocks re-entry, because clearing the lists and setting SelectedIndex
         ' below can raise selection events while this load is still running. Finally always resets
         ' it, including after the Exit Sub in the Catch.
@@ -117,7 +117,7 @@ Partial Public Class WinForm_ClassificarEmail
         End If
 
     End Sub
-    Private Sub cmbOrdenaPCT_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbOrdenaPCT_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbOrdenaPCT.SelectedIndexChanged
         Dim Adv_SelectedIndex As Long
         Dim Quem_SelectedIndex As Integer
         Dim pctvalue As Long = 0
@@ -137,7 +137,7 @@ Partial Public Class WinForm_ClassificarEmail
                 pctvalue = CType(Me.cmbClientes.SelectedItem, MileVex.ValdeRia.ValueDescriptionPair).Value
 
                 ' "Por Nome" maps to OrdenaItem 0 and any other choice maps to 1.
-                If Me.cmbOrdenaPCT.SelectedItem = "Por Nome" Then
+                If Me.cmbOrdenaPCT.SelectedItem.ToString = "Por Nome" Then
                     Principal.OrdenaItem = 0
                 Else
                     Principal.OrdenaItem = 1
@@ -159,7 +159,7 @@ Partial Public Class WinForm_ClassificarEmail
 
 #Region "click get all files"
 
-    Private Sub chkGetAll_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkGetAll_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkGetAll.CheckedChanged
         Dim i_ As Int32
         ' With no attachments listed, both select-all handlers return without touching either box.
         If cmbFicheiros.Items.Count = 0 Then
@@ -182,7 +182,7 @@ Partial Public Class WinForm_ClassificarEmail
 
     End Sub
 
-    Private Sub chkUndoGetAll_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkUndoGetAll_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkUndoGetAll.CheckedChanged
         Dim i_ As Int32
         If cmbFicheiros.Items.Count = 0 Then
             Exit Sub
@@ -202,7 +202,7 @@ Partial Public Class WinForm_ClassificarEmail
 
 
 #End Region
-    Private Sub cmbAssunto_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbAssunto_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbAssunto.SelectedIndexChanged
         Dim iindex As Int32
         Try
 
@@ -239,7 +239,7 @@ Partial Public Class WinForm_ClassificarEmail
 
     End Sub
 
-    Private Sub cmbDe_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbDe_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbDe.SelectedIndexChanged
         Dim iindex As Int32
         Try
             If clickAssunto Then Exit Sub
@@ -263,7 +263,7 @@ Partial Public Class WinForm_ClassificarEmail
 
     End Sub
 
-    Private Sub BTNAtualizar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BTNAtualizar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNAtualizar.Click
         Dim ret As Boolean
         Try
             ' Held True until both lists are filled, so cmbOrdenaPCT_SelectedIndexChanged skips
@@ -318,7 +318,7 @@ Partial Public Class WinForm_ClassificarEmail
         End Try
     End Sub
 
-    Private Sub cmbFicheiros_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbFicheiros_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbFicheiros.SelectedIndexChanged
         ' Any selected attachment makes the clear-all box available.
         If Me.cmbFicheiros.SelectedItems.Count >= 1 Then
             Me.chkUndoGetAll.Enabled = True

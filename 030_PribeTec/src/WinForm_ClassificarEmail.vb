@@ -1,3 +1,6 @@
+Imports MileVex.ValdeRia
+Imports MileVex.ValdeRiaLog
+
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class WinForm_ClassificarEmail
     Inherits System.Windows.Forms.Form
@@ -81,6 +84,112 @@ Partial Public Class WinForm_ClassificarEmail
 
     Public Sub New()
         InitializeComponent()
+    End Sub
+
+    ''' <summary>
+    ''' Reads the explorer's selection: one mail fills the sender, the subject and the attachments
+    ''' (all ticked); several fill myEmail2Classify(1..n) and the sender and subject lists, whose
+    ''' values are the mails' positions; none is refused. Then the date, who and lawyer lists, the
+    ''' sort lists and, through BTNAtualizar, the clients and opposing parties.
+    ''' </summary>
+    Private Sub WinForm_ClassificarEmail_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If ID_UTILIZADOR_CORRENTE = 0 Then
+            MsgBox("Por favor, efectue o Login ", MsgBoxStyle.Information)
+            Exit Sub
+        End If
+        Try
+            myVersion = " v" & Reflection.Assembly.GetExecutingAssembly.GetName.Version.Major & "." & Reflection.Assembly.GetExecutingAssembly.GetName.Version.Minor & "." & Reflection.Assembly.GetExecutingAssembly.GetName.Version.Build
+            lblMilevex.Text = "MileVex Emails" & myVersion
+            lblWho.Text = "Login [" & Trim(GetLoginUtilizador) & "]"
+
+            Dim mySelection As Object = myApp.ActiveExplorer.Selection
+            eGetEmail2ClassificarArray = False
+            If mySelection.Count = 0 Then
+                MsgBox("ATENÇÃO: Para executar a classificação de correio electrónico tem que ter uma mensagem seleccionada.", MsgBoxStyle.Exclamation)
+                ' Closed once Load has returned: Mono ignores a Close made while the window loads.
+                BeginInvoke(New MethodInvoker(AddressOf Close))
+                Exit Sub
+            End If
+            myItem = mySelection.Item(1)
+            If mySelection.Count = 1 Then
+                IdentificaEmail(myItem)
+                txtDe.Text = myItem.SenderEmailAddress
+                txtAssunto.Text = mySubject
+                For i As Integer = 1 To myItem.Attachments.Count
+                    cmbFicheiros.Items.Add(myItem.Attachments.Item(i).FileName)
+                Next
+                chkGetAll.Checked = True
+            Else
+                eGetEmail2ClassificarArray = True
+                ReDim myEmail2Classify(mySelection.Count)
+                For i As Integer = 1 To mySelection.Count
+                    Dim myMail As Object = mySelection.Item(i)
+                    With myEmail2Classify(i)
+                        .mySubject = Trim(myMail.Subject)
+                        .mySenderName = myMail.SenderName
+                        .SenderEmailAddress = myMail.SenderEmailAddress
+                        .myDataEmail = Formata_myDataEmail(myMail.SentOn.ToString)
+                        .myBody = myMail.Body
+                        .mySentOn = myMail.SentOn.ToString
+                        .ReceivedTime = myMail.ReceivedTime
+                        ReDim .myAttach_FileName(myMail.Attachments.Count)
+                        For j As Integer = 1 To myMail.Attachments.Count
+                            .myAttach_FileName(j) = myMail.Attachments.Item(j).FileName
+                        Next
+                        .myGetEmail2Classificar = True
+                    End With
+                    cmbDe.Items.Add(New ValueDescriptionPair(i, myMail.SenderEmailAddress))
+                    cmbAssunto.Items.Add(New ValueDescriptionPair(i, Trim(myMail.Subject)))
+                Next
+            End If
+
+            cmbData.Items.AddRange({"Data actual", "Data de recepção"})
+            cmbData.SelectedIndex = 0
+            CMBQuem.Items.AddRange({"Ambos", "Responsável", "Sub-Responsável"})
+            Fill_CmbADV(CMBADV)
+            Dim adv As Long = CheckUserIsAdv(ID_UTILIZADOR_CORRENTE)
+            CMBQuem.SelectedIndex = 1
+            CMBADV.SelectedIndex = 0
+            For i As Integer = 0 To CMBADV.Items.Count - 1
+                If adv > 0 AndAlso CMBADV.Items(i).value = adv Then CMBADV.SelectedIndex = i
+            Next
+
+            eIncluiHistoric = IncluiHistoric(ID_UTILIZADOR_CORRENTE)
+            isFormLoading = True
+            OrdenaCombos(cmbOrdenaClientes)
+            OrdenaCombos(cmbOrdenaPCT)
+            OrdenaCombos(cmbOrdenaPastas)
+            OrdenaCombos(cmbOrdenaProcessos)
+            BTNAtualizar_Click(BTNAtualizar, EventArgs.Empty)
+            isFormLoading = False
+            OrdenaCombo = True
+        Catch ex As Exception
+            M_Log.ProcessError("WinForm_ClassificarEmail_Load", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
+        End Try
+    End Sub
+
+    ''' <summary>A chosen client loads its folders, as cmbPCT_SelectedIndexChanged does for an opposing party.</summary>
+    Private Sub cmbClientes_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbClientes.SelectedIndexChanged
+        If IsProcessingEvent Then Exit Sub
+        IsProcessingEvent = True
+        For Each myCmb In {cmbPastas, cmbTarefas, cmbProcessos, cmbActos}
+            myCmb.Items.Clear()
+            myCmb.Text = ""
+            myCmb.Enabled = False
+        Next
+        Try
+            If cmbClientes.SelectedItem IsNot Nothing Then
+                Cli_ItemSelected = CType(cmbClientes.SelectedItem, ValueDescriptionPair).Value
+                If Cli_ItemSelected > 0 AndAlso CarregaPastas(cmbPastas, Cli_ItemSelected, False, True, False) Then
+                    cmbPastas.Enabled = True
+                    cmbOrdenaPastas.Enabled = True
+                End If
+            End If
+        Catch ex As Exception
+            M_Log.ProcessError("WinForm_ClassificarEmail_cmbClientes_SelectedIndexChanged", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
+        Finally
+            IsProcessingEvent = False
+        End Try
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()> _

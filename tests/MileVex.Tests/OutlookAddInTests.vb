@@ -88,12 +88,22 @@ Public Class OutlookAddInTests
         Handle(rule, "btnSaveEnderecoEmail_Click")
         rule.chkCriarDiligencia.Checked = True
         Handle(rule, "cmdClassificar_Click")
-        Assert.AreEqual("geral@lopes.example", Scalar("SELECT TAG_EMAILDE FROM REGRAS_MILEVEXEMAILS WHERE ID_UTILIZADOR = 3001 AND TAG_IDPASTA = 3001 AND TAG_ITEMSENT = 0"))
+        Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM REGRAS_MILEVEXEMAILS WHERE ID_UTILIZADOR = 3001 AND TAG_EMAILDE = 'geral@lopes.example' AND TAG_IDPASTA = 3001 AND TAG_ITEMSENT = 0 AND TAG_CRIADILIGENCIA = 1"))
 
         Ribbon.btnRegrasGo.PerformClick()
         t.Stop()
         Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Pedido de parecer' AND T.ID_PASTA = 3001"))
         Assert.AreEqual("geral@lopes.example", Scalar("SELECT DE_ENDERECO FROM EMAILS WHERE ASSUNTO = 'Pedido de parecer'"))
+    End Sub
+
+    <Test>
+    Public Sub ReceivingAMailFromARulesAddress_FilesIt_WhenTheUsersEntranceRulesAreOn()
+        Exec("INSERT INTO DEF_MILEVEXEMAILS (ID_UTILIZADOR, NR_REGRAJEMAILS, VALOR_REGRAJEMAILS) VALUES (3001, 1, 1)")
+        Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_IDPASTA, TAG_CRIADILIGENCIA, TAG_ITEMSENT, TAG_ITEMTYPE) " &
+             "VALUES (3002, 'Tribunal', 3001, 'secretaria@tribunal.example', 3001, 1, 0, 1)")
+        LogIn("Segredo1")
+        App.Receive(Mail("Notificacao de sentenca", "secretaria@tribunal.example"))
+        Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Notificacao de sentenca' AND T.ID_PASTA = 3001"))
     End Sub
 
     <Test>
@@ -170,6 +180,60 @@ Public Class OutlookAddInTests
         Assert.AreEqual(count + 1, CInt(Scalar(tasks)))
         Dim appt = App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar).Items.Cast(Of Outlook.AppointmentItem).Single(Function(a) a.Subject = "Reuniao com cliente")
         Assert.AreEqual("joao@lopes.example", appt.Recipients(1).Address)
+    End Sub
+
+    ''' <summary>Opens the ribbon's "Classificar Email" on the selected mails and picks the client's folder.</summary>
+    Private Function OpenClassify(ParamArray selected() As Outlook.MailItem) As PribeTec.WinForm_ClassificarEmail
+        For Each m In selected
+            App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Add(m)
+        Next
+        App.ActiveExplorer().Selection.SetItems(selected)
+        Ribbon.btnClassificarEmail.PerformClick()
+        Application.DoEvents()
+        Dim f = Application.OpenForms.OfType(Of PribeTec.WinForm_ClassificarEmail).SingleOrDefault()
+        If f Is Nothing Then Return Nothing
+        f.cmbClientes.SelectedItem = f.cmbClientes.Items.Cast(Of ValueDescriptionPair).Single(Function(v) v.Value = 3001)
+        f.cmbPastas.SelectedItem = f.cmbPastas.Items.Cast(Of ValueDescriptionPair).Single(Function(v) v.Value = 3001)
+        Return f
+    End Function
+
+    <Test>
+    Public Sub ClassifyOneMail_WithOneTickedAttachment_FilesItUnderANewTask_AndNothingSelectedIsRefused()
+        LogIn("Segredo1")
+        Dim t = AnswerMessageBoxes(DialogResult.Yes)
+        Assert.IsNull(OpenClassify())
+
+        Dim m = Mail("Escritura de compra", "geral@lopes.example", "rita@escritorio.example")
+        File.WriteAllText(WorkDir & "escritura.txt", "Escritura")
+        File.WriteAllText(WorkDir & "rascunho.txt", "Rascunho")
+        m.Attachments.Add(WorkDir & "escritura.txt")
+        m.Attachments.Add(WorkDir & "rascunho.txt")
+        Dim f = OpenClassify(m)
+        Assert.AreEqual("Escritura de compra", f.txtAssunto.Text)
+        f.cmbFicheiros.SetItemChecked(1, False)
+        f.CheckBox1.Checked = True
+        f.cmdClassificar.PerformClick()
+        t.Stop()
+
+        Dim id = Scalar("SELECT E.ID_EMAIL FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Escritura de compra' AND T.ID_PASTA = 3001")
+        Assert.IsNotNull(id)
+        Dim docs As New List(Of String)
+        Using cn = Cnn(), cmd As New System.Data.SqlClient.SqlCommand("SELECT D.DES, D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " ORDER BY D.ID_DOC", cn), r = cmd.ExecuteReader()
+            While r.Read() : docs.Add(r.GetString(0) & "|" & File.ReadAllText(Principal.PP.DocPath & r.GetString(1)).Substring(0, 9)) : End While
+        End Using
+        CollectionAssert.Contains(docs, "escritura.txt|Escritura")
+        Assert.IsFalse(docs.Any(Function(d) d.StartsWith("rascunho.txt")))
+    End Sub
+
+    <Test>
+    Public Sub ClassifyTwoSelectedMails_FilesBoth()
+        LogIn("Segredo1")
+        Dim t = AnswerMessageBoxes(DialogResult.Yes)
+        Dim f = OpenClassify(Mail("Renda de janeiro", "geral@lopes.example"), Mail("Renda de fevereiro", "geral@lopes.example"))
+        Assert.AreEqual(2, f.cmbAssunto.Items.Count)
+        f.cmdClassificar.PerformClick()
+        t.Stop()
+        Assert.AreEqual(2, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO IN ('Renda de janeiro', 'Renda de fevereiro') AND T.ID_PASTA = 3001"))
     End Sub
 
     <Test>
