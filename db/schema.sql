@@ -1071,3 +1071,9 @@ CREATE TABLE CLIEMAILSIMPORT (
     ID_PASTA int NULL
 )
 GO
+CREATE TABLE J_FERIADOS (
+    DATA nvarchar(10) NULL,
+    DES nvarchar(100) NULL,
+    TIPO nvarchar(1) NULL
+)
+GO

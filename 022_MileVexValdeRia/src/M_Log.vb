@@ -1,4 +1,8 @@
+#If JEMAILS Then
+Namespace Global.Selnefen.MileVex.ValdeRiaLog
+#Else
 Namespace Global.MileVex.ValdeRiaLog
+#End If
 
     ''' <summary>
     ''' The log of the e-mail filing library and its Outlook add-in: one line per call, with the

@@ -216,8 +216,8 @@ Partial Module Principal
             tmpStringItem = "select VALOR_REGRAJEMAILS from DEF_MILEVEXEMAILS where NR_REGRAJEMAILS=1" & _
                                         " AND (ID_UTILIZADOR=" & myIDUserCorrente & ")"
 
-            ' Relies on the shared ClsSQL already being configured. CheckRulesOnExit sets it up,
-            ' and if it is Nothing the Catch returns False.
+            ClsSQL = New cSQL
+            ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
             myResultRS = ClsSQL.JExecuteSQL(tmpStringItem, True, False)
             If ClsSQL.ErrorDescription <> "" Then
                 ProcessError("PribeTec - CheckRulesOnEntrance", 0, ClsSQL.ErrorDescription, tmpStringItem, True)
@@ -261,8 +261,7 @@ Partial Module Principal
 
             Dim tmpQtosReg As Long = 0
 
-            ' Replaces the shared connection object on every call. CheckRulesOnEntrance then uses
-            ' whichever instance was set here last.
+            ' Replaces the shared connection object on every call.
             ClsSQL = New cSQL
             ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
             mySQL = "SELECT ID_REGRAOUTLOOK FROM REGRAS_MILEVEXEMAILS " & _

@@ -564,6 +564,10 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Property ReminderMinutesBeforeStart As Integer
         Public Property ReminderPlaySound As Boolean
         Public Property BusyStatus As OlBusyStatus
+        Public Property AllDayEvent As Boolean
+        Public Property IsOnlineMeeting As Boolean
+        Public Property ResponseRequested As Boolean = True
+        Public Property MeetingStatus As Integer
 
         Public Sub New(Optional app As Application = Nothing)
             Application = app
@@ -774,6 +778,14 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
 
         Public Event Activate As ExplorerEvents_10_CloseEventHandler
+
+        ''' <summary>Shows a folder in the window.</summary>
+        Public Sub SelectFolder(Folder As MAPIFolder)
+            CurrentFolder = Folder
+        End Sub
+
+        Public Sub ShowPane(Pane As Integer, Visible As Boolean)
+        End Sub
 
         ''' <summary>Host side: the window comes to the front.</summary>
         Public Sub HostActivate()

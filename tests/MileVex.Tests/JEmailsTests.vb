@@ -1,0 +1,52 @@
+Imports NUnit.Framework
+Imports System.Windows.Forms
+Imports JEmails = Selnefen.MileVex.JEmails
+Imports Outlook = Microsoft.Office.Interop.Outlook
+
+' 032 JEmails, the older e-mail filing library, called as the add-in's .2 version called it: the
+' rules' state, the users' entrance rules and the holidays put in Outlook's calendar.
+<TestFixture>
+Public Class JEmailsTests
+    Inherits TestBase
+
+    Private App As New Outlook.Application()
+
+    <OneTimeSetUp>
+    Public Sub Start()
+        Assert.IsTrue(JEmails.Principal.Fill_ProgramProperties())
+        JEmails.Principal.myApp = App
+    End Sub
+
+    <Test>
+    Public Sub StateOfTheRules_IsReadBackAsItWasWritten()
+        JEmails.Principal.SetStateRegras(False)
+        Assert.IsFalse(JEmails.Principal.GetStateRegras())
+        JEmails.Principal.SetStateRegras(True)
+        Assert.IsTrue(JEmails.Principal.GetStateRegras())
+    End Sub
+
+    <Test>
+    Public Sub RulesOnEntrance_AreOnForAUserWhoseSettingIsOne_AndOffOtherwise()
+        Exec("INSERT INTO DEF_MILEVEXEMAILS (ID_UTILIZADOR, NR_REGRAJEMAILS, VALOR_REGRAJEMAILS) VALUES (3201, 1, 1), (3202, 1, 0)")
+        Assert.IsTrue(JEmails.Principal.CheckRulesOnEntrance(3201))
+        Assert.IsFalse(JEmails.Principal.CheckRulesOnEntrance(3202))
+    End Sub
+
+    <Test>
+    Public Sub Holidays_OfThisYearAndTheNext_BecomeAppointments_OnlyOnce()
+        Dim years As String = Today.Year & "/" & (Today.Year + 1)
+        Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Selnefen\Milevex")
+            key.DeleteValue("MilevexEmails_" & years, False)
+        End Using
+        Exec("INSERT INTO J_FERIADOS (DATA, DES, TIPO) VALUES ('" & Today.Year & "-12-25', 'Natal', 'N'), ('" & (Today.Year + 1) & "-06-13', 'Santo Antonio', 'L'), ('2001-01-01', 'Ano novo', 'N')")
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        JEmails.Principal.TrataFeriados()
+        JEmails.Principal.TrataFeriados()
+        t.Stop()
+        Dim calendar = App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar).Items.Cast(Of Outlook.AppointmentItem).ToList()
+        Assert.AreEqual({"Feriado Nacional - Natal", "Feriado Local - Santo Antonio"}, calendar.Select(Function(a) a.Subject).ToArray())
+        Assert.AreEqual({True, False}, calendar.Select(Function(a) a.AllDayEvent).ToArray())
+        Assert.AreEqual(New Date(Today.Year, 12, 25), calendar(0).Start)
+    End Sub
+
+End Class
