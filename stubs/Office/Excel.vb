@@ -318,15 +318,11 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Enum XlBorderWeight
-        xlHairline = 1
         xlThin = 2
-        xlMedium = -4138
-        xlThick = 4
     End Enum
 
     Public Enum XlColorIndex
         xlColorIndexAutomatic = -4105
-        xlColorIndexNone = -4142
     End Enum
 
 End Namespace

@@ -275,12 +275,6 @@ Namespace Microsoft.Office.Interop.Outlook
             _list = list.ToList()
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _list.GetEnumerator()
         End Function
@@ -384,15 +378,6 @@ Namespace Microsoft.Office.Interop.Outlook
             Next
             Return result
         End Function
-
-        ''' <summary>Orders the items by a property ("[Start]" or "Start").</summary>
-        Public Sub Sort([Property] As String, Optional Descending As Object = False)
-            Dim name As String = [Property].Trim("["c, "]"c)
-            Dim sorted = _list.OrderBy(Function(i) CallByName(i, name, CallType.Get)).ToList()
-            If CBool(Descending) Then sorted.Reverse()
-            _list.Clear()
-            _list.AddRange(sorted)
-        End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _list.ToList().GetEnumerator()
