@@ -13,10 +13,6 @@ Public Class EmailFilingTests
 
     Private App As Outlook.Application
 
-    Private Shared Function Cifra(text As String) As String
-        Return "'" & MileVex.JGWFLib.M_Cifrar.Cifrar(text).Replace("'", "''") & "'"
-    End Function
-
     <OneTimeSetUp>
     Public Sub Seed()
         Exec("INSERT INTO PESSOAS (ID_PESSOA, NOME, EMAIL) VALUES (2201, " & Cifra("Ana Filipa") & ", 'ana@escritorio.example'), (2202, " & Cifra("Cliente Correio") & ", 'geral@cliente.example')")
@@ -69,10 +65,7 @@ Public Class EmailFilingTests
 
         Dim id As Integer = CInt(Scalar("SELECT ID_EMAIL FROM EMAILS WHERE ASSUNTO = 'Peticao inicial'"))
         Assert.AreEqual(1, Count("SELECT COUNT(*) FROM EMAILS E INNER JOIN ACTOS A ON E.ID_DET = A.ID_DET WHERE E.ID_EMAIL = " & id & " AND A.ID_PROC = 2201 AND E.ENVIADO = 0 AND E.DE_ENDERECO = 'juiz@tribunal.example'"))
-        Dim docs = New List(Of String)
-        Using cn = Cnn(), cmd As New System.Data.SqlClient.SqlCommand("SELECT D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " ORDER BY D.ID_DOC", cn), r = cmd.ExecuteReader()
-            While r.Read() : docs.Add(r.GetString(0)) : End While
-        End Using
+        Dim docs = Column("SELECT D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " ORDER BY D.ID_DOC")
         Assert.AreEqual(2, docs.Count)
         Assert.AreEqual("%PDF-1.4 peticao", File.ReadAllText(Principal.PP.DocPath & docs(0)))
         StringAssert.Contains("Subject: Peticao inicial", File.ReadAllText(Principal.PP.DocPath & docs(1)))

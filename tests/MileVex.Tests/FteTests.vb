@@ -9,10 +9,6 @@ Imports MileVex.FTE
 Public Class FteTests
     Inherits TestBase
 
-    Private Shared Function Cifra(text As String) As String
-        Return "'" & MileVex.JGWFLib.M_Cifrar.Cifrar(text).Replace("'", "''") & "'"
-    End Function
-
     <OneTimeSetUp>
     Public Sub Seed()
         Exec("INSERT INTO PESSOAS (ID_PESSOA, NOME, NUMCONT, MORADA, LOCALIDADE, CPDESC, EMAIL) VALUES (2001, " & Cifra("Sociedade Teste") & ", " & Cifra("509000001") & ", " & Cifra("Rua Nova 1") & ", " & Cifra("Lisboa") & ", '1200-001 Lisboa', 'geral@teste.example'), " &

@@ -15,9 +15,8 @@ Public Class OutlookAddInTests
 
     <OneTimeSetUp>
     Public Sub StartAddIn()
-        Dim cifra = Function(text As String) "'" & MileVex.JGWFLib.M_Cifrar.Cifrar(text).Replace("'", "''") & "'"
-        Exec("INSERT INTO PESSOAS (ID_PESSOA, NOME, EMAIL) VALUES (3001, " & cifra("Rita Sousa") & ", 'rita@escritorio.example'), (3002, " & cifra("Lopes Lda") & ", 'geral@lopes.example')")
-        Exec("INSERT INTO UTILIZA (ID_UTILIZA, ID_PESSOA, EMAIL1, INACTIVO, LOGIN, PASSWORD) VALUES (3001, 3001, 'rita@escritorio.example', 0, 'rita', " & cifra("Segredo1") & ")")
+        Exec("INSERT INTO PESSOAS (ID_PESSOA, NOME, EMAIL) VALUES (3001, " & Cifra("Rita Sousa") & ", 'rita@escritorio.example'), (3002, " & Cifra("Lopes Lda") & ", 'geral@lopes.example')")
+        Exec("INSERT INTO UTILIZA (ID_UTILIZA, ID_PESSOA, EMAIL1, INACTIVO, LOGIN, PASSWORD) VALUES (3001, 3001, 'rita@escritorio.example', 0, 'rita', " & Cifra("Segredo1") & ")")
         Exec("INSERT INTO GR_UTIL (ID_GRUPO, ID_UTILIZA) VALUES (3001, 3001)")
         Exec("INSERT INTO ADV (ID_ADV, ID_PESSOA, INACTIVO) VALUES (3001, 3001, 0)")
         Exec("INSERT INTO R_GRU_PR (ID_GRUPO, ID_PRIV) VALUES (3001, 13)")
@@ -116,10 +115,7 @@ Public Class OutlookAddInTests
 
         Dim id = Scalar("SELECT E.ID_EMAIL FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Nota de honorarios' AND T.ID_PASTA = 3001 AND E.ENVIADO = 1")
         Assert.IsNotNull(id)
-        Dim docs As New List(Of String)
-        Using cn = Cnn(), cmd As New System.Data.SqlClient.SqlCommand("SELECT D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " ORDER BY D.ID_DOC", cn), r = cmd.ExecuteReader()
-            While r.Read() : docs.Add(r.GetString(0)) : End While
-        End Using
+        Dim docs = Column("SELECT D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " ORDER BY D.ID_DOC")
         Assert.AreEqual(2, docs.Count)
         Assert.AreEqual("Honorarios de dezembro", File.ReadAllText(Principal.PP.DocPath & docs(0)))
         StringAssert.Contains("Subject: Nota de honorarios", File.ReadAllText(Principal.PP.DocPath & docs(1)))

@@ -42,6 +42,20 @@ Public Module TestDb
         End Using
     End Function
 
+    ''' <summary>The first column of every row, as text.</summary>
+    Public Function Column(sql As String) As List(Of String)
+        Dim values As New List(Of String)
+        Using cn = Cnn(), cmd As New System.Data.SqlClient.SqlCommand(sql, cn), r = cmd.ExecuteReader()
+            While r.Read() : values.Add(r.GetString(0)) : End While
+        End Using
+        Return values
+    End Function
+
+    ''' <summary>Text as M_Cifrar enciphers it, quoted for SQL, as the programs keep names.</summary>
+    Public Function Cifra(text As String) As String
+        Return "'" & MileVex.JGWFLib.M_Cifrar.Cifrar(text).Replace("'", "''") & "'"
+    End Function
+
     Public Function DataFolder() As String
         Return New Util.o.GenericLib.Registry().Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", "RemotePath")
     End Function
