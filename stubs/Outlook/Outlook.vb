@@ -151,17 +151,15 @@ Namespace Microsoft.Office.Interop.Outlook
         Friend Sub New(app As Application)
             Application = app
             Dim store As MAPIFolder = Folders.Add("Mailbox")
-            For Each f In {New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderInbox, "Inbox"),
-                           New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderSentMail, "Sent Items"),
-                           New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderCalendar, "Calendar"),
-                           New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderContacts, "Contacts"),
-                           New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderTasks, "Tasks"),
-                           New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderDrafts, "Drafts"),
-                           New KeyValuePair(Of OlDefaultFolders, String)(OlDefaultFolders.olFolderDeletedItems, "Deleted Items")}
-                _defaults(f.Key) = store.Folders.Add(f.Value)
-                If f.Key = OlDefaultFolders.olFolderCalendar Then _defaults(f.Key).DefaultMessageClass = "IPM.Appointment"
-                If f.Key = OlDefaultFolders.olFolderContacts Then _defaults(f.Key).DefaultMessageClass = "IPM.Contact"
-                If f.Key = OlDefaultFolders.olFolderTasks Then _defaults(f.Key).DefaultMessageClass = "IPM.Task"
+            For Each f In {Tuple.Create(OlDefaultFolders.olFolderInbox, "Inbox", "IPM.Note"),
+                           Tuple.Create(OlDefaultFolders.olFolderSentMail, "Sent Items", "IPM.Note"),
+                           Tuple.Create(OlDefaultFolders.olFolderCalendar, "Calendar", "IPM.Appointment"),
+                           Tuple.Create(OlDefaultFolders.olFolderContacts, "Contacts", "IPM.Contact"),
+                           Tuple.Create(OlDefaultFolders.olFolderTasks, "Tasks", "IPM.Task"),
+                           Tuple.Create(OlDefaultFolders.olFolderDrafts, "Drafts", "IPM.Note"),
+                           Tuple.Create(OlDefaultFolders.olFolderDeletedItems, "Deleted Items", "IPM.Note")}
+                _defaults(f.Item1) = store.Folders.Add(f.Item2)
+                _defaults(f.Item1).DefaultMessageClass = f.Item3
             Next
         End Sub
 
