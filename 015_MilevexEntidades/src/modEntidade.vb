@@ -20,12 +20,9 @@ Module modEntidade
         Try
             If clsSQLT.Go_SqlOpenConnection(_ConnectionString) AndAlso clsSQLT.Go_SqlCreateCommand(True) Then
                 If IdEnt = 0 Then
-                    Dim dr As SqlClient.SqlDataReader = clsSQLT.Go_ExecuteCommand("SELECT " & IIf(Tabela = "ENT", "MAX(ID_ENT)", "MIN(ID_ENT)") & " AS ID FROM " & Tabela, clsSQLT.sExecuteType.ExecuteReader)
-                    dr.Read()
-                    IdEnt = IIf(IsDBNull(dr("ID")), 0, dr("ID")) + IIf(Tabela = "ENT", 1, -1)
+                    IdEnt = (New clsSQLT).Go_GetNextValue(Tabela, "ID_ENT", IIf(Tabela = "ENT", "+", "-"))
                     If Tabela = "ENT" AndAlso IdEnt < 1 Then IdEnt = 1
                     If Tabela = "J_ENT" AndAlso IdEnt > -1 Then IdEnt = -1
-                    dr.Close()
                     SQLStr = "INSERT INTO " & Tabela & " (ID_ENT, " & String.Join(", ", Campos) & ") VALUES (@ID_ENT, @" & String.Join(", @", Campos) & ")"
                 Else
                     SQLStr = "UPDATE " & Tabela & " SET " & String.Join(", ", Campos.Select(Function(c) c & " = @" & c)) & " WHERE ID_ENT = @ID_ENT"
