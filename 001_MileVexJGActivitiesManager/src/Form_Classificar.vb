@@ -25,10 +25,10 @@ Public Class Form_Classificar
         End If
         If CancelClass = True Then
             Classificar(selectedActivitiesList, GetComboArrayValue(cmbClientes), GetComboArrayDescription(cmbClientes), GetComboArrayValue(cmbPCs), GetComboArrayValue(cmbPastas), GetComboArrayValue(cmbTarefas), GetComboArrayValue(cmbProcessos), GetComboArrayValue(cmbActos), chkCriarTarefaActo.Checked, 0, False, chkExecutarDiligencia.Checked, Trim(txtActividade.Text), 0, Trim(txtActividade.Text))
-            ' Notices run after classification but before Dispose, because they read this form's
+            ' Notices run after classification but before Close, because they read this form's
             ' combo selections.
             OpcoesGeraisActivas()
-            Call Dispose()
+            Call Close()
         End If
     End Sub
 
@@ -158,7 +158,7 @@ Public Class Form_Classificar
     End Sub
 
     Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
-        Call Dispose()
+        Call Close()
     End Sub
 
     Private Sub Form_Classificar_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -341,7 +341,7 @@ Public Class Form_Classificar
                     sql.JExecuteSQL(sSQL, True)
                     sql.SqlCloseConnection()
 
-                    Call Dispose()
+                    Call Close()
 
                 Else
                     MsgBox("Já existe um ficheiro com o mesmo nome!", vbExclamation, "Atenção")

@@ -11,14 +11,14 @@ Public Class Form_Delegar
     End Sub
 
     Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
-        Dispose()
+        Close()
     End Sub
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Try
-            ' With no performer picked, SelectedIndex is -1, so the Items lookup throws and the
-            ' empty Catch closes the dialog without delegating.
-            If MsgBox("Confirma a delegação da(s) actividade(s) seleccionada(s) para o executante " + CType(cmbExecutantes.Items(cmbExecutantes.SelectedIndex), ValueDescriptionPair).Description + " ?", vbQuestion + vbYesNo) = vbYes Then
+            ' With no performer picked (none, or the blank first item), the dialog closes without
+            ' delegating.
+            If GetComboArrayValue(cmbExecutantes) <> 0 AndAlso MsgBox("Confirma a delegação da(s) actividade(s) seleccionada(s) para o executante " + CType(cmbExecutantes.Items(cmbExecutantes.SelectedIndex), ValueDescriptionPair).Description + " ?", vbQuestion + vbYesNo) = vbYes Then
                 ' Hands over every activity in selectedActivitiesList, though the labels show only
                 ' selectedActivity.
                 M_DatabaseIO.Delegar(CLng(CType(cmbExecutantes.Items(cmbExecutantes.SelectedIndex), ValueDescriptionPair).Value), Trim(cmbExecutantes.Text), M_DatabaseIO.selectedActivitiesList, 0L, False)
@@ -27,6 +27,6 @@ Public Class Form_Delegar
         End Try
 
         ' Runs alike after a yes, a no or an exception.
-        Dispose()
+        Close()
     End Sub
 End Class

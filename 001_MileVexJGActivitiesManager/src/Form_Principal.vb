@@ -61,6 +61,7 @@ Public Class Form_Principal
             ' clear the selection underneath it.
             Timer1.Enabled = False
             Form_Classificar.ShowDialog()
+            Form_Classificar.Dispose()
             ' The executant chosen before the dialog is put back, and LoadExecutantes reselects it
             ' so the refreshed grid shows the same person's activities.
             theStartupID_UTILIZA = theOldExecID
@@ -95,6 +96,7 @@ Public Class Form_Principal
 
             Timer1.Enabled = False
             Form_Delegar.ShowDialog()
+            Form_Delegar.Dispose()
             theStartupID_UTILIZA = theOldExecID
             selectedActivity = 0
             totSelectedActivities = 0
@@ -107,7 +109,7 @@ Public Class Form_Principal
         End Try
     End Sub
 
-    Private Sub DataGridViewActivities_CellContentDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewActivities.CellContentDoubleClick
+    Private Sub DataGridViewActivities_CellContentDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewActivities.CellDoubleClick
         Dim theFULLPATH As String = ""
 
         If (DataGridViewActivities.Rows.Count > 0 And DataGridViewActivities.SelectedRows.Count > 0) Then

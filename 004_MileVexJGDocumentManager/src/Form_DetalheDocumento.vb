@@ -11,11 +11,11 @@ Public Class Form_DetalheDocumento
     Private theDOC_TIPO As String
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     ''' <summary>

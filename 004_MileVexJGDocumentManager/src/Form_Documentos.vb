@@ -311,7 +311,7 @@ Public Class Form_Documentos
 
     End Sub
 
-    Private Sub DataGridViewDocuments_CellContentDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewDocuments.CellContentDoubleClick
+    Private Sub DataGridViewDocuments_CellContentDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewDocuments.CellDoubleClick
 
         Try
 

@@ -761,6 +761,7 @@ Public Module M_DatabaseIO
             dbDataReader = ClsSQL.JExecuteSQL(sSQL)
             If ClsSQL.ErrorNumber = 0 Then
                 Do While dbDataReader.Read
+                    If theID_UTILIZA > 0 AndAlso dbDataReader.Item("ID_UTILIZA") <> theID_UTILIZA Then Continue Do
                     tot_Documents = tot_Documents + 1
                     ReDim Preserve lst_Documents(tot_Documents)
                     With lst_Documents(tot_Documents)
@@ -1683,6 +1684,7 @@ Public Module M_DatabaseIO
             ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, INTEGRATEDSECURITY)
             For theI = 1 To theM
                 closeAll = False
+                theID_DET = 0
                 theJ = 0
 TryAJAIPD:
                 theID_DOC = 0

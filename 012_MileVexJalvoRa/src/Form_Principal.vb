@@ -12,6 +12,9 @@ Public Class Form_Principal
     End Sub
 
     Private Sub Form_Principal_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Under Mono, showing the window from the tray recreates it and raises Load again: the
+        ' workflows already run once the timer is on.
+        If Timer1.Enabled Then Exit Sub
         'Log
         Call Go_Log("Form_Principal_Load", "START", "JalvoRa_TESTE")
 

@@ -66,14 +66,14 @@ Public Class Form_Regra
                 Gravar()
 
 
-                ' Dispose closes the dialog. selectedID_REGRA still holds the ID set by Gravar.
-                Me.Dispose()
+                ' Close ends the dialog. selectedID_REGRA still holds the ID set by Gravar.
+                Me.Close()
             End If
         End If
     End Sub
 
     Private Sub btnCancelar_Click(sender As Object, e As System.EventArgs) Handles btnCancelar.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub Form_Regra_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load

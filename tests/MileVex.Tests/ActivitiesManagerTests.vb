@@ -2,7 +2,8 @@ Imports NUnit.Framework
 Imports MileVex.JGWFLib.M_Main
 Imports MileVex.JGWFLib.M_DatabaseIO
 
-' 001 Activities Manager: the rename and send-back jobs through Form_Classificar's own handlers.
+' 001 Activities Manager: the rename and send-back jobs through Form_Classificar's own handlers, and
+' Delegar from the activities window.
 <TestFixture>
 Public Class ActivitiesManagerTests
 
@@ -46,6 +47,30 @@ Public Class ActivitiesManagerTests
         Assert.IsFalse(IO.File.Exists(PP.Paths.DocPreClassificados & "reprocessar6002.txt"))
         Assert.AreEqual(0, Scalar("SELECT COUNT(*) FROM WF_ACTIVITIES WHERE ID_GLOBAL_ACTIVITY = 6002"))
         IO.File.Delete(PP.Paths.DocPendentes & "reprocessar6002.TXT")
+    End Sub
+
+    <Test>
+    Public Sub Delegar_WithNoExecutantChosen_DelegatesNothing_AndTheListStaysUsable()
+        SelectNewActivity(6003, "oficio6003")
+        Using f As New MileVex.JGActivitiesManager.Form_Principal, boxes = AnswerMessageBoxes(Windows.Forms.DialogResult.Yes)
+            f.Show()
+            CType(Ctl(f, "dateIni"), Windows.Forms.DateTimePicker).Value = #12/1/2026#
+            Dim grid = CType(Ctl(f, "DataGridViewActivities"), Windows.Forms.DataGridView)
+            grid.ClearSelection()
+            grid.Rows.Cast(Of Windows.Forms.DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = "6003").Selected = True
+            Dim t As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   Dim d = Windows.Forms.Application.OpenForms.OfType(Of MileVex.JGActivitiesManager.Form_Delegar).FirstOrDefault()
+                                   If d Is Nothing OrElse Not d.Visible Then Return
+                                   t.Stop()
+                                   Handle(d, "btnOK_Click")
+                               End Sub
+            t.Start()
+            Handle(f, "btnDelegar_Click")
+            Assert.IsTrue(f.Enabled, "the activities window stays disabled after the dialog")
+        End Using
+        Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM WF_ACTIVITIES WHERE ID_ACTIVITY = 6003"))
+        Assert.AreEqual(0, Scalar("SELECT CLASSIFICADO FROM WF_ACTIVITIES WHERE ID_GLOBAL_ACTIVITY = 6003"))
     End Sub
 
 End Class

@@ -55,16 +55,43 @@ Public Class DocumentManagerTests
         CollectionAssert.AreEquivalent({"Contrato 7001", "Contrato 7003"}, found)
     End Sub
 
+    Private Shared Sub ChooseExecutant(f As Form, id As Long)
+        Dim cmb = CType(Ctl(f, "cmbExecutantes"), ComboBox)
+        cmb.SelectedIndex = cmb.Items.Cast(Of ValueDescriptionPair).ToList().FindIndex(Function(v) CLng(v.Value) = id)
+    End Sub
+
     <Test>
-    Public Sub DocumentDetail_ListsTheFoldersDynamicFields()
-        Using f As New MileVex.JGDocumentManager.Form_DetalheDocumento
-            f.InitForm(7001, 7001, "a.pdf", 1, "Ana", Format(Today, "yyyy-MM-dd"), "Contrato 7001", "Contrato")
+    Public Sub SearchByExecutant_FindsOnlyTheirDocuments()
+        Assert.AreEqual(3, Search(Sub(f) ChooseExecutant(f, 1)).Count)
+        CollectionAssert.IsEmpty(Search(Sub(f) ChooseExecutant(f, 2)))
+    End Sub
+
+    <Test>
+    Public Sub DocumentDetail_FromTheList_ShowsTheFoldersDynamicFields_AndClosesBackToIt()
+        Dim rows As Dictionary(Of String, String) = Nothing
+        Using f As New MileVex.JGDocumentManager.Form_Documentos
             f.Show()
-            Dim rows = CType(Ctl(f, "DataGridViewDocument"), DataGridView).Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value), Function(r) CStr(r.Cells(1).Value))
-            Assert.AreEqual("Joana Reis", rows("Gestor de conta"))
-            Assert.AreEqual("P010", rows("Nº Pasta"))
-            Assert.AreEqual("Cliente SA", rows("Nome"))
+            Ctl(f, "txtNomeCliente").Text = "Cliente SA"
+            Handle(f, "cmdCriterios_Click")
+            Dim grid = CType(Ctl(f, "DataGridViewDocuments"), DataGridView)
+            grid.ClearSelection()
+            Dim row = grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(3).Value) = "Contrato 7001")
+            row.Selected = True
+            Dim t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   Dim d = Application.OpenForms.OfType(Of MileVex.JGDocumentManager.Form_DetalheDocumento).FirstOrDefault()
+                                   If d Is Nothing OrElse Not d.Visible Then Return
+                                   t.Stop()
+                                   rows = CType(Ctl(d, "DataGridViewDocument"), DataGridView).Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CStr(r.Cells(0).Value), Function(r) CStr(r.Cells(1).Value))
+                                   Handle(d, "btnOK_Click")
+                               End Sub
+            t.Start()
+            CallMember(f, "DataGridViewDocuments_CellContentDoubleClick", grid, New DataGridViewCellEventArgs(3, row.Index))
+            Assert.IsTrue(f.Enabled, "the search window stays disabled after the detail")
         End Using
+        Assert.AreEqual("Joana Reis", rows("Gestor de conta"))
+        Assert.AreEqual("P010", rows("Nº Pasta"))
+        Assert.AreEqual("Cliente SA", rows("Nome"))
     End Sub
 
 End Class

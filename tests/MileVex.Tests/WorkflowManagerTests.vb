@@ -67,13 +67,28 @@ Public Class WorkflowManagerTests
                                    t.Stop()
                                    opened = regra.selectedID_REGRA
                                    openedDes = Ctl(regra, "txtDES").Text
-                                   regra.Close()
+                                   Handle(regra, "btnCancelar_Click")
                                End Sub
             t.Start()
             Handle(f, "btnEditar_Click")
+            Assert.IsTrue(f.Enabled, "the rules list stays disabled after the rule window")
         End Using
         Assert.AreEqual(id, opened)
         Assert.AreEqual("Regra 8002", openedDes)
+    End Sub
+
+    <Test>
+    Public Sub ShowingTheWindowFromTheTray_DoesNotStartTheWorkflowsAgain()
+        Using f As New MileVex.JalvoRa.Form_Principal
+            f.Show()
+            Dim running As Object = Scalar("SELECT COUNT(*) FROM WF_STATUS WHERE ACTIVO = 1")
+            Assert.GreaterOrEqual(CInt(running), 1)
+            Handle(f, "NotifyIcon1_Click")
+            Application.DoEvents()
+            Assert.IsTrue(f.Visible)
+            Assert.AreEqual(running, Scalar("SELECT COUNT(*) FROM WF_STATUS WHERE ACTIVO = 1"))
+            f.Close()
+        End Using
     End Sub
 
 End Class

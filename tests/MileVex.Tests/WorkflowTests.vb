@@ -42,10 +42,14 @@ Public Class WorkflowTests
     End Function
 
     <Test>
-    Public Sub Classificar_IntoFolder_CreatesTaskAndFilesTheDocument()
+    Public Sub Classificar_TwoIntoFolder_CreatesATaskEachAndFilesTheDocuments()
+        NewActivity(5007, "anexo5007.pdf")
         Dim idx As Long = NewActivity(5001, "peticao5001.pdf")
-        Classificar({idx, 0}, 1, "Cliente SA", 0, 10, 0, 0, 0, True, 0, True, 0, "Petição inicial", 0, "Preparar petição")
+        Dim idx2 As Long = Enumerable.Range(1, CInt(totWF_Activities)).Single(Function(i) lstWF_Activities(i).theID_GLOBAL_ACTIVITY = 5007)
+        Classificar({idx, idx2, 0}, 1, "Cliente SA", 0, 10, 0, 0, 0, True, 0, True, 0, "Petição inicial", 0, "Preparar petição")
 
+        Assert.AreEqual(1, Scalar("SELECT CLASSIFICADO FROM WF_ACTIVITIES WHERE ID_GLOBAL_ACTIVITY = 5007"))
+        Assert.IsFalse(IO.File.Exists(PP.Paths.DocPreClassificados & "anexo5007.pdf"))
         Assert.AreEqual(1, Scalar("SELECT CLASSIFICADO FROM WF_ACTIVITIES WHERE ID_GLOBAL_ACTIVITY = 5001"))
         Assert.AreEqual("TAREFAS", Scalar("SELECT TABELA FROM WF_ACTIVITIES WHERE ID_GLOBAL_ACTIVITY = 5001"))
         Dim idTarefa = Scalar("SELECT ID_CAMPO FROM WF_ACTIVITIES WHERE ID_GLOBAL_ACTIVITY = 5001")
