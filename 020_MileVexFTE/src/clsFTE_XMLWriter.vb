@@ -503,10 +503,12 @@ Public Class clsFTE_XMLWriter
             With writer
                 .WriteStartElement("cac:AccountingCustomerParty") '<AccountingCustomerParty>
                 .WriteStartElement("cac:Party") '<Party>
-                If myDataFTE.myEmail <> "" Then
+                ' The e-mail saved in the extra fields (EmailCliente), else the customer's own.
+                Dim myEmailCliente As String = IIf(Principal.CampoExtra_EmailCliente <> "", Principal.CampoExtra_EmailCliente, myDataFTE.myEmail)
+                If myEmailCliente <> "" Then
                     .WriteStartElement("cbc:EndpointID") '<cbc:EndpointID>
                     .WriteAttributeString("schemeID", "EM")
-                    .WriteString(Trim(myDataFTE.myEmail))
+                    .WriteString(Trim(myEmailCliente))
                     .WriteEndElement()  '</cbc:EndpointID>
                 End If
 

@@ -96,7 +96,7 @@ Module modEntrada
                         Case "ID_PESSOA"
                             .Escritor_Nome = Get_Text(o("PNOME")) : .Escritor_Morada = Get_Text(o("MORADA"))
                             .Escritor_Localidade = Get_Text(o("LOCALIDADE")) : .Escritor_NContribuinte = Get_Text(o("NUMCONT"))
-                            .Escritor_CPostal = o("CPDESC") : .Escritor_Email = o("EMAIL")
+                            .Escritor_CPostal = o("CPDESC") : .Escritor_Email = Get_Text(o("EMAIL"))
                         Case "IBAN" : .myIBAN = o("VALOR")
                         Case "BANCO" : .myBANCO = o("VALOR")
                         Case "SWIFT" : .mySWIFT = o("VALOR")

@@ -87,7 +87,7 @@ Public Class Form_Main
                                        myFileName, SafTPtBase.TotalDocs, SafTPtBase.TotalDebit,
                                        SafTPtBase.TotalCredit, SafTPtBase.TotalSemIVA,
                                        SafTPtBase.TotalIVA, SafTPtBase.TotalComIVA, 1, 0, 0.0, 0.0, 0.0,
-                                       File.ReadAllText(myDir & myFileName))
+                                       File.ReadAllText(myDir & myFileName, System.Text.Encoding.GetEncoding(1252)))
                                Else
                                 Gravar_SAFT_Export(PP.ID_Utilizador,
                                        Format(Now.Date, "yyyy-MM-dd"),
@@ -97,7 +97,7 @@ Public Class Form_Main
                                       myFileName, SafTPtBase.TotalDocs, SafTPtBase.TotalDebit,
                                       SafTPtBase.TotalCredit, SafTPtBase.TotalSemIVA,
                                       SafTPtBase.TotalIVA, SafTPtBase.TotalComIVA, 0, 0, 0.0, 0.0, 0.0,
-                                      File.ReadAllText(myDir & myFileName))
+                                      File.ReadAllText(myDir & myFileName, System.Text.Encoding.GetEncoding(1252)))
                             End If
                         Catch ex As Exception
                         End Try
@@ -189,7 +189,7 @@ Public Class Form_Main
                                       SafTPtBase.TotalIVA, SafTPtBase.TotalComIVA, 1, SAFTPT_104.WorkingDocuments.NumberOfEntries,
                                       auxTotDEBITO_WorkingDocuments, auxTotCREDITO_WorkingDocuments,
                                       SAFTPT_104.WorkingDocuments.TotalIVA,
-                                      File.ReadAllText(myDir & myFileName))
+                                      File.ReadAllText(myDir & myFileName, System.Text.Encoding.GetEncoding(1252)))
                             Else
                                 Gravar_SAFT_Export(PP.ID_Utilizador,
                                        Format(Now.Date, "yyyy-MM-dd"),
@@ -201,7 +201,7 @@ Public Class Form_Main
                                       SafTPtBase.TotalIVA, SafTPtBase.TotalComIVA, 0, SAFTPT_104.WorkingDocuments.NumberOfEntries,
                                       auxTotDEBITO_WorkingDocuments, auxTotCREDITO_WorkingDocuments,
                                       SAFTPT_104.WorkingDocuments.TotalIVA,
-                                      File.ReadAllText(myDir & myFileName))
+                                      File.ReadAllText(myDir & myFileName, System.Text.Encoding.GetEncoding(1252)))
                             End If
                         Catch ex As Exception
                             ' A failure here is logged but does not stop the success message.

@@ -117,14 +117,12 @@ Public Class ClassSaphetyApi
             ' TOKEN is inside DATA
             Dim jsonResponse As JObject = JObject.Parse(content)
 
-            ' HTTP 200 alone makes this return True, even when IsValid is false. In that case
-            ' _token keeps its earlier value, which is Nothing on a new instance, so callers also
-            ' check the stored token for Nothing.
+            ' Only a valid answer logs in; a refused one leaves _token as it was, Nothing on a new
+            ' instance.
             If Convert.ToBoolean(jsonResponse("IsValid")) Then
                 _token = CType(jsonResponse("Data"), String)
+                success = True
             End If
-
-            success = True
 
         End If
 
@@ -151,10 +149,9 @@ Public Class ClassSaphetyApi
                 Principal.KeepToken = thetoken.Token
             Else
                 MessageBox.Show("Falha na autenticação.")
+                Return HttpStatusCode.Unauthorized
             End If
 
-            ' If this login failed, KeepToken still holds any token from an earlier login, and the
-            ' send below uses it.
             If Principal.KeepToken Is Nothing Then
                 MessageBox.Show("Falha na autenticação.")
 
@@ -236,10 +233,9 @@ Public Class ClassSaphetyApi
                                     theTipo = "D"
                                 End If
                             End If
-                            ' The XML record is saved with id 0, and its série and number come
-                            ' from the file name. The PDF path saves the real ID_DOCFACTURACAO
-                            ' instead.
-                            Principal.TrataGravaDocFactApi(0, theTipo, theNome, theNumero, theDocumentId, "xml", myDataSource, myDataBase, myUserName, myPassword, myIntegratedSecurity)
+                            ' The XML record is saved with the document's ID_DOCFACTURACAO, as the
+                            ' PDF path saves it; its série and number come from the file name.
+                            Principal.TrataGravaDocFactApi(myIDDocument, theTipo, theNome, theNumero, theDocumentId, "xml", myDataSource, myDataBase, myUserName, myPassword, myIntegratedSecurity)
 
                             ' FunctionResult is passed ByVal, so the caller never sees this text.
                             FunctionResult = "O seu pedido foi concluída sem erros."

@@ -20,7 +20,7 @@ Public Class BaseLibrariesTests
     Public Sub JCifraSQL_Cifra_EncodesWithMarker_AndDecodesBack()
         Dim encoded As String = JCifraSQL.UserDefinedFunctions.Cifra("Maria Lopes").Value
         StringAssert.EndsWith("@@", encoded)
-        Assert.AreNotEqual("Maria Lopes@@", encoded)
+        Assert.AreEqual(MileVex.JGWFLib.M_Cifrar.Cifrar("Maria Lopes"), encoded, "the programs' Cifrar")
         Assert.AreEqual("Maria Lopes", JCifraSQL.UserDefinedFunctions.Cifra(encoded).Value)
     End Sub
 

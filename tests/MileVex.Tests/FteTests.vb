@@ -50,8 +50,8 @@ Public Class FteTests
         Return xml.SelectNodes(xpath, ns).Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray()
     End Function
 
-    ''' <summary>Stores the fields through the form (answer Yes), with a contract number and a due date.</summary>
-    Private Sub Save(contract As String)
+    ''' <summary>Stores the fields through the form (answer Yes), with a contract number, a due date and, if given, the customer's e-mail.</summary>
+    Private Sub Save(contract As String, Optional email As String = Nothing)
         Fill_ProgramProperties()
         Assert.IsTrue(modEntrada.Go_LoadDocumentFTE("FT", 2001))
         Dim t = AnswerMessageBoxes(DialogResult.Yes)
@@ -63,6 +63,7 @@ Public Class FteTests
                                  DirectCast(Ctl(f, "TxtNrContrato"), TextBox).Text = contract
                                  DirectCast(Ctl(f, "CHKDataVencimento"), CheckBox).Checked = True
                                  DirectCast(Ctl(f, "DTPDataVencimento"), DateTimePicker).Value = New Date(2026, 12, 31)
+                                 If email IsNot Nothing Then Ctl(f, "TXTEmailCliente").Text = email
                                  Handle(f, "BtnGuardar_Click")
                              End Sub
         act.Start()
@@ -100,6 +101,14 @@ Public Class FteTests
         Assert.AreEqual("CT-B", Scalar("SELECT VALOR FROM R_FTE WHERE NOME = 'NrContrato'"))
         Assert.AreEqual("2026-12-31", Scalar("SELECT VALOR FROM R_FTE WHERE NOME = 'DataVencimento'"))
         Exec("DELETE FROM R_FTE")
+    End Sub
+
+    <Test>
+    Public Sub CustomerEmailTypedInTheForm_IsTheOneWritten()
+        Save("CT-E", "compras@cliente.example")
+        Dim xml = Run("FT", 2001, DialogResult.No, "Invoice_T20_7.xml")
+        Exec("DELETE FROM R_FTE")
+        Assert.AreEqual({"compras@cliente.example"}, Text(xml, "//cac:AccountingCustomerParty//cbc:EndpointID"))
     End Sub
 
     <Test>

@@ -14,7 +14,7 @@ Public Class RestApiTests
     Public Sub Seed()
         Exec("INSERT INTO CLIENTES (ID_CLIENTE, ID_PESSOA, NUMERO) VALUES (3101, NULL, 'C3101')")
         Exec("INSERT INTO FACTURACAO (ID_FACTURACAO, ID_DOCFACTURACAO, ID_CLIENTE, TIPO, SERIE, NRDOC, DATA, NCONTRIBUINTE, NOME, TOTALSEMIVAIRS, TOTALIVA, TOTALCOMIVAIRS, ESCRITOR_NCONTRIBUINTE) " &
-             "VALUES (3101, 3101, 3101, 'F', 'R31', 5, '2026-12-01', '509003101', 'Cliente R', 100, 23, 123, '500003101')")
+             "VALUES (3101, 3101, 3101, 'F', 'R31', 5, '2026-12-01', '509003101', " & Cifra("Cliente R") & ", 100, 23, 123, '500003101')")
         Exec("INSERT INTO CONTACTOS (IDCONTACTO, NOME, EMAIL, DOCSFACTURACAO) VALUES (3101, 'Contas', 'contas@r.example', '1011')")
         Exec("INSERT INTO R_CONTACTOS_CLIENTES (IDCONTACTO, ID_CLIENTE) VALUES (3101, 3101)")
     End Sub
@@ -62,7 +62,8 @@ Public Class RestApiTests
                                End Sub)
         Dim outbound As String = CStr(Scalar("SELECT OUTBOUNDID FROM DOCFACTAPI WHERE ID_DOCFACTURACAO = 3101 AND TIPO = 'F' AND TIPOFICHEIRO = 'pdf'"))
         Assert.That(outbound, Does.Match("^[0-9a-f-]{36}$"))
-        Assert.AreEqual({"R31", "5"}, {CStr(Scalar("SELECT SERIE FROM DOCFACTAPI WHERE ID_DOCFACTURACAO = 3101")), CStr(Scalar("SELECT NRDOC FROM DOCFACTAPI WHERE ID_DOCFACTURACAO = 3101"))})
+        Assert.AreEqual({"R31", "5"}, {CStr(Scalar("SELECT SERIE FROM DOCFACTAPI WHERE ID_DOCFACTURACAO = 3101 AND TIPOFICHEIRO = 'pdf'")), CStr(Scalar("SELECT NRDOC FROM DOCFACTAPI WHERE ID_DOCFACTURACAO = 3101 AND TIPOFICHEIRO = 'pdf'"))})
+        Assert.AreEqual("Cliente R", Principal.myAuxUploadDoc.myNomeCliente, "the recipient's name as the suite stores it")
         Dim state As String = Messages.First(Function(m) m.StartsWith("Estado: "))
         StringAssert.Contains("""DocumentNumber"": ""5""", state)
         StringAssert.Contains("""DocumentStatus"": ""Sent""", state)
@@ -81,22 +82,30 @@ Public Class RestApiTests
                                    WaitFor(Function() Messages.Where(Function(m) m.StartsWith("O seu pedido")).Count() = 2)
                                End Sub)
         Assert.AreEqual({"O seu pedido foi concluída sem erros.", "O seu pedido apresenta erros, não foi submetido."}, Messages.Where(Function(m) m.StartsWith("O seu pedido")).ToArray())
-        Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM DOCFACTAPI WHERE SERIE = 'X31' AND NRDOC = '9' AND TIPOFICHEIRO = 'xml'"))
+        Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM DOCFACTAPI WHERE ID_DOCFACTURACAO = 3101 AND SERIE = 'X31' AND NRDOC = '9' AND TIPOFICHEIRO = 'xml'"))
         Assert.AreEqual(0, Scalar("SELECT COUNT(*) FROM DOCFACTAPI WHERE SERIE = 'X32'"))
     End Sub
 
     <Test>
-    Public Sub WrongApiPassword_GetsNoToken()
+    Public Sub WrongApiPassword_GetsNoToken_AndSendsNothing()
         Dim api As New ClassSaphetyApi
-        api.GetTokenAsync("suporte@escritorio.example", "Errada").Wait()
+        Assert.IsFalse(api.GetTokenAsync("suporte@escritorio.example", "Errada").Result)
         Assert.IsNull(api.Token)
+        ' A token of an earlier login, as the program keeps it.
+        api.GetTokenAsync("suporte@escritorio.example", "Segredo1").Wait()
+        Principal.KeepToken = api.Token
+        Dim xml As New Xml.XmlDocument
+        xml.LoadXml("<Invoice xmlns:cbc=""urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2""><cbc:CompanyID>PT500003101</cbc:CompanyID></Invoice>")
         Exec("INSERT INTO DOCFACTAPI (TIPO, ID_DOCFACTURACAO, SERIE, NRDOC, OUTBOUNDID, TIPOFICHEIRO) VALUES ('F', 3101, 'R31', '5', 'x', 'pdf')")
         RunProgram("Errada", Sub(f)
+                                 Dim send = New ClassSaphetyApi().SendFileCIUSPTAsync(xml, "FT_X33_9.xml", "INVOICE", "PT500003101", myUserAuthentication, myPwdAuthentication, PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity, "")
+                                 WaitFor(Function() send.IsCompleted)
                                  Handle(f, "BtnPdfEstado_Click")
-                                 WaitFor(Function() Messages.Contains("Falha na autenticação."))
+                                 WaitFor(Function() Messages.Where(Function(m) m = "Falha na autenticação.").Count() = 2)
                              End Sub)
         Exec("DELETE FROM DOCFACTAPI WHERE OUTBOUNDID = 'x'")
-        Assert.Contains("Falha na autenticação.", Messages)
+        Assert.AreEqual({"Falha na autenticação.", "Falha na autenticação."}, Messages.ToArray())
+        Assert.AreEqual(0, Scalar("SELECT COUNT(*) FROM DOCFACTAPI WHERE SERIE = 'X33'"))
     End Sub
 
 End Class

@@ -85,6 +85,7 @@ Public Class SaftExportTests
         Assert.AreEqual({"RG A/1", "FT A/1", "2025-03-05", "1000.00"}, {Texts(xml, "Payment/PaymentRefNo")(0), Texts(xml, "Payment/Line/SourceDocumentID/OriginatingON")(0),
                                                                     Texts(xml, "Payment/Line/SourceDocumentID/InvoiceDate")(0), Texts(xml, "Payment/Line/CreditAmount")(0)})
         Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM SAFT_EXPORT WHERE DATAINICIO = '2025-03-01' AND NOME LIKE '%" & version.Replace(".", "") & "%'"))
+        StringAssert.Contains("artigo 9.º do CIVA", CStr(Scalar("SELECT CONTENT FROM SAFT_EXPORT WHERE DATAINICIO = '2025-03-01' AND NOME LIKE '%" & version.Replace(".", "") & "%'")))
     End Sub
 
     <Test>
