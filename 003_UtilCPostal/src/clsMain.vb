@@ -285,7 +285,6 @@ Public Class ClsMain
                 End If
 
                 '-------------------------
-                obj_UI_CPostal.Show()
                 obj_SplashScreen.LabSubTitle = "Aguarde um momento......"
                 obj_SplashScreen.ProgBarVal_Main = 6
                 obj_SplashScreen.ProgBarVal_SubMain = 0
@@ -306,8 +305,8 @@ Public Class ClsMain
                 obj_CCPostal_DAL = Nothing
 
             End Try
-            ' ShowDialog throws on a form that is already visible, so the form shown above
-            ' must be hidden first.
+            ' The picker is shown only here, modally: under Mono a form shown, hidden and then
+            ' shown with ShowDialog comes up disabled.
             obj_UI_CPostal.Visible = False
             ' Blocks until the user closes the picker. Errors raised while it is open are
             ' logged by the outer Catch.

@@ -144,6 +144,7 @@ Public Class ClsSelnefenMilevexEntidades
                             ' Mapa.XML holds exactly one Mapa element.
                             iFirstLevel = iFirstLevel + 1
                         Next
+                        AppMain.TreeViewTEnt.EndUpdate()
                     Next
                     AppMain.TreeViewTEnt.SelectedNode = AppMain.TreeViewTEnt.Nodes.Item(i)
                 End If

@@ -26,10 +26,8 @@ Public Class CPostalTests
                                    Dim form = Application.OpenForms.OfType(Of frmMain).FirstOrDefault()
                                    If form Is Nothing OrElse Not form.Visible OrElse Not form.Modal Then Return
                                    timer.Stop()
-                                   ' Mono's ShowDialog disables every open form, the dialog too once an
-                                   ' earlier test's window gave it focus before it was hidden.
-                                   form.Enabled = True
                                    Try
+                                       Assert.IsTrue(form.Enabled, "the dialog opens usable")
                                        onOpen(form)
                                    Catch ex As Exception
                                        failure = ex
