@@ -128,3 +128,9 @@ UPDATE UTILIZA SET LOGIN = 'ana', PASSWORD = NCHAR(16) + NCHAR(45) + NCHAR(38) +
 INSERT INTO GR_UTIL (ID_GRUPO, ID_UTILIZA) VALUES (1, 1)
 INSERT INTO R_GRU_PR (ID_GRUPO, ID_PRIV) VALUES (1, 13)
 GO
+-- Holidays (032's TrataFeriados makes them appointments of Outlook's calendar): national (N) and
+-- local (L) days of this year and the next.
+INSERT INTO J_FERIADOS (DATA, DES, TIPO) VALUES ('2026-12-25', 'Natal', 'N')
+INSERT INTO J_FERIADOS (DATA, DES, TIPO) VALUES ('2027-01-01', 'Ano Novo', 'N')
+INSERT INTO J_FERIADOS (DATA, DES, TIPO) VALUES ('2027-06-13', 'Santo Antonio', 'L')
+GO
