@@ -5,7 +5,9 @@
 ''' command line:
 '''   MilevexElsaTix.exe [ID_UTILIZA] [ID_CLIENTE of the requerente] [list of PROC ids "1,2,3"]
 ''' Without a list of cases the user picks the requerente and the cases (self-select). Shows the
-''' splash, then the wizard.
+''' splash, then the wizard. The program ends when its last window closes, as a Visual Basic
+''' program set to shut down after all its forms: a confirmed export opens the exported-batches
+''' window and closes the wizard.
 ''' </summary>
 Module M_Start
 
@@ -36,7 +38,13 @@ Module M_Start
         If args.Length > 1 Then frm.frmIdCliente = CLng(Val(args(1)))
         If args.Length > 2 Then frm.frmListaProcessos = args(2)
         frm.frmSelfSelect = (frm.frmListaProcessos = "")
-        Application.Run(frm)
+        frm.Show()
+        Dim lastWindowClosed As EventHandler = Sub()
+                                                   If Not Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible) Then Application.ExitThread()
+                                               End Sub
+        AddHandler Application.Idle, lastWindowClosed
+        Application.Run()
+        RemoveHandler Application.Idle, lastWindowClosed
     End Sub
 
 End Module

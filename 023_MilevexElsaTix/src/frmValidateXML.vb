@@ -53,8 +53,8 @@ Public Class frmValidateXML
         Try
 
             vr.ValidationType = ValidationType.Schema
-            ' With no resolver, the reader does not fetch external resources the XML refers to.
-            vr.XmlResolver = Nothing
+            ' The reader keeps its default resolver: under Mono a validating reader whose
+            ' XmlResolver is Nothing never reads the schema's included schema.
             AddHandler vr.ValidationEventHandler, New ValidationEventHandler(AddressOf ValidationHandler)
 
 

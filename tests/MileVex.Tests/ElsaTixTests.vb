@@ -109,4 +109,79 @@ Public Class ElsaTixTests
         Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM R_PROC_TINJUNCAOESTADO WHERE ID_PROC = 9002 AND ID_INJUNCAOEXPORTACAO = 99901 AND ID_T_INJUNCAOESTADO = 10002"))
     End Sub
 
+    <Test>
+    Public Sub ConfirmedExport_FromTheStart_LeavesTheExportedBatchesWindowOpen_AndTheProgramEndsWithIt()
+        Dim exported, managerAlone, forced As Boolean
+        Dim closedAt As Date = Date.MaxValue
+        Dim options As New Timer With {.Interval = 200}
+        AddHandler options.Tick, Sub()
+                                     For Each opcoes In Application.OpenForms.OfType(Of frmOpcoesExportacao).ToList()
+                                         opcoes.Close()
+                                     Next
+                                 End Sub
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               If closedAt < Date.MaxValue AndAlso Now > closedAt.AddSeconds(10) Then
+                                   forced = True
+                                   Application.ExitThread()
+                                   Return
+                               End If
+                               Dim wizard = Application.OpenForms.OfType(Of frmMain).FirstOrDefault(Function(f) f.Visible)
+                               If wizard IsNot Nothing AndAlso Not exported Then
+                                   exported = True
+                                   Dim adv = CType(Ctl(wizard, "cmbAdvRequerente"), ComboBox)
+                                   adv.SelectedIndex = adv.Items.Cast(Of cItemData).ToList().FindIndex(Function(i) i.Id = 9001)
+                                   CallMember(wizard, "Reset_SepRequeridos")
+                                   CallMember(wizard, "Reset_SepPreview", False)
+                                   CallMember(wizard, "Go_ExportarData")
+                                   Handle(wizard, "butExportOK_Click")
+                               ElseIf exported AndAlso wizard Is Nothing AndAlso closedAt = Date.MaxValue Then
+                                   ' The user goes on in the exported-batches window, then closes it.
+                                   closedAt = Now
+                                   Dim manager = Application.OpenForms.OfType(Of frmManageExported).FirstOrDefault(Function(f) f.Visible)
+                                   managerAlone = manager IsNot Nothing
+                                   If managerAlone Then manager.Close()
+                               End If
+                           End Sub
+        Using AnswerMessageBoxes(DialogResult.OK)
+            options.Start()
+            t.Start()
+            M_Start.Main({"1", "9001", "9002,9003"})
+            t.Stop()
+            options.Stop()
+        End Using
+        ' The export's progress splash is only hidden; the next tests count the open forms.
+        For Each f In Application.OpenForms.Cast(Of Form).ToList()
+            f.Dispose()
+        Next
+        Assert.IsTrue(exported)
+        Assert.IsTrue(managerAlone, "the exported-batches window closed with the wizard")
+        Assert.IsFalse(forced, "the program went on after its last window closed")
+    End Sub
+
+    ''' <summary>Validates a file in frmValidateXML as its button does; returns the error count and messages.</summary>
+    Private Shared Function Validate(xml As String) As Tuple(Of Long, String)
+        Using f As New frmValidateXML, boxes = AnswerMessageBoxes(DialogResult.OK)
+            f.Show()
+            Ctl(f, "txtXmlFile").Text = xml
+            Ctl(f, "txtXsdFile").Text = IO.Path.Combine(DataFolder(), "MODELOS", "INJUNCOES", "InjunLote_1_5.xsd")
+            Handle(f, "butGoValidate_Click")
+            Return Tuple.Create(f.AuxCtrXMLvsXSDValidation, f.AuxStrXMLvsXSDValidation)
+        End Using
+    End Function
+
+    <Test>
+    Public Sub ValidateXml_AnExportedBatchIsClean_AWrongNifIsItsOnlyError()
+        Using f = PreviewWizard(), boxes = AnswerMessageBoxes(DialogResult.OK)
+            CallMember(f, "Go_ExportarData")
+        End Using
+        Dim file As String = New IO.DirectoryInfo(M_Base._InjuncoesExportPath.Replace("\", "/")).GetFiles("*.xml", IO.SearchOption.AllDirectories).OrderBy(Function(x) x.LastWriteTime).Last().FullName
+        Assert.AreEqual(0L, Validate(file).Item1)
+        Dim wrongNif As String = IO.Path.Combine(IO.Path.GetTempPath(), "milevex-nif.xml")
+        IO.File.WriteAllText(wrongNif, IO.File.ReadAllText(file).Replace("nif=""500000003""", "nif=""50000000X"""))
+        Dim broken = Validate(wrongNif)
+        Assert.AreEqual(1L, broken.Item1, broken.Item2)
+        StringAssert.Contains("nif' attribute has an invalid value", broken.Item2)
+    End Sub
+
 End Class
