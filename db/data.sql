@@ -1,7 +1,7 @@
 -- Reference rows that the code expects to find.
 GO
 -- Mail goes to the SMTP stand-in on this machine; DEFGERAIS positions 50-57 turn the lawyers'
--- notice mails on; 49 and 74 (directory logins) are off.
+-- notice mails on; 49 and 74 (directory logins) are off (db/example.sql turns 49 on).
 INSERT INTO ESCRITOR (NOME, DES) VALUES ('MAIL_SERVER', '127.0.0.1')
 GO
 INSERT INTO ESCRITOR (NOME, DES) VALUES ('DEFGERAIS', '000000000000000000000000000000000000000000000000011111111000000000000000000000000000000000000000000000000000000000000000')

@@ -10,7 +10,9 @@ Partial Public Module Principal
     ''' (yyyy-MM-dd) are read; empty limits read them all. A mail matches when the sender (item type
     ''' 1; the To or Cc addresses for types 2 and 3) equals TAG_EMAILDE or contains
     ''' TAG_EMAILDEDOMAIN or TAG_EMAILDEUSER, and its subject contains TAG_ASSUNTO, for each tag that
-    ''' is set. A matching mail is filed with TrataGravaEmail against the rule's case or folder and,
+    ''' is set. A matching mail is filed with TrataGravaEmail against the rule's case, else its
+    ''' folder, or the case or folder whose number the subject holds (TAG_NPROC, TAG_PROCTRIB,
+    ''' TAG_PROCNCONTRATO, TAG_NPASTA, TAG_PASTANINTERNO, TAG_PASTANCONTRATO, TestaCriterioRegra) and,
     ''' when filed, moved to the post-classification folder (TAG_POSFOLDERNAME). myObj, when given, is
     ''' a control whose text shows the progress.
     ''' </summary>
@@ -62,8 +64,14 @@ Partial Public Module Principal
                 If myTagEmailDeUser <> "" AndAlso Not myAddresses.Any(Function(a) InStr(a, myTagEmailDeUser, CompareMethod.Text) > 0) Then Continue For
                 If myTagAssuntoRule <> "" AndAlso InStr(myMail.Subject, myTagAssuntoRule, CompareMethod.Text) = 0 Then Continue For
 
+                ' A rule on a case files on its case, one on a folder on its folder; a rule that finds
+                ' the case or folder by its number in the subject files on the one found there.
                 myIDPROC = myTagIdProc
-                myIDPASTA = myTagIdPasta
+                myIDPASTA = If(myTagIdProc > 0, 0, myTagIdPasta)
+                If {myTagNProc, myTagProcTrib, myTagProcNContrato, myTagNPasta, myTagPasNInterno, myTagPasNContrato}.Contains("1") Then
+                    myIDPROC = 0 : myIDPASTA = 0
+                    TestaCriterioRegra(Trim(myMail.Subject))
+                End If
                 If myIDPROC = 0 And myIDPASTA = 0 Then Continue For
 
                 Dim myDate As Date = If(isSent, myMail.SentOn, myMail.ReceivedTime)

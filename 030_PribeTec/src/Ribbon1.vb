@@ -291,6 +291,7 @@ Public Class Ribbon1
                 'Cursor=ampulheta
 
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+                Global.MileVex.ValdeRia.Principal.CounterEClassificados = 0
 
                 ' RegrasID_Size is reused as the loop counter. It starts at 1 to skip the unused
                 ' slot 0, and after the loop it no longer holds the count.
@@ -308,8 +309,7 @@ Public Class Ribbon1
 
                 Next
 
-                ' This method does not reset CounterEClassificados, so the total shown is whatever
-                ' the rule processing left in it.
+                ' The count of this run, reset before the rules are applied.
                 If Global.MileVex.ValdeRia.Principal.CounterEClassificados > 0 Then
                     'Cursor=normal
 

@@ -98,6 +98,7 @@ Partial Public Class WinForm_ClassificarEmail
             Exit Sub
         End If
         Try
+            Cli_ItemSelected = 0 : Pas_ItemSelected = 0 : Tar_ItemSelected = 0 : Proc_ItemSelected = 0 : Act_ItemSelected = 0
             myVersion = " v" & Reflection.Assembly.GetExecutingAssembly.GetName.Version.Major & "." & Reflection.Assembly.GetExecutingAssembly.GetName.Version.Minor & "." & Reflection.Assembly.GetExecutingAssembly.GetName.Version.Build
             lblMilevex.Text = "MileVex Emails" & myVersion
             lblWho.Text = "Login [" & Trim(GetLoginUtilizador) & "]"

@@ -172,6 +172,8 @@ Public Class WinForm_Login
         Catch ex As Exception
             M_Log.ProcessError("WinForm_Login: cmdOK_Click", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
         End Try
+        ' A refused login leaves no one logged in.
+        If Not Login_OK Then ID_UTILIZADOR_CORRENTE = 0 : ID_PESSOA_IDUSERCORRENTE = 0
         ClsSQL = Nothing
     End Sub
 

@@ -619,6 +619,7 @@ Public Class WinForm_Rule
             myIDRegra = 0
             myIDRegra = CLng(CType(cmbRegras.SelectedItem, ValueDescriptionPair).Value)
 
+            CounterEClassificados = 0
             If myIDRegra > 0 Then
 
                 ' The two date checkboxes are kept mutually exclusive by their handlers, so
@@ -655,7 +656,7 @@ Public Class WinForm_Rule
 
             Cursor.Current = Cursors.Default
 
-            ' The count shown is CounterEClassificados as it stands after the run.
+            ' The count shown is this run's: CounterEClassificados is reset before it.
             If CounterEClassificados > 0 Then
                 MsgBox("Processo de Aplicação de Regras, terminou, Foram Classificado(s) " & CounterEClassificados & " Emails", 64)
             Else

@@ -3,7 +3,8 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 
 ''' <summary>
 ''' Example host of 030 PribeTec, the Outlook add-in, doing Outlook's part and no more: the stand-in
-''' Outlook (stubs/Outlook) with an Inbox read from a folder of .eml files, the add-in made as VSTO
+''' Outlook (stubs/Outlook) with an Inbox read from a folder of .eml files (and its contacts from
+''' contactos.txt there), the add-in made as VSTO
 ''' makes it (its factory, Globals, its ribbon collection) and started, and a window with the ribbon's
 ''' buttons, the mails (the selected ones are Outlook's selection) and
 ''' "Receive .eml" / "Send .eml", which hand a mail to NewMailEx / ItemSend.
@@ -27,6 +28,14 @@ Module Host
         For Each eml In Directory.GetFiles(mailbox, "*.eml")
             inbox.Items.Add(CType(App.Session.OpenSharedItem(eml), Outlook.MailItem))
         Next
+        ' The mailbox's contacts: a line "name;e-mail" each in contactos.txt beside the .eml files.
+        If File.Exists(Path.Combine(mailbox, "contactos.txt")) Then
+            For Each line In File.ReadAllLines(Path.Combine(mailbox, "contactos.txt")).Where(Function(l) l.Contains(";"))
+                Dim contact = CType(App.CreateItem(Outlook.OlItemType.olContactItem), Outlook.ContactItem)
+                contact.FileAs = line.Split(";"c)(0) : contact.Email1Address = line.Split(";"c)(1)
+                contact.Save()
+            Next
+        End If
 
         Dim addIn As New PribeTec.PribeTec(New Microsoft.Office.Tools.Outlook.Factory(App), Nothing)
         addIn.HostStartup()

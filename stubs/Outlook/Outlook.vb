@@ -500,6 +500,7 @@ Namespace Microsoft.Office.Interop.Outlook
             sb.Append("--stand-in").Append(vbCrLf).Append("Content-Type: text/plain; charset=utf-8").Append(vbCrLf).Append(vbCrLf).Append(Body).Append(vbCrLf)
             For Each a As Attachment In Attachments
                 sb.Append("--stand-in").Append(vbCrLf).Append("Content-Type: application/octet-stream; name=""").Append(a.FileName).Append("""").Append(vbCrLf)
+                sb.Append("Content-Disposition: attachment; filename=""").Append(a.FileName).Append("""").Append(vbCrLf)
                 sb.Append("Content-Transfer-Encoding: base64").Append(vbCrLf).Append(vbCrLf).Append(Convert.ToBase64String(a.Content)).Append(vbCrLf)
             Next
             sb.Append("--stand-in--").Append(vbCrLf)

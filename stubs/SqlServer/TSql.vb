@@ -1,6 +1,7 @@
 ' Stand-in for SQL Server: turns the T-SQL that the suite sends into SQLite SQL (only what the
 ' code's SQL uses: TOP, table hints, [names], dbo., N'', ISNULL, LEFT/RIGHT, CONVERT/CAST,
-' DATEADD/DATEDIFF/DATEPART, @@IDENTITY, string + and the CREATE TABLE forms of db/schema.sql).
+' DATEADD/DATEDIFF/DATEPART, @@IDENTITY, string + and the CREATE TABLE forms of db/schema.sql), and
+' the calls of the schema's stored procedures, whose body runs with the arguments as parameters.
 Imports System.Text
 
 Module TSql
@@ -34,6 +35,16 @@ Module TSql
     Private ReadOnly Hints As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"NOLOCK", "READUNCOMMITTED", "ROWLOCK", "UPDLOCK", "READPAST", "HOLDLOCK", "TABLOCK", "XLOCK", "NOWAIT"}
     Private ReadOnly ChainBreakers As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         ",", ";", "=", "<", ">", "<=", ">=", "<>", "!=", "AS", "FROM", "WHERE", "AND", "OR", "THEN", "ELSE", "WHEN", "END", "ON", "SET", "VALUES", "SELECT", "LIKE", "IN", "BY", "CASE", "NOT", "IS", "JOIN"}
+
+    ''' <summary>The schema's stored procedures (CREATE PROCEDURE name @p type, ... AS body): parameters and body.</summary>
+    Friend ReadOnly Procedures As New Dictionary(Of String, KeyValuePair(Of List(Of String), String))(StringComparer.OrdinalIgnoreCase)
+
+    Sub LoadProcedures(schema As String)
+        For Each m As RegularExpressions.Match In RegularExpressions.Regex.Matches(schema, "^CREATE\s+PROCEDURE\s+(\w+)(.*?)^AS\s(.*?)^GO\b", RegularExpressions.RegexOptions.Singleline Or RegularExpressions.RegexOptions.Multiline Or RegularExpressions.RegexOptions.IgnoreCase)
+            Dim names As List(Of String) = RegularExpressions.Regex.Matches(m.Groups(2).Value, "@\w+").Cast(Of RegularExpressions.Match).Select(Function(n) n.Value.ToUpperInvariant()).ToList()
+            Procedures(m.Groups(1).Value) = New KeyValuePair(Of List(Of String), String)(names, m.Groups(3).Value)
+        Next
+    End Sub
 
     Sub LoadTextColumns(schema As String)
         Dim nonText As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
@@ -182,6 +193,7 @@ Module TSql
     Private Function TranslateStatement(l As List(Of Token)) As String
         Dim first As Integer = NextSig(l, -1)
         If first < 0 Then Return ""
+        If l(first).Is("CREATE") AndAlso NextSig(l, first) > 0 AndAlso l(NextSig(l, first)).Is("PROCEDURE") Then Return ""
         If l(first).Is("SET") Then
             Dim n As Integer = NextSig(l, first)
             If n >= 0 AndAlso l(n).Kind = TK.Ident AndAlso Not l(n).Text.StartsWith("@") Then Return ""

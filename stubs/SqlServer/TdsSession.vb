@@ -271,9 +271,27 @@ Friend Class TdsSession
     Private Sub Batch(p() As Byte)
         Dim at As Integer = SkipHeaders(p)
         Dim sql As String = Encoding.Unicode.GetString(p, at, p.Length - at)
-        Execute(sql, New List(Of SqliteParameter), False)
+        Dim prms As New List(Of SqliteParameter)
+        Execute(ProcedureCall(sql, prms), prms, False)
         Flush()
     End Sub
+
+    ''' <summary>
+    ''' A batch "[EXEC] name 'a', 2, ..." that calls a stored procedure of the schema becomes its
+    ''' body, with the arguments bound to its parameters in order; any other batch stays as it is.
+    ''' </summary>
+    Private Shared Function ProcedureCall(sql As String, prms As List(Of SqliteParameter)) As String
+        Dim l As List(Of TSql.Token) = TSql.Tokenize(sql).Where(Function(t) t.Kind <> TSql.TK.Ws AndAlso Not t.Is(";")).ToList()
+        If l.Count > 0 AndAlso (l(0).Is("EXEC") OrElse l(0).Is("EXECUTE")) Then l.RemoveAt(0)
+        Dim proc As KeyValuePair(Of List(Of String), String)
+        If l.Count = 0 OrElse l(0).Kind <> TSql.TK.Ident OrElse Not TSql.Procedures.TryGetValue(l(0).Text, proc) Then Return sql
+        Dim args As List(Of TSql.Token) = l.Skip(1).Where(Function(t) Not t.Is(",")).ToList()
+        For k As Integer = 0 To Math.Min(args.Count, proc.Key.Count) - 1
+            Dim a As String = args(k).Text
+            prms.Add(New SqliteParameter(proc.Key(k), If(args(k).Kind = TSql.TK.Str, CObj(a.Substring(1, a.Length - 2).Replace("''", "'")), CObj(Double.Parse(a, Globalization.CultureInfo.InvariantCulture)))))
+        Next
+        Return proc.Value
+    End Function
 
     Private Sub TransactionRequest(p() As Byte)
         Dim at As Integer = SkipHeaders(p)

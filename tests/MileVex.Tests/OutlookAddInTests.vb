@@ -56,6 +56,7 @@ Public Class OutlookAddInTests
     Public Sub Login_WithTheRightPassword_OpensTheSession_AndAWrongOneDoesNot_NorInTheDirectory()
         LogIn("errada")
         Assert.IsFalse(Principal.Login_OK)
+        Assert.AreEqual(0, Principal.ID_UTILIZADOR_CORRENTE, "a refused login leaves no one logged in")
         LogIn("Segredo1")
         Assert.IsTrue(Principal.Login_OK)
         Assert.AreEqual(3001, Principal.ID_UTILIZADOR_CORRENTE)
@@ -255,6 +256,70 @@ Public Class OutlookAddInTests
         Assert.AreEqual(m.SentOn.ToString("yyyyMMddHHmmss"), Scalar("SELECT TDATA FROM EMAILS WHERE ID_EMAIL = " & id))
         Dim path = Scalar("SELECT D.FULLPATH FROM DOC D INNER JOIN R_DEMAIL R ON R.ID_DOC = D.ID_DOC WHERE R.ID_EMAIL = " & id & " AND D.DES = 'contrato.txt'")
         Assert.AreEqual("Clausula 1", File.ReadAllText(Principal.PP.DocPath & path))
+    End Sub
+
+    <Test>
+    Public Sub RulesProcess_CountsThisRunsMailsOnly()
+        Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_IDPASTA, TAG_CRIADILIGENCIA, TAG_ITEMTYPE) VALUES (3004, 'Cartorio', 3001, 'notario@cartorio.example', 3001, 1, 1)")
+        LogIn("Segredo1")
+        App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Add(Mail("Escritura marcada", "notario@cartorio.example"))
+        Dim messages As New List(Of String)
+        Using ReadMessageBoxes(messages)
+            Ribbon.btnRegrasGo.PerformClick()
+            Ribbon.btnRegrasGo.PerformClick()
+        End Using
+        Assert.AreEqual({"1 emails classificados.", "Não existem emails a classificar, de acordo com as regras existentes."}, messages.ToArray())
+    End Sub
+
+    <Test>
+    Public Sub RuleKeyedOnTheCaseNumberInTheSubject_AndARuleOnACase_FileOnTheCase()
+        Exec("INSERT INTO [PROC] (ID_PROC, ID_PASTA, NUMERO, DES) VALUES (3001, 3001, '3001/26.1T8LSB', 'Despejo')")
+        Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_NPROC, TAG_CRIADILIGENCIA, TAG_ITEMTYPE) VALUES (3005, 'Citius', 3001, 'citius@tribunais.example', '1', 1, 1)")
+        Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_IDPASTA, TAG_IDPROCESSO, TAG_CRIADILIGENCIA, TAG_ITEMTYPE) VALUES (3006, 'Despejo', 3001, 'inquilino@casa.example', 3001, 3001, 1, 1)")
+        LogIn("Segredo1")
+        Dim inbox = App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox)
+        inbox.Items.Add(Mail("Notificacao 3001/26.1T8LSB", "citius@tribunais.example"))
+        inbox.Items.Add(Mail("Pagamento da renda", "inquilino@casa.example"))
+        Using AnswerMessageBoxes(DialogResult.OK)
+            Ribbon.btnRegrasGo.PerformClick()
+        End Using
+        For Each subject In {"Notificacao 3001/26.1T8LSB", "Pagamento da renda"}
+            Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN ACTOS A ON E.ID_DET = A.ID_DET WHERE E.ASSUNTO = '" & subject & "' AND A.ID_PROC = 3001"), subject)
+        Next
+    End Sub
+
+    <Test>
+    Public Sub ANewClassifyWindow_StartsWithNoFolderChosen()
+        LogIn("Segredo1")
+        Dim t = AnswerMessageBoxes(DialogResult.Yes)
+        OpenClassify(Mail("Primeira janela", "geral@lopes.example")).Close()
+        Dim second = Mail("Segunda janela", "geral@lopes.example")
+        App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Add(second)
+        App.ActiveExplorer().Selection.SetItems(second)
+        Ribbon.btnClassificarEmail.PerformClick()
+        Application.OpenForms.OfType(Of PribeTec.WinForm_ClassificarEmail).Single().cmdClassificar.PerformClick()
+        t.Stop()
+        Assert.AreEqual(0, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Segunda janela' AND T.ID_PASTA = 3001"))
+    End Sub
+
+    <Test>
+    Public Sub SearchWindow_FindsAClientByNumber_AndHandsItToTheClassifyWindow()
+        LogIn("Segredo1")
+        Dim t = AnswerMessageBoxes(DialogResult.OK)
+        Dim f = OpenClassify(Mail("Procura de cliente", "geral@lopes.example"))
+        f.cmbClientes.SelectedIndex = -1
+        Handle(f, "cmdPesquisar_Click")
+        Dim search = Application.OpenForms.OfType(Of PribeTec.WinForm_Pesquisa1).Single()
+        search.chkClientePc.SelectedIndex = 2
+        CallMember(search, "chkClientePC_Click", search.chkClientePc, EventArgs.Empty)
+        search.txtPesquisa.Text = "C3001"
+        Handle(search, "cmdPesquisa_Click_1")
+        Dim rows = search.UltraGrid1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value) & "|" & CStr(r.Cells(2).Value)).ToArray()
+        Assert.AreEqual({"C3001|Lopes Lda"}, rows)
+        Handle(search, "cmdOk_Click")
+        t.Stop()
+        Assert.AreEqual(3001, CType(f.cmbClientes.SelectedItem, ValueDescriptionPair).Value)
+        f.Close()
     End Sub
 
 End Class

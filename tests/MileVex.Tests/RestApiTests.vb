@@ -22,13 +22,6 @@ Public Class RestApiTests
     ''' <summary>Starts the program on the seeded invoice, runs act on its window, then closes it; message boxes are read and answered.</summary>
     Private Sub RunProgram(password As String, act As Action(Of Form))
         Messages.Clear()
-        Dim boxes As New Timer With {.Interval = 200}
-        AddHandler boxes.Tick, Sub()
-                                   For Each box In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.DialogResult = DialogResult.None).ToList()
-                                       Messages.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
-                                       box.DialogResult = DialogResult.OK
-                                   Next
-                               End Sub
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                Dim f = Application.OpenForms.OfType(Of Form_InterfaceMileVex).FirstOrDefault()
@@ -37,7 +30,7 @@ Public Class RestApiTests
                                act(f)
                                f.Close()
                            End Sub
-        boxes.Start()
+        Dim boxes = ReadMessageBoxes(Messages)
         t.Start()
         modEntrada.Main({"INVOICE", "500003101", "3101", "suporte@escritorio.example", password, "127.0.0.1,14330", "MILEVEX", "", "", DataFolder()})
         boxes.Stop()

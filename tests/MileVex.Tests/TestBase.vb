@@ -81,6 +81,19 @@ Public Module Dialogs
         Return t
     End Function
 
+    ''' <summary>Answers the message boxes with OK, as a user reading them would, and keeps their texts.</summary>
+    Public Function ReadMessageBoxes(texts As List(Of String)) As Windows.Forms.Timer
+        Dim t As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each box In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.DialogResult = Windows.Forms.DialogResult.None).ToList()
+                                   texts.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                   box.DialogResult = Windows.Forms.DialogResult.OK
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
     ''' <summary>Runs a form's own event handler, as the click on its control would.</summary>
     Public Sub Handle(form As Object, handler As String)
         form.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).Invoke(form, {form, EventArgs.Empty})
