@@ -29,7 +29,10 @@ Module Program
             i += 1
         End While
 
-        If Options("schema") <> "" Then TSql.LoadTextColumns(IO.File.ReadAllText(Options("schema"))) : TSql.LoadProcedures(IO.File.ReadAllText(Options("schema")))
+        If Options("schema") <> "" Then
+            Dim schema As String = IO.File.ReadAllText(Options("schema"))
+            TSql.LoadTextColumns(schema) : TSql.LoadProcedures(schema)
+        End If
         If reset Then
             Database.Create(Options("db"), Options("schema"), Options("data"))
         End If

@@ -28,6 +28,17 @@ Public Class ElsaTixTests
         M_Base._InjuncoesExportPath = M_Base._DocPath & "INJUNCOES\"
     End Sub
 
+    ''' <summary>A timer (not started) that closes the export options window whenever it is open.</summary>
+    Private Shared Function OptionsWindowCloser() As Timer
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each opcoes In Application.OpenForms.OfType(Of frmOpcoesExportacao).ToList()
+                                   opcoes.Close()
+                               Next
+                           End Sub
+        Return t
+    End Function
+
     ''' <summary>The wizard for client 9001's two cases, with its preview built.</summary>
     Private Shared Function PreviewWizard() As frmMain
         Dim f As New frmMain With {.frmIdCliente = 9001, .frmListaProcessos = "9002,9003", .frmSelfSelect = False}
@@ -35,12 +46,7 @@ Public Class ElsaTixTests
         Dim adv = CType(Ctl(f, "cmbAdvRequerente"), ComboBox)
         adv.SelectedIndex = adv.Items.Cast(Of cItemData).ToList().FindIndex(Function(i) i.Id = 9001)
         CallMember(f, "Reset_SepRequeridos")
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               For Each opcoes In Application.OpenForms.OfType(Of frmOpcoesExportacao).ToList()
-                                   opcoes.Close()
-                               Next
-                           End Sub
+        Dim t = OptionsWindowCloser()
         t.Start()
         Assert.IsTrue(CBool(CallMember(f, "Reset_SepPreview", False)))
         t.Stop()
@@ -113,12 +119,7 @@ Public Class ElsaTixTests
     Public Sub ConfirmedExport_FromTheStart_LeavesTheExportedBatchesWindowOpen_AndTheProgramEndsWithIt()
         Dim exported, managerAlone, forced As Boolean
         Dim closedAt As Date = Date.MaxValue
-        Dim options As New Timer With {.Interval = 200}
-        AddHandler options.Tick, Sub()
-                                     For Each opcoes In Application.OpenForms.OfType(Of frmOpcoesExportacao).ToList()
-                                         opcoes.Close()
-                                     Next
-                                 End Sub
+        Dim options = OptionsWindowCloser()
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                If closedAt < Date.MaxValue AndAlso Now > closedAt.AddSeconds(10) Then
