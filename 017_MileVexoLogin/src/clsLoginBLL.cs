@@ -157,6 +157,8 @@ namespace MileVex.o.Login
                             }
                             finally
                             {
+                                if (frmProp != null)
+                                    frmProp.Dispose();
                                 frmProp = null;
                             }
                         }
@@ -188,6 +190,8 @@ namespace MileVex.o.Login
                         }
                         finally
                         {
+                            if (frmProp != null)
+                                frmProp.Dispose();
                             frmProp = null;
                         }
                     }
@@ -214,6 +218,8 @@ namespace MileVex.o.Login
                         }
                         finally
                         {
+                            if (frmProp != null)
+                                frmProp.Dispose();
                             frmProp = null;
                         }
                 }
@@ -249,6 +255,7 @@ namespace MileVex.o.Login
             catch (Exception e)
             {
                 modLog.WriteLog(e.ToString(), Util.o.Log.clsMain.eLogtype.ErrorMsg, false, modMain._LogPath);
+                ID_Utilizador = 0;
             }
             return ID_Utilizador;
         }
@@ -338,7 +345,7 @@ namespace MileVex.o.Login
         /// <returns></returns>
         public String Get_LoginAD(String Login)
         {
-            String Val = false.ToString();
+            String Val = "";
             DAL.clsUsers_DAL tDAL = new DAL.clsUsers_DAL();
             try
             {
@@ -374,6 +381,7 @@ namespace MileVex.o.Login
             catch (Exception e)
             {
                 modLog.WriteLog(e.ToString(), Util.o.Log.clsMain.eLogtype.ErrorMsg, false, modMain._LogPath);
+                ID_Utilizador = 0;
             }
             finally
             {
