@@ -60,14 +60,17 @@ namespace Util.CPostal.DAL {
         }
         
         /// <summary>
-        /// DBPath writes a static field, so constructing a new instance resets the database path
-        /// shared by every instance.
+        /// DBPath writes a static field, so constructing a new instance only initialises the
+        /// database path shared by every instance when it has not been set yet.
         /// </summary>
         public clsUtilCPostalDAL()
         {
             try
             {
-                DBPath = "";
+                if (DBPath is null)
+                {
+                    DBPath = "";
+                }
             }
             catch (Exception ex)
             {
