@@ -95,6 +95,7 @@ Public Class File
         Try
             Dim oFileInfo As System.IO.FileInfo
             oFileInfo = New System.IO.FileInfo(PathName)
+            If (oFileInfo.Exists = False) Then Throw New System.IO.FileNotFoundException("File does not exist", PathName)
             ' Returns the creation time, not the last write time.
             FileDateTime = oFileInfo.CreationTime
         Catch ex As System.IO.FileNotFoundException
@@ -285,7 +286,7 @@ Public Class File
             ' The parent folder is created first so opening the file does not fail on a missing
             ' path.
             Dim cDir As String = Me.DirectoryName(FileName)
-            Me.DirectoryMake(cDir)
+            If (String.IsNullOrEmpty(cDir) = False) Then Me.DirectoryMake(cDir)
             If (lOverWriteFile = True) Then
                 ' Create truncates an existing file; Append adds to the end, creating the file if
                 ' needed. Encoding.Default is the system ANSI code page.
@@ -311,7 +312,7 @@ Public Class File
         If (FileName.Trim() = "") Then Exit Sub
         Try
             Dim cDir As String = Me.DirectoryName(FileName)
-            Me.DirectoryMake(cDir)
+            If (String.IsNullOrEmpty(cDir) = False) Then Me.DirectoryMake(cDir)
             If (lOverWriteFile = True) Then
                 oStreamWriter = New System.IO.BinaryWriter(System.IO.File.Open(FileName, System.IO.FileMode.Create), System.Text.Encoding.Default)
             Else
