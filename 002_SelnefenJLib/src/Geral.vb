@@ -17,7 +17,7 @@ Public Class Web
         Dim oWebProxy As System.Net.WebProxy
         Dim oURI As Uri
         Dim oWebRequest As System.Net.WebRequest
-        Dim oWebResponse As System.Net.WebResponse
+        Dim oWebResponse As System.Net.WebResponse = Nothing
         Dim oStreamResponse As IO.Stream
         Dim oStreamReader As IO.StreamReader
 
@@ -48,6 +48,11 @@ Public Class Web
 
         Catch ex As Exception
 
+        Finally
+            Try
+                If Not oWebResponse Is Nothing Then oWebResponse.Close()
+            Catch
+            End Try
         End Try
 
         RequestFromWeb = bOK
@@ -109,7 +114,7 @@ Public Class Registry
     End Function
     Public Function Delete_RegistryValue(ByVal TipoRegKey As Microsoft.Win32.RegistryHive, ByVal SubKey As String, ByVal Name As String) As Boolean
 
-        Dim oRegKey As Microsoft.Win32.RegistryKey
+        Dim oRegKey As Microsoft.Win32.RegistryKey = Nothing
         Dim bOK As Boolean = False
 
         Try
@@ -125,6 +130,7 @@ Public Class Registry
 
         Catch ex As Exception
         Finally
+            If Not oRegKey Is Nothing Then oRegKey.Close()
         End Try
 
         Delete_RegistryValue = bOK
@@ -502,10 +508,10 @@ Public Class Version
 
                 dDate = f.FileDateTime(Filename)
 
-                Version.Data = Format(dDate, "yyyy.MM.dd")
-                Version.Time = Format(dDate, "HH:mm:ss")
+                Version.Data = dDate.Date
+                Version.Time = New Date(dDate.TimeOfDay.Ticks)
 
-                Version.DataDescription = Version.Data & "-" & Version.Time
+                Version.DataDescription = Format(dDate, "yyyy.MM.dd") & "-" & Format(dDate, "HH:mm:ss")
                 bOK = True
 
             End If
