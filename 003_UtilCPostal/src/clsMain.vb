@@ -317,6 +317,9 @@ Public Class ClsMain
             Writelog_AA(exErro.ToString, Util.Log.clsMain.eLogtype.Erro, Util.Log.clsMain.eRegShowLogInfo.RegistarLog)
 
         Finally
+            If obj_UI_CPostal IsNot Nothing Then
+                obj_UI_CPostal.Dispose()
+            End If
             obj_UI_CPostal = Nothing
         End Try
 
