@@ -97,7 +97,7 @@ Public Class frmMain
             If Me.txtFiltro.Text <> "" Then
                 ' Quotes are doubled so a ' typed by the user stays inside the DataTable.Select
                 ' string literal.
-                Dim FiltroTxt As String = Replace(Me.txtFiltro.Text, "'", "''")
+                Dim FiltroTxt As String = EscapeLike(Replace(Me.txtFiltro.Text, "'", "''"))
                 If Filter <> "" Then
                     Filter = Filter & " AND "
                 Else
@@ -173,6 +173,19 @@ Public Class frmMain
         End Try
 
         Return Lret
+    End Function
+
+    ' Wraps the LIKE wildcard and bracket characters in brackets so they match literally.
+    Private Function EscapeLike(ByVal Txt As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In Txt
+            If c = "*"c Or c = "%"c Or c = "["c Or c = "]"c Then
+                sb.Append("[").Append(c).Append("]")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString
     End Function
 
     Private Sub txtFiltro_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtFiltro.KeyDown
