@@ -59,7 +59,7 @@ Public Class Form_DetalheDocumento
             ' between them.
             Process.Start(M_Main.PP.Paths.Doc & theDOC_FULLPATH, "")
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
