@@ -16,12 +16,12 @@ Public Class clsDocuments
         theStartupID_UTILIZA = extID_UTILIZADOR
 
         Try
-            Dim documents = New Form_Documentos
-            documents.ShowDialog()
-            ' ShowDialog does not dispose the form when closed, so it is released here.
-            documents.Dispose()
+            Using documents = New Form_Documentos
+                documents.ShowDialog()
+                ' ShowDialog does not dispose the form when closed, so it is released at the end of this block.
+            End Using
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
