@@ -10,7 +10,7 @@ Public Class frmMain
     Private Sub butZip_Click(sender As Object, e As EventArgs) Handles butZip.Click
 
 
-        ' Any exception from clsMain is caught and dropped, so nothing is shown to the user.
+        ' Any exception from clsMain is caught and its message is shown to the user.
         Try
 
             Dim m As New clsMain
@@ -28,6 +28,7 @@ Public Class frmMain
             End With
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
         End Try
@@ -49,6 +50,7 @@ Public Class frmMain
             End With
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
         End Try

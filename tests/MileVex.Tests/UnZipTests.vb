@@ -54,11 +54,14 @@ Public Class UnZipTests
     End Sub
 
     <Test>
-    Public Sub MissingSource_WritesNothing()
-        Using form As New Util.UnZip.Caller.frmMain
+    Public Sub MissingSource_WritesNothing_AndSaysWhy()
+        Dim messages As New List(Of String)
+        Using form As New Util.UnZip.Caller.frmMain, boxes = ReadMessageBoxes(messages)
             Run(form, "butZip_Click", WorkDir & "none", WorkDir & "n.zip")
         End Using
         Assert.IsFalse(File.Exists(WorkDir & "n.zip"))
+        Assert.AreEqual(1, messages.Count)
+        StringAssert.Contains("none", messages(0))
     End Sub
 
     ''' <summary>Whether the archive ends with a Zip64 end-of-central-directory record (PK 06 06).</summary>
