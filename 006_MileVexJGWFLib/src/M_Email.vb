@@ -33,7 +33,7 @@ Public Module M_Email
         Dim myHost As String = GetHost()
 
         ' With no MAIL_SERVER value the call returns without sending or logging.
-        If myHost = "" Then Exit Sub
+        If myHost = "" Then mail.Dispose() : smtp.Dispose() : Exit Sub
 
         smtp.Host = myHost
 
@@ -50,6 +50,9 @@ Public Module M_Email
             smtp.Send(mail)
         Catch ex As Exception
             Call ProcessError("SendEmail", 0, ex.Message, ex.ToString, "Selnefen.MileVex.JGWFLib.M_Email")
+        Finally
+            mail.Dispose()
+            smtp.Dispose()
         End Try
 
 
@@ -71,8 +74,7 @@ Public Module M_Email
             dbDataReader = ClsSQL.JExecuteSQL(sSQL, True, False)
 
             If ClsSQL.ErrorNumber = 0 Then
-                dbDataReader.Read()
-                GetHost = Trim(dbDataReader("DES"))
+                If dbDataReader.Read() Then GetHost = Trim(dbDataReader("DES"))
             End If
 
             Call ClsSQL.SqlCloseConnection()
@@ -113,8 +115,7 @@ Public Module M_Email
             dbDataReader = ClsSQL.JExecuteSQL(sSQL, True, False)
             '
             If ClsSQL.ErrorNumber = 0 Then
-                dbDataReader.Read()
-                GetAdvEmail_Cliente = Trim(dbDataReader("EMAIL1"))
+                If dbDataReader.Read() Then GetAdvEmail_Cliente = Trim(dbDataReader("EMAIL1"))
             End If
 
             Call ClsSQL.SqlCloseConnection()
@@ -154,8 +155,7 @@ Public Module M_Email
             dbDataReader = ClsSQL.JExecuteSQL(sSQL, True, False)
             '
             If ClsSQL.ErrorNumber = 0 Then
-                dbDataReader.Read()
-                GetAdvEmail_Pasta = Trim(dbDataReader("EMAIL1"))
+                If dbDataReader.Read() Then GetAdvEmail_Pasta = Trim(dbDataReader("EMAIL1"))
             End If
 
             Call ClsSQL.SqlCloseConnection()
@@ -195,8 +195,7 @@ Public Module M_Email
             dbDataReader = ClsSQL.JExecuteSQL(sSQL, True, False)
             '
             If ClsSQL.ErrorNumber = 0 Then
-                dbDataReader.Read()
-                GetAdvEmail_Proc = Trim(dbDataReader("EMAIL1"))
+                If dbDataReader.Read() Then GetAdvEmail_Proc = Trim(dbDataReader("EMAIL1"))
             End If
 
             Call ClsSQL.SqlCloseConnection()
@@ -357,11 +356,14 @@ Public Module M_Email
         Catch ex As Exception
             ' On any failure the IPv4 list is still returned, but myHostName and myIPAddress keep
             ' whatever was set before the error.
-            For Each ipAddr In System.Net.Dns.GetHostAddresses(strHostName)
-                If ipAddr.AddressFamily = AddressFamily.InterNetwork Then
-                    adrList.Add(ipAddr)
-                End If
-            Next
+            Try
+                For Each ipAddr In System.Net.Dns.GetHostAddresses(strHostName)
+                    If ipAddr.AddressFamily = AddressFamily.InterNetwork Then
+                        adrList.Add(ipAddr)
+                    End If
+                Next
+            Catch
+            End Try
             Return adrList
         Finally
             ClsReg = Nothing
