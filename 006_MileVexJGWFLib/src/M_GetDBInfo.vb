@@ -66,7 +66,7 @@ Public Module M_GetDBInfo
   ''' </summary>
   Function GetFilePathFromDB(ByVal IdDoc As Long) As String
     Dim sSQL As String
-    Dim Readers As SqlClient.SqlDataReader
+    Dim Readers As SqlClient.SqlDataReader = Nothing
     Dim oSQL As cSQL = New cSQL
 
     GetFilePathFromDB = ""
@@ -84,10 +84,10 @@ Public Module M_GetDBInfo
         End If
       End If
 
-      oSQL.SqlCloseConnection()
-
     Catch ex As Exception
     Finally
+      If Readers IsNot Nothing Then Readers.Close()
+      oSQL.SqlCloseConnection()
       oSQL = Nothing
       Readers = Nothing
     End Try
