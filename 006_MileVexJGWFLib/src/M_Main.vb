@@ -71,8 +71,8 @@ Public Module M_Main
       ' These values are kept only when no ConnectionString property is found.
       PP.Database = "Milevex"
       PP.DataSource = "DBSERVER.example\SELNEFEN"
-      PP.UserName = "sa"
-      PP.Password = "<DB_PASSWORD>"
+      PP.UserName = ""
+      PP.Password = ""
       Dim Sub_Str As String
       Dim IPos As Long
       Dim ConnectionString As String
@@ -91,11 +91,11 @@ Public Module M_Main
 
         Sub_Str = "USER ID="
         IPos = InStr(UCase(ConnectionString), Sub_Str)
-        PP.UserName = Mid(ConnectionString, IPos + Len(Sub_Str), InStr(Mid(ConnectionString, IPos + Len(Sub_Str)), ";") - 1)
+        If IPos > 0 Then PP.UserName = Mid(ConnectionString, IPos + Len(Sub_Str), InStr(Mid(ConnectionString, IPos + Len(Sub_Str)), ";") - 1)
 
         Sub_Str = "PASSWORD="
         IPos = InStr(UCase(ConnectionString), Sub_Str)
-        PP.Password = Mid(ConnectionString, IPos + Len(Sub_Str), InStr(Mid(ConnectionString, IPos + Len(Sub_Str)), ";") - 1)
+        If IPos > 0 Then PP.Password = Mid(ConnectionString, IPos + Len(Sub_Str), InStr(Mid(ConnectionString, IPos + Len(Sub_Str)), ";") - 1)
       End If
       ret = True
     Catch ex As Exception
