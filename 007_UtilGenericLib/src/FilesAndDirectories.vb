@@ -162,7 +162,7 @@ Public Class FilesAndDirectories
                             LabDesc.text = FileFlagName
                         End If
                         If System.IO.File.Exists(SourcePath) = False Then
-                            If System.DateTime.Compare(System.IO.File.GetCreationTimeUtc(SourcePath), CDate(RefDate)) > 0 Then
+                            If System.DateTime.Compare(System.IO.File.GetCreationTimeUtc(arrFiles(CurFile)), CDate(RefDate)) < 0 Then
                                 If System.IO.File.Exists(DestinationPath & FileFlagName) = True Then
                                     ' File.Move on .NET Framework cannot overwrite, so the old
                                     ' destination file is removed first. If the move then fails,
