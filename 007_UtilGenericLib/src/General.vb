@@ -129,7 +129,7 @@ Public Class General
             ' Blank input gives 0, and any conversion error is swallowed and also gives 0.
             If f = "" Then f = "0"
             f = Replace(f, ",", ".")
-            RetDbl = CDbl(f)
+            RetDbl = Double.Parse(f, System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
         End Try
         Return RetDbl
