@@ -8,7 +8,7 @@ Public Class Registry
     ''' </summary>
     Public Function Get_RegistryValue(ByVal TipoRegKey As RegistryHive, ByVal SubKey As String, ByVal Name As String) As String
 
-        Dim regKey As RegistryKey
+        Dim regKey As RegistryKey = Nothing
         Dim mRet As String = ""
 
         Try
@@ -29,16 +29,15 @@ Public Class Registry
 
                 End If
 
-                'fecha regKey
-                '-----------------------------------------------------------------------------------------
-                regKey.Close()
-
             End If
         Catch Ex As Exception
 
             mRet = ""
 
         Finally
+
+            'fecha regKey
+            If Not regKey Is Nothing Then regKey.Close()
 
             Get_RegistryValue = mRet
 
@@ -87,7 +86,7 @@ Public Class Registry
     ''' </summary>
     Public Function Delete_RegistryValue(ByVal TipoRegKey As RegistryHive, ByVal SubKey As String, ByVal Name As String) As Boolean
 
-        Dim regKey As RegistryKey
+        Dim regKey As RegistryKey = Nothing
         Dim mRet As Boolean = False
 
         Try
@@ -100,15 +99,14 @@ Public Class Registry
                 regKey.DeleteValue(Name)
                 mRet = True
 
-                'fecha regKey
-                '--------------------------------------------------------------------------
-                regKey.Close()
-
             End If
 
         Catch Ex As Exception
 
         Finally
+
+            'fecha regKey
+            If Not regKey Is Nothing Then regKey.Close()
 
             Delete_RegistryValue = mRet
 
