@@ -49,10 +49,9 @@ Public Class clsWorkFlow4Documents
             begfile = True
         Else
             Dim _s As String = IO.File.ReadAllText(PP.Paths.DocPendentes & "WorkFlowFileCtrl.wff")
-            ' Both stamps are subtracted as numbers. Within one day a gap of 50000 is five hours
-            ' (150000 minus 100000). A change of day adds at least 764042, so a control file from
-            ' an earlier day always counts as stale.
-            If Format(Now(), "yyyyMMddHHmmss") - _s > 50000 Then
+            ' The stamp is read back as a date and time. A control file older than five hours
+            ' counts as stale.
+            If Now() - DateTime.ParseExact(Trim(_s), "yyyyMMddHHmmss", System.Globalization.CultureInfo.InvariantCulture) > TimeSpan.FromHours(5) Then
                 IO.File.WriteAllText(PP.Paths.DocPendentes & "WorkFlowFileCtrl.wff", Format(Now(), "yyyyMMddHHmmss"))
                 begfile = True
             End If
@@ -60,8 +59,10 @@ Public Class clsWorkFlow4Documents
 
         If begfile Then
             ID_WF_STATUS = AddWF_STATUS(1)
-            AddDocumentsToDB(ID_WF_STATUS)
-            RunRulesAutomation(ID_WF_STATUS)
+            If ID_WF_STATUS > 0 Then
+                AddDocumentsToDB(ID_WF_STATUS)
+                RunRulesAutomation(ID_WF_STATUS)
+            End If
             ' The control file is removed only after the documents are added and the rules are
             ' run.
             IO.File.Delete(PP.Paths.DocPendentes & "WorkFlowFileCtrl.wff")
@@ -98,10 +99,12 @@ Public Class clsWorkFlow4Documents
             RetValue = objSQL.JExecuteSQL(strSQL, True)
             If objSQL.ErrorNumber <> 0 Then
                 ProcessError("AddWF_STATUS -> SQL", objSQL.ErrorNumber, objSQL.ErrorDescription, strSQL, "JalvoRa.Workflow4Documents")
+                lngMaxID = 0
             End If
             objSQL.SqlCloseConnection()
         Catch ex As Exception
             ProcessError("AddWF_STATUS", Err.Number, Err.Description, ex.ToString, "JalvoRa.Workflow4Documents")
+            lngMaxID = 0
         Finally
             objSQL = Nothing
             objRs = Nothing
@@ -138,9 +141,9 @@ Public Class clsWorkFlow4Documents
                 ' ID and leave gaps.
                 lngMaxID = lngMaxID + 1
                 lngMaxIDActivity = lngMaxIDActivity + 1
-                ' The existence check uses the original name, but the copy is made under the
-                ' stripped name. The control file is listed by Dir too and is skipped here.
-                If Dir(PP.Paths.DocPreClassificados & pendingDocList(i)) = "" And pendingDocList(i) <> "WorkFlowFileCtrl.wff" Then
+                ' The existence check and the copy both use the stripped name. The control file
+                ' is listed by Dir too and is skipped here.
+                If Dir(PP.Paths.DocPreClassificados & go_StripUnicodeCharactersFromString(pendingDocList(i))) = "" And pendingDocList(i) <> "WorkFlowFileCtrl.wff" Then
                     Try
                         Dim miscname As String = go_StripUnicodeCharactersFromString(pendingDocList(i))
                         Dim orgName As String = pendingDocList(i)
@@ -217,10 +220,10 @@ Public Class clsWorkFlow4Documents
             Else
                 ProcessError("Go_QueryDBReturnFirstField -> SQL", objSQL.ErrorNumber, objSQL.ErrorDescription, SSQL, "JalvoRa.Workflow4Documents")
             End If
-            objSQL.SqlCloseConnection()
         Catch ex As Exception
             ProcessError("Go_QueryDBReturnFirstField", Err.Number, Err.Description, ex.ToString, "JalvoRa.Workflow4Documents")
         Finally
+            objSQL.SqlCloseConnection()
             objSQL = Nothing
             objRs = Nothing
         End Try
@@ -281,11 +284,11 @@ Public Class clsWorkFlow4Documents
                             Case Else
                                 ' With the default empty pair, Replace leaves the pieces
                                 ' unchanged. REPLACECHAR is read as "from;to". A value without ";"
-                                ' makes swapC(1) throw, which ends the whole run in the outer
-                                ' Catch.
+                                ' gets an empty "to" part.
                                 Dim swapC() As String = {"", ""}
                                 If Trim(theRegras(i).theREPLACECHAR) <> "" Then
                                     swapC = Split(Trim(theRegras(i).theREPLACECHAR), ";")
+                                    If swapC.Length < 2 Then ReDim Preserve swapC(1)
                                 End If
                                 Dim FEF As structFilterdEntities = Get_SearchFieldValues(theRegras(i).theSearchField)
                                 ' The uppercased name is split into pieces. The first piece whose
