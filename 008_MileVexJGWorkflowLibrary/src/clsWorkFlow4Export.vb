@@ -34,7 +34,7 @@ Public Class clsWorkFlow4Export
             End If
 
         Catch ex As Exception
-            ProcessError("codeActivityReportExport_ExecuteCode", ClsSQL.ErrorNumber, ClsSQL.ErrorDescription, sSQL, "JalvoRa.Workflow4ReportingExport")
+            ProcessError("codeActivityReportExport_ExecuteCode", Err.Number, Err.Description, ex.ToString, "JalvoRa.Workflow4ReportingExport")
         End Try
     End Sub
     Private Function Get_ExportedFileOK() As Boolean
@@ -176,11 +176,11 @@ Public Class clsWorkFlow4Export
                 M_Log.ProcessError("Go_ExportPr4ocessos", theSQLConnection.ErrorNumber, theSQLConnection.ErrorDescription, SQL, "JalvoRa.Workflow4ReportingExport")
             End If
 
-            theSQLConnection.SqlCloseConnection()
-
         Catch ex As Exception
             M_Log.ProcessError("Go_ExportPr4ocessos", Err.Number, Err.Description, ex.ToString, "JalvoRa.Workflow4ReportingExport")
         Finally
+            If DR IsNot Nothing AndAlso Not DR.IsClosed Then DR.Close()
+            theSQLConnection.SqlCloseConnection()
             theSQLConnection = Nothing
             DR = Nothing
         End Try
