@@ -277,11 +277,11 @@ Public Class General
             ' Blank input is read as zero rather than raising.
             If strTemp = "" Then strTemp = "0"
 
-            ' Only commas are changed. CDbl then parses with the current culture, so how '.'
-            ' is read depends on that culture. Any failure is swallowed and 0 returned.
+            ' Only commas are changed. The value is then parsed with the invariant culture, so
+            ' '.' is always the decimal mark. Any failure is swallowed and 0 returned.
             strTemp = Replace(strTemp, ",", ".")
 
-            dblValue = CDbl(strTemp)
+            dblValue = Double.Parse(strTemp, System.Globalization.CultureInfo.InvariantCulture)
 
 
         Catch ex As Exception
