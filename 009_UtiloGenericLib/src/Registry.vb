@@ -76,15 +76,17 @@ Public Class Registry
 
             If Not RegKey Is Nothing Then
 
-                ' A value that exists but holds a type CType cannot turn into a String raises.
-                ' The error ends up in ErrDesc and "" is returned.
-                If Not RegKey.GetValue(Name) Is Nothing Then
-                    strRet = CType(RegKey.GetValue(Name), String)
-                Else
-                    WarnDesc &= CInt(TipoRegKey) & SubKey & Name & " - Not found"
-                End If
-
-                RegKey.Close()
+                Try
+                    ' A value that exists but holds a type CType cannot turn into a String raises.
+                    ' The error ends up in ErrDesc and "" is returned.
+                    If Not RegKey.GetValue(Name) Is Nothing Then
+                        strRet = CType(RegKey.GetValue(Name), String)
+                    Else
+                        WarnDesc &= CInt(TipoRegKey) & SubKey & Name & " - Not found"
+                    End If
+                Finally
+                    RegKey.Close()
+                End Try
 
             Else
 
@@ -139,12 +141,14 @@ Public Class Registry
 
             If Not RegKey Is Nothing Then
 
-                ' SetValue picks the registry value kind from the .NET type of Valor, so an
-                ' Integer is stored as a DWORD and a String as a string value.
-                RegKey.SetValue(Name, Valor)
-                blnRet = True
-
-                RegKey.Close()
+                Try
+                    ' SetValue picks the registry value kind from the .NET type of Valor, so an
+                    ' Integer is stored as a DWORD and a String as a string value.
+                    RegKey.SetValue(Name, Valor)
+                    blnRet = True
+                Finally
+                    RegKey.Close()
+                End Try
 
             Else
 
@@ -190,17 +194,24 @@ Public Class Registry
 
         Try
 
-            ' Opening for delete also goes through CreateSubKey, so a missing path is created,
-            ' empty, before the delete is tried. A missing name makes DeleteValue raise, which
+            ' The path is first opened read-only, so a missing path is reported as not found
+            ' rather than created. A missing name makes DeleteValue raise, which
             ' gives False with the error in ErrDesc.
-            Dim RegKey As RegistryKey = Set_RegistryHive(TipoRegKey, SubKey, True)
+            Dim CheckKey As String = SubKey
+            Dim RegKey As RegistryKey = Set_RegistryHive(TipoRegKey, CheckKey, False)
+            If Not RegKey Is Nothing Then
+                RegKey.Close()
+                RegKey = Set_RegistryHive(TipoRegKey, SubKey, True)
+            End If
 
             If Not RegKey Is Nothing Then
 
-                RegKey.DeleteValue(Name)
-                blnRet = True
-
-                RegKey.Close()
+                Try
+                    RegKey.DeleteValue(Name)
+                    blnRet = True
+                Finally
+                    RegKey.Close()
+                End Try
 
             Else
 
