@@ -53,15 +53,15 @@ Public Class clsDOC_BLL
                 Dim SubFolderCliente As String = ""
                 Dim SubFolderProc As String = ""
                 Dim SubFolderPasta As String = ""
-                ' A number is read only when its subfolder option is set. Otherwise it stays "",
-                ' and a file name prefix that asks for it becomes just "_".
-                If cDocExportOpt.SubFolder_NrCliente = True Then
+                ' A number is read only when its subfolder option or its file name option is set.
+                ' Otherwise it stays "".
+                If cDocExportOpt.SubFolder_NrCliente = True Or cDocExportOpt.FileName_NrCliente = True Then
                     SubFolderCliente = Trim(dtDocs.Rows(cont).Item("CLIENTES_NUMERO"))
                 End If
-                If cDocExportOpt.SubFolder_NrPasta = True Then
+                If cDocExportOpt.SubFolder_NrPasta = True Or cDocExportOpt.FileName_NrPasta = True Then
                     SubFolderPasta = Trim(dtDocs.Rows(cont).Item("PASTAS_NUMERO"))
                 End If
-                If cDocExportOpt.SubFolder_NrProc = True Then
+                If cDocExportOpt.SubFolder_NrProc = True Or cDocExportOpt.FileName_NrProc = True Then
                     SubFolderProc = Trim(dtDocs.Rows(cont).Item("PROC_NUMERO"))
                 End If
 
