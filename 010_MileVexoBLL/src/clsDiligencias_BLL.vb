@@ -66,6 +66,7 @@ Public Class clsDiligencias_BLL
         Set_DiligenciaFromIdTdet = 0
         Try
             cDataProvider.SQLConnectionString = _SQLConnectionString
+            cTdetBLL.SQLConnectionString = _SQLConnectionString
             dtInfo = cTdetBLL.Get_TDiligencia(IdTDet)
             ' Only DES is taken from the template's first row. An empty table throws here and ends
             ' in the Catch.
