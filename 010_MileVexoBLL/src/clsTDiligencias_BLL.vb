@@ -52,7 +52,7 @@ Public Class clsTDiligencias_BLL
                 ' Filtering is only done when Des is given. Matching rows are compared
                 ' case-insensitively against the decrypted description or the reference.
                 If ctDlgFind.Des <> "" Then
-                    If InStr(UCase(DES), UCase(ctDlgFind.Des), CompareMethod.Text) > 0 Or InStr(UCase(dr("T_DET_REF")), UCase(ctDlgFind.REF), CompareMethod.Text) > 0 Then
+                    If InStr(UCase(DES), UCase(ctDlgFind.Des), CompareMethod.Text) > 0 Or (ctDlgFind.REF <> "" AndAlso InStr(UCase(dr("T_DET_REF")), UCase(ctDlgFind.REF), CompareMethod.Text) > 0) Then
                         R = True
                     Else
                         ' A deleted row stays in the table, marked Deleted. It must not be written
