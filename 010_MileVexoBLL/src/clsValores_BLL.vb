@@ -264,6 +264,7 @@ Public Class clsValores_BLL
                     Set_Valores = MyDAL.Write_R_DET_CU(cValorData)
                 End If
             Catch ex As Exception
+                Set_Valores = 0
                 WriteLog("", ex.ToString, clsMain.eLogtype.Erro, False)
             Finally
                 MyDAL = Nothing
