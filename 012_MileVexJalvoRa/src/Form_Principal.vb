@@ -51,8 +51,9 @@ Public Class Form_Principal
         If lstWorkflows.Items.Count > 0 Then
             lstWorkflows.SelectedIndex = 0
 
-            ' Runs after the first row is selected, so the button state matches that row.
+            ' Runs after the first row is selected; the button state is then set again to match that row.
             Call Me.StartWF_lst()
+            Call lstWorkflows_SelectedIndexChanged(lstWorkflows, EventArgs.Empty)
 
         End If
 
