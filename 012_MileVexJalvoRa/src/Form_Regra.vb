@@ -127,7 +127,7 @@ Public Class Form_Regra
         ' or case is chosen.
         If selectedID_PROC > 0 Then LoadProcessos(cmbProcessos, selectedID_PROC, cmbSortProcessos.SelectedIndex = 0, selectedID_PASTA, 0)
         If selectedID_TAREFA > 0 Then LoadTarefas(cmbTarefas, selectedID_TAREFA, cmbPastas.SelectedIndex, selectedID_PASTA)
-        If selectedID_ACTO > 0 Then LoadActos(cmbActos, 0, cmbProcessos.SelectedIndex, selectedID_PROC)
+        If selectedID_ACTO > 0 Then LoadActos(cmbActos, selectedID_ACTO, cmbProcessos.SelectedIndex, selectedID_PROC)
 
         isFormLoading = False
 
@@ -201,10 +201,10 @@ Public Class Form_Regra
                 If Not IsDBNull(dbDataReader("TASKNAME")) Then txtTaskName.Text = Trim(dbDataReader("TASKNAME"))
             End If
 
-            tmpSQL.SqlCloseConnection()
-
         Catch ex As Exception
 
+        Finally
+            tmpSQL.SqlCloseConnection()
         End Try
 
     End Sub
