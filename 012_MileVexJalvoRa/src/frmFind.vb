@@ -100,7 +100,7 @@ Public Class frmFind
     Private Sub ToolStripMenuItemOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemOK.Click
         Try
             ProcessinInfo(True)
-            ' With no selection frmResult keeps its earlier value, which is Nothing on first use.
+            ' With no selection frmResult gets the same value that Cancel returns.
             If Me.ListData.SelectedIndex >= 0 Then
                 If Me.frmResultType = 0 Then
                     Me.frmResult = Me.ListData.Items(Me.ListData.SelectedIndex).ToString
@@ -109,6 +109,8 @@ Public Class frmFind
                     ' the source ComboBox must expose a Valor member.
                     Me.frmResult = CStr(Me.ListData.Items(Me.ListData.SelectedIndex).Valor)
                 End If
+            Else
+                Me.frmResult = If(Me.frmResultType = 0, "", CStr(-1))
             End If
             Me.Close()
         Catch ex As Exception
