@@ -7,7 +7,7 @@ Public Class clsConvert
     Inherits clsMain
 
 #Region "Declaraciones"
-    Private _ErrLog(0) As String
+    Private _ErrLog(-1) As String
     Private errCtr As Integer
 #End Region
 #Region "Properties"
