@@ -16,7 +16,7 @@ Module modLog
             objLog._AppName = Reflection.Assembly.GetExecutingAssembly.GetName().Name
             ' The version is Major.Minor.Build, for example 1.2.3, and the revision is left out.
             objLog._AppVersion = Reflection.Assembly.GetExecutingAssembly.GetName().Version.Major & "." & Reflection.Assembly.GetExecutingAssembly.GetName().Version.Minor & "." & Reflection.Assembly.GetExecutingAssembly.GetName().Version.Build
-            Logpath = _LogPath
+            If Logpath = "" Then Logpath = _LogPath
             ' One log file per day, named yyyyMMdd.log.
             objLog._FileName = Format(Now, "yyyyMMdd") & ".log"
             If Logpath = "" Then Logpath = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location) & "\Log\"
