@@ -203,6 +203,7 @@ Public Class ClsSelnefenMilevexEntidades
             Writelog(ex.ToString, eLogType.ErrorApp, True, "")
         Finally
             AppMain = Nothing
+            If clsSP IsNot Nothing Then clsSP.Close()
             clsSP = Nothing
             IsStarting = False
         End Try
