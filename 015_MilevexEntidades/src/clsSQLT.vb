@@ -68,6 +68,7 @@ Public Class clsSQLT
         oRs.Close()
 
 Fin_Go_GetNextValue:
+        If Not IsNothing(oRs) AndAlso Not oRs.IsClosed Then oRs.Close()
         oRs = Nothing
         Return lRet
 
