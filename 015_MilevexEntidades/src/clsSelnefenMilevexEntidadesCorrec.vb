@@ -22,6 +22,7 @@ Public Class clsSelnefenMilevexEntidadesCorrec
 
 		Dim clsJinfor As clsSQLT = New clsSQLT
 		Dim i As Integer
+		Dim bEmTransaccao As Boolean = False
 		Try
 			Go_CorrecEntidades = False
 
@@ -67,6 +68,7 @@ Public Class clsSelnefenMilevexEntidadesCorrec
 							sSQL(6) = "INSERT INTO ESCRITOR (ID_CAMPO,NOME,VALOR,DES) VALUES (" & Id_Escritor & ",'JENT_2012',0,'Correcção à DB endereços e contacto + de 10000')"
 
 							If clsSQLT.Go_SqlCreateCommand(True) Then
+								bEmTransaccao = True
 
 								' Stops at the first statement that returns Nothing, then
 								' rolls back.
@@ -84,6 +86,7 @@ Public Class clsSelnefenMilevexEntidadesCorrec
 								Else
 									Call clsSQLT.Go_SqlRollBackTransaction()
 								End If
+								bEmTransaccao = False
 
 								Call clsSQLT.Go_SqlCloseCommand(True)
 							Else
@@ -99,7 +102,12 @@ Public Class clsSelnefenMilevexEntidadesCorrec
 			End If
 
 		Catch ex As Exception
-			' The result stays at the last value it was given.
+			' An open transaction is rolled back and the result is False.
+			If bEmTransaccao Then
+				Call clsSQLT.Go_SqlRollBackTransaction()
+				Call clsSQLT.Go_SqlCloseCommand(True)
+			End If
+			Go_CorrecEntidades = False
 			MsgBox(ex.ToString)
 		Finally
 			clsJinfor = Nothing
