@@ -294,7 +294,7 @@ Public Class frmMain
                 ' The key must be built the same way as the node text in TreeViewTEnt_AfterSelect.
                 ' Only the first match opens, and empty slots in myAuxTribunal never equal a
                 ' court's text.
-                If mySelectedNode = Trim(myAuxTribunal(i).myMunicipio & " - " & myAuxTribunal(i).myComarca & " - " & myAuxTribunal(i).myInstanciaSeccao) Then
+                If mySelectedNode = LTrim(myAuxTribunal(i).myMunicipio & " - " & myAuxTribunal(i).myComarca & " - " & myAuxTribunal(i).myInstanciaSeccao) Then
 
                     Dim mfrmEntidade As New frmEntidade
                     mfrmEntidade.txtNome.Text = Trim(myAuxTribunal(i).myMunicipio & " - " & myAuxTribunal(i).myComarca)
@@ -319,17 +319,14 @@ Public Class frmMain
                             ' For "Rua A 1000-001 Lisboa", Lisboa starts at 16, so the street is
                             ' "Rua A " (length 6). Removing "Lisboa" leaves "Rua A 1000-001", and
                             ' Mid from 7 gives "1000-001" for the postal code. If the municipality
-                            ' starts before position 10, Left gets a negative length and throws,
-                            ' and the catch logs it with no form shown.
-                            mfrmEntidade.txtMorada.Text = LTrim(Strings.Left(myMorada, myPos - 10))
+                            ' starts before position 10, the street is left empty.
+                            mfrmEntidade.txtMorada.Text = LTrim(Strings.Left(myMorada, Math.Max(0, myPos - 10)))
 
                             Dim Cp As Integer = 0
                             Cp = Len(mfrmEntidade.txtMorada.Text) + 1
 
-                            ' The match above ignores case but this removal does not, so a
-                            ' municipality written in different case stays in the text that Mid
-                            ' reads.
-                            myMorada = Trim(Replace(myMorada, myAuxTribunal(i).myMunicipio, "", 1, -1, CompareMethod.Binary))
+                            ' The removal ignores case, like the match above.
+                            myMorada = Trim(Replace(myMorada, myAuxTribunal(i).myMunicipio, "", 1, -1, CompareMethod.Text))
                             mfrmEntidade.txtCPostal.Text = Trim(Mid(myMorada, Cp))
                             mfrmEntidade.txtLocalMorada.Text = myAuxTribunal(i).myMunicipio
 
@@ -383,6 +380,7 @@ Public Class frmMain
                     mfrmEntidade.cmbTipoEntidade2.Enabled = False
 
                     mfrmEntidade.ShowDialog(Me)
+                    mfrmEntidade.Dispose()
 
                     Exit For
 
@@ -534,7 +532,7 @@ Public Class frmMain
         Catch ex As Exception
             ' Errors here go to a message box with the upper bound of myAuxTribunal, not to the
             ' log.
-            MsgBox("erro:" & ex.ToString & " array :" & UBound(myAuxTribunal), MsgBoxStyle.Information)
+            MsgBox("erro:" & ex.ToString & " array :" & If(myAuxTribunal Is Nothing, "", CStr(UBound(myAuxTribunal))), MsgBoxStyle.Information)
         End Try
     End Sub
 
