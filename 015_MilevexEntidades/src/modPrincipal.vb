@@ -33,6 +33,7 @@ Module modPrincipal
             Reader = SQL.JExecuteSQL(SQLStr, True, False)
             If SQL.ErrorNumber = 0 Then
                 If Reader.HasRows Then
+                    Reader.Read()
                     Get_NomeUtiliza = Trim(Cifrar(Reader.Item("NOME"), False))
                 End If
             End If
@@ -124,13 +125,13 @@ Module modPrincipal
                 Writelog(SQL.ErrorNumber & " - " & SQL.ErrorDescription, eLogType.ErrorSQL)
             End If
 
-            SQL.SqlCloseConnection()
-
             ' Also True when the query failed, because that case is only logged.
             Fill_TreeTEnt = True
         Catch ex As Exception
             Writelog(ex.ToString, eLogType.ErrorApp)
         Finally
+            If Reader IsNot Nothing Then Reader.Close()
+            SQL.SqlCloseConnection()
             SQL = Nothing
         End Try
     End Function
@@ -211,8 +212,6 @@ Module modPrincipal
             Else
                 Writelog(SQL.ErrorNumber & " - " & SQL.ErrorDescription, eLogType.ErrorSQL)
             End If
-            SQL.SqlCloseConnection()
-
             ' The count is taken before the "Criar Nova Entidade" node is added, so it counts
             ' entities only.
             Fill_TreeEnt = oTree.nodes.count
@@ -221,6 +220,8 @@ Module modPrincipal
             MsgBox("Erro (Fill_TreeEnt) : " & ex.ToString)
             Writelog(ex.ToString, eLogType.ErrorApp)
         Finally
+            If Reader IsNot Nothing Then Reader.Close()
+            SQL.SqlCloseConnection()
             SQL = Nothing
         End Try
     End Function
