@@ -155,14 +155,15 @@ Public Module Principal
                 '****************************************************************
                 AuxSTR = "USER ID="
                 AuxPos = InStr(UCase(AuxConnStr), AuxSTR, CompareMethod.Binary)
-                PP.UserName = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
+                PP.UserName = ""
+                If AuxPos > 0 Then PP.UserName = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
 
                 '****************************************************************
                 '* Getting Password values
                 '****************************************************************
                 AuxSTR = "PASSWORD="
                 AuxPos = InStr(UCase(AuxConnStr), AuxSTR, CompareMethod.Binary)
-                PP.Password = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
+                If AuxPos > 0 Then PP.Password = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
             Else
                 AuxConnStr = RegistryClass.Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\WOW6432Node\SELNEFEN\MILEVEX", "ConnectionString")
                 If AuxConnStr <> "" Then
@@ -186,14 +187,14 @@ Public Module Principal
                     '****************************************************************
                     AuxSTR = "USER ID="
                     AuxPos = InStr(UCase(AuxConnStr), AuxSTR, CompareMethod.Binary)
-                    PP.UserName = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
+                    If AuxPos > 0 Then PP.UserName = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
 
                     '****************************************************************
                     '* Getting Password values
                     '****************************************************************
                     AuxSTR = "PASSWORD="
                     AuxPos = InStr(UCase(AuxConnStr), AuxSTR, CompareMethod.Binary)
-                    PP.Password = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
+                    If AuxPos > 0 Then PP.Password = Mid$(AuxConnStr, AuxPos + Len(AuxSTR), InStr(Mid$(AuxConnStr, AuxPos + Len(AuxSTR)), ";") - 1)
                 End If
             End If
 
@@ -514,6 +515,7 @@ L1:     'error
                 End If
 
             End If
+            ClsSQL.SqlCloseConnection()
 
             '****************************************************************
             '* Create new record...
@@ -524,7 +526,7 @@ create_new: If myVAlOR <> "" Then
                 ClsSQL = New cSQL
                 ClsSQL.SetSQLServer(Ref_myDataSource, Ref_myDataBase, Ref_myUserName, Ref_myPassword, Ref_myIntegratedSecurity)
                 the_SQL = ""
-                the_SQL = "INSERT INTO R_FTE (ID_CAMPO,NOME,VALOR) VALUES (" & myIDCAMPO & ",'" & Replace(myNOME, "'", "''") & "','" & Replace(myVAlOR, "'", "''") & "')"
+                the_SQL = "INSERT INTO R_FTE (ID_CAMPO,NOME,VALOR) VALUES (" & myIDCAMPO & ",'" & Replace(Trim(myNOME), "'", "''") & "','" & Replace(myVAlOR, "'", "''") & "')"
                 ClsSQL.JExecuteSQL(the_SQL, True, False)
                 If ClsSQL.ErrorDescription <> "" Then ProcessError(the_SQL & "->" & ClsSQL.ErrorDescription)
                 ClsSQL.SqlCloseConnection()
