@@ -22,6 +22,8 @@ Public Class Registry
             End If
         Catch ex As Exception
             xVal = ""
+        Finally
+            If xRegKey IsNot Nothing Then xRegKey.Close()
         End Try
 
         Return xVal
@@ -69,6 +71,8 @@ Public Class Registry
             End If
 
         Catch ex As Exception
+        Finally
+            If xRegKey IsNot Nothing Then xRegKey.Close()
         End Try
 
         Return xRet
