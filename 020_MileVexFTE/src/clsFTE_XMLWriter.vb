@@ -89,11 +89,14 @@ Public Class clsFTE_XMLWriter
             writer.Flush()
             writer.Close()
 
-            ' Reached only when no exception escaped this method. The CIUS_PT_ helpers catch and
-            ' log their own exceptions, so an error inside one of them still ends with True.
+            ' Reached only when no exception escaped this method. The CIUS_PT_ helpers other than
+            ' CIUS_PT_InitialCustomization catch and log their own exceptions, so an error inside
+            ' one of them still ends with True.
             success = True
         Catch e As Exception
             Console.WriteLine("FTE_Invoice: {0}", e.Message)
+        Finally
+            writer.Close()
         End Try
 
         Return success
@@ -165,6 +168,8 @@ Public Class clsFTE_XMLWriter
             success = True
         Catch e As Exception
             Console.WriteLine("FTE_CreditNote: {0}", e.Message)
+        Finally
+            writer.Close()
         End Try
 
         Return success
@@ -230,6 +235,8 @@ Public Class clsFTE_XMLWriter
             success = True
         Catch e As Exception
             Console.WriteLine("FTE_DebitNote: {0}", e.Message)
+        Finally
+            writer.Close()
         End Try
 
         Return success
@@ -362,6 +369,7 @@ Public Class clsFTE_XMLWriter
 
         Catch e As Exception
             Console.WriteLine("CIUS_PT_InitialCustomization: {0}", e.Message)
+            Throw
         End Try
 
     End Sub
@@ -467,7 +475,7 @@ Public Class clsFTE_XMLWriter
                                     Trim(myDataFTE.Escritor_CPostal))
                 .WriteStartElement("cac:Country") '<Country>
                 .WriteElementString("cbc:IdentificationCode",
-                                    Trim(myDataFTE.CountryCode))
+                                    "PT")
                 .WriteEndElement() '</cac:Country>
                 .WriteEndElement() '</cac:PostalAddress>
                 .WriteStartElement("cac:PartyTaxScheme") '<PartyTaxScheme>
@@ -785,10 +793,10 @@ Public Class clsFTE_XMLWriter
                 .WriteStartElement("cbc:PayableAmount")
                 .WriteAttributeString("currencyID", "EUR")
                 If myDataFTE.RegularizaSemIvaIrs > 0 Then
-                    ' When RegularizaSemIvaIrs is positive, RegularizaComIva is taken off the
+                    ' When RegularizaSemIvaIrs is positive, RegularizaComIvaIrs is taken off the
                     ' total. For example, 100.00 + 23.00 - 23.00 gives 100.00 payable. Otherwise
                     ' the payable equals TaxInclusiveAmount.
-                    myResultadoSemIva = myDataFTE.TotalSemIvaIrs + myDataFTE.TotalIva - myDataFTE.RegularizaComIva
+                    myResultadoSemIva = myDataFTE.TotalSemIvaIrs + myDataFTE.TotalIva - myDataFTE.RegularizaComIvaIrs
                 Else
                     myResultadoSemIva = myDataFTE.TotalSemIvaIrs + myDataFTE.TotalIva
                 End If
