@@ -24,12 +24,12 @@ Module M_ValidateXmlXsd
 
             ' Loading through the validating reader is what drives validation.
             doc.Load(validator)
-            tr.Close()
-            validator.Close()
 
         Catch ex As Exception
             Call ProcessError("ValidateIt", ex.ToString)
         Finally
+            validator.Close()
+            tr.Close()
             tr = Nothing : validator = Nothing : col = Nothing : doc = Nothing
         End Try
 
