@@ -170,6 +170,8 @@ Partial Public Module Principal
 
                             End If
                         End While
+                        .JEndExecuteSQL(mydrPessoas)
+                        .SqlCloseConnection()
                     End If
                 End With
             End If
@@ -180,9 +182,9 @@ Partial Public Module Principal
                 ' A result of 0 or less creates no entity, and the address stays unlinked.
                 myIdEntidade = JGetNextValue("ENT", "ID_ENT")
                 If myIdEntidade > 0 Then
-                    ' hoje is a Date, so the text written into the SQL follows the current
-                    ' culture's date format, not the yyyy-MM-dd pattern it was built from.
-                    Dim hoje As Date = Date.Today.ToString("yyyy-MM-dd")
+                    ' hoje holds the yyyy-MM-dd text, so the date written into the SQL does not
+                    ' depend on the current culture's date format.
+                    Dim hoje As String = Date.Today.ToString("yyyy-MM-dd")
                     ' The address doubles as NOME and EMAIL, with ID_T_ENT 5. Quotes are doubled
                     ' so an apostrophe in the address stays inside the literal.
                     mySQL = "insert into ENT(ID_ENT,NOME,MORADA,LOCALIDADE,CPOSTAL,TELEFONE1,TELEFONE2,FAX,CONTACTO,ID_T_ENT,EMAIL,EXTINTO,OBSERVA,EMAIL2,LOCALMORADA,DATAINSERCAO,DATAALTERACAO,WEBPAGE) values(" & myIdEntidade & _
@@ -225,8 +227,8 @@ Partial Public Module Principal
         Dim xMes As Integer = 0
         Dim xDia As Integer = 0
 
-        ' The Catch is empty, so any failure, including a selected item that is not a MailItem at
-        ' the cast, ends the remaining items with no log entry.
+        ' Any failure, including a selected item that is not a MailItem at the cast, ends the
+        ' remaining items and is written to the log.
         Try
             xAno = xData.Year
             xMes = xData.Month
@@ -296,6 +298,7 @@ Partial Public Module Principal
             Next
 
         Catch ex As Exception
+            M_Log.ProcessError("SaveMessageAsMsg Principal", 0, ex.Message, mySQL, True, Trim(GetLoginUtilizador))
         End Try
 
     End Sub
@@ -475,6 +478,7 @@ SaltoRecebidoAsImagemArray:
             Next
 
         Catch ex As Exception
+            M_Log.ProcessError("SaveMessageAsMsg_Array Principal", 0, ex.Message, mySQL, True, Trim(GetLoginUtilizador))
         End Try
 
     End Sub
