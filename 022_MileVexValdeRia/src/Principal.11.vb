@@ -18,6 +18,7 @@ Partial Module Principal
             sName = Replace(sName, "\", sChr)
             sName = Replace(sName, ":", sChr)
             sName = Replace(sName, "?", sChr)
+            sName = Replace(sName, "*", sChr)
             sName = Replace(sName, """", sChr)
             sName = Replace(sName, "<", sChr)
             sName = Replace(sName, ">", sChr)
@@ -212,7 +213,7 @@ Partial Module Principal
         CheckRulesOnEntrance = False
 
         Dim sSQL As String
-        Dim SDR As SqlDataReader
+        Dim SDR As SqlDataReader = Nothing
 
         '****************************************************************************
         '* Procedure Develloped by Regras_MileVexEmails_ItemSend
@@ -251,6 +252,7 @@ Partial Module Principal
             ' Any exception reads as inactive rather than being passed to the caller.
             CheckRulesOnEntrance = False
         Finally
+            If Not IsNothing(SDR) Then ClsSQL.JEndExecuteSQL(SDR)
 
         End Try
 
@@ -260,7 +262,7 @@ Partial Module Principal
 
         CheckRulesOnExit = False
 
-        Dim SDR As SqlDataReader
+        Dim SDR As SqlDataReader = Nothing
 
         '****************************************************************************
         '* Procedure Develloped by Regras_MileVexEmails_ItemSend
@@ -309,8 +311,11 @@ Partial Module Principal
                 End If
             End If
         Catch ex As Exception
+            ProcessError("MileVexEmails - CheckRulesOnExit", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
             CheckRulesOnExit = False
         Finally
+            If Not IsNothing(SDR) Then ClsSQL.JEndExecuteSQL(SDR)
+            If Not IsNothing(ClsSQL) Then ClsSQL.SqlCloseConnection()
 
         End Try
 
@@ -318,7 +323,7 @@ Partial Module Principal
 
     Public Function IncluiHistoric(myIDUserCorrente As Long) As Boolean
 
-        Dim SDR As SqlDataReader
+        Dim SDR As SqlDataReader = Nothing
 
         '****************************************************************************
         '* Procedure Develloped by Regras_MileVexEmails_ItemSend
@@ -360,6 +365,8 @@ Partial Module Principal
         Catch ex As Exception
             IncluiHistoric = False
         Finally
+            If Not IsNothing(SDR) Then ClsSQL.JEndExecuteSQL(SDR)
+            If Not IsNothing(ClsSQL) Then ClsSQL.SqlCloseConnection()
 
         End Try
 
