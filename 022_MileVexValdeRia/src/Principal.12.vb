@@ -35,10 +35,10 @@ Partial Public Module Principal
                     Result = 1
                 End If
             Case ECompareLevel.Level_4
-                String1 = Replace_NotAllowedCharFor(String1, 1, " ")
-                String2 = Replace_NotAllowedCharFor(String2, 1, " ")
                 String1 = Replace_CaracteresAcentuados(String1)
                 String2 = Replace_CaracteresAcentuados(String2)
+                String1 = Replace_NotAllowedCharFor(String1, 1, " ")
+                String2 = Replace_NotAllowedCharFor(String2, 1, " ")
                 If UCase(Trim(String1)) = UCase(Trim(String2)) Then
                     Result = 1
                 End If
