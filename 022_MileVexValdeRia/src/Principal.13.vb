@@ -223,11 +223,11 @@ Public Structure tBCC : Dim BccRecipientes As String : End Structure
 
                 CS_String = "USER ID="
                 p = InStr(UCase(CS_Prop), CS_String)
-                PP.UserName = Mid(CS_Prop, p + Len(CS_String), InStr(Mid(CS_Prop, p + Len(CS_String)), ";") - 1)
+                If p > 0 Then PP.UserName = Mid(CS_Prop, p + Len(CS_String), InStr(Mid(CS_Prop, p + Len(CS_String)), ";") - 1) Else PP.UserName = ""
 
                 CS_String = "PASSWORD="
                 p = InStr(UCase(CS_Prop), CS_String)
-                PP.Password = Mid(CS_Prop, p + Len(CS_String), InStr(Mid(CS_Prop, p + Len(CS_String)), ";") - 1)
+                If p > 0 Then PP.Password = Mid(CS_Prop, p + Len(CS_String), InStr(Mid(CS_Prop, p + Len(CS_String)), ";") - 1) Else PP.Password = ""
             End If
             Fill_ProgramProperties = True
 
@@ -238,13 +238,14 @@ Public Structure tBCC : Dim BccRecipientes As String : End Structure
 
     Public Function GetSoftwareInstallationPath(ByVal softwareName As String) As String
         Dim installPath As String = String.Empty
+        Dim registryKey As Microsoft.Win32.RegistryKey = Nothing
+        Dim rk As Microsoft.Win32.RegistryKey = Nothing
         Try
 
             GetSoftwareInstallationPath = ""
-            Dim registryKey As Microsoft.Win32.RegistryKey
             ' The 64-bit registry view is opened explicitly, so the subkey paths below mean the
             ' same thing whether this process runs as 32-bit or 64-bit.
-            Dim rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64)
+            rk = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, Microsoft.Win32.RegistryView.Registry64)
 
 
             ' On 64-bit Windows only the 32-bit uninstall entries under WOW6432Node are searched.
@@ -275,6 +276,9 @@ Public Structure tBCC : Dim BccRecipientes As String : End Structure
 
         Catch ex As Exception
             MessageBox.Show("Erro ao buscar o caminho de instalação: " & ex.Message)
+        Finally
+            If registryKey IsNot Nothing Then registryKey.Close()
+            If rk IsNot Nothing Then rk.Close()
         End Try
         ' Returns "" when nothing matches or an error occurred. Errors are shown in a message box
         ' rather than logged.
