@@ -124,6 +124,7 @@ Partial Public Module Principal
             If ClsSQL.ErrorDescription <> "" Then
                 'se aconteceu erro...
                 ValdeRiaLog.ProcessError("CarregaTarefas Module:Principal", 0, ClsSQL.ErrorDescription, mySQL, True, Trim(GetLoginUtilizador))
+                TempFiTarefa = False
             Else
 
                 If Not IsNothing(Dr) Then
@@ -158,6 +159,7 @@ Partial Public Module Principal
             End If
         Catch ex As Exception
             ValdeRiaLog.ProcessError("CarregaTarefas Principal", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
+            TempFiTarefa = False
         Finally
             ClsSQL.JEndExecuteSQL(Dr)
             ClsSQL = Nothing
@@ -166,8 +168,8 @@ Partial Public Module Principal
             Windows.Forms.Cursor.Current = Cursors.Default
         End Try
 
-        ' TempFiTarefa is never set to False, so this returns True on every path, including query
-        ' errors and exceptions.
+        ' TempFiTarefa is set to False on query errors and exceptions, so this returns False when
+        ' loading fails.
         Return TempFiTarefa
 
     End Function
@@ -404,7 +406,7 @@ Partial Public Module Principal
                     mySQL = ""
                     ' An empty address is never inserted; the connection is still closed below.
                     If myIndicaEndereco <> "" Then
-                        mySQL = "INSERT INTO R_CONTACTOSEMAILS(ID_EMAIL,EMAIL,ID_TIPO) values(" & myIdEmail & ",'" & Replace(myIndicaEndereco, "'", "''") & "'," & myTipo & ")"
+                        mySQL = "INSERT INTO R_CONTACTOSEMAILS(ID_EMAIL,EMAIL,ID_TIPO) values(" & myIdEmail & ",'" & Replace(Trim(myIndicaEndereco), "'", "''") & "'," & myTipo & ")"
                         ClsSQL.JExecuteSQL(mySQL, True, False)
                         If ClsSQL.ErrorDescription <> "" Then
                             'se aconteceu erro...
@@ -504,6 +506,7 @@ Partial Public Module Principal
                     If ClsSQL.ErrorDescription <> "" Then
                         'se aconteceu erro...
                         ValdeRiaLog.ProcessError("GravarENT_JENT Principal", 0, ClsSQL.ErrorDescription, mySQL, True, Trim(GetLoginUtilizador))
+                        myId = 0
                     End If
                     ClsSQL.SqlCloseConnection()
                     ExisteId = True
@@ -542,7 +545,7 @@ Partial Public Module Principal
                     ClsSQL.SqlCloseConnection()
                 End If
                 ' The result is myId whenever the table name is accepted, whether or not anything
-                ' was written. It is 0 only for another table name or an exception.
+                ' was written. It is 0 for another table name, a failed insert or an exception.
                 GravarENT_JENT = myId
             End If
 
