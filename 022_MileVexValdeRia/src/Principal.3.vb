@@ -152,7 +152,7 @@ ErrHandler:
     End Function
     Public Function HTML2Txt(theHTML As String) As String
         Dim theTXT As String = ""
-        Dim theLen As String = Len(theHTML)
+        Dim theLen As String = Space(Len(theHTML))
         Dim retLen As Long
         ' Empty input returns "" without calling JHTML2TXT.
         If theHTML <> "" Then
@@ -296,6 +296,7 @@ ErrHandler:
                 theDES = Left(theDES, 252)
 
                 oSQL.JExecuteSQL(SQL, "DET", "DES", Cifrar(Trim(theDES), False))
+                oSQL.SqlCloseConnection()
             End If
 
 
