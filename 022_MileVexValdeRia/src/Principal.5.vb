@@ -47,7 +47,7 @@ Partial Public Module Principal
                     .myMorada = i.MailingAddressStreet
                     .myLocalidade = i.MailingAddressCity
                     .myCPostal = i.MailingAddressPostalCode
-                    .myFax = i.MailingAddressStreet
+                    .myFax = i.BusinessFaxNumber
                     .myEmail = i.Email1Address
                     .myEmail2 = i.Email2Address
                     .myCheck = True
@@ -72,10 +72,10 @@ Partial Public Module Principal
 
 
         ' Users are appended after whatever the array already holds. If Outlook gave 3 contacts,
-        ' the array has length 4 (index 0 unused), so myCount starts at 4 and the first user lands
+        ' the array has length 4 (index 0 unused), so myCount starts at 3 and the first user lands
         ' at index 4. With no array, the first user lands at 1.
         If Not myTmpContactos Is Nothing AndAlso myTmpContactos.Length > 0 Then
-            myCount = myTmpContactos.Length
+            myCount = myTmpContactos.Length - 1
         End If
 
         Try
@@ -289,8 +289,8 @@ Err_Go_CreateObject_WSCRIPTSHELL:
             PP.DocPath = PP.RemotePath & "DOC" & "\"
             PP.DocPath = Get_DocumentsFolder(PP.RemotePath)
 
-            ' Built by plain concatenation, so RemotePath must already end with a backslash here.
-            PP.LogPath = PP.RemotePath & "LOG" & "\"
+            ' A backslash is added after RemotePath when it does not already end with one.
+            PP.LogPath = PP.RemotePath & IIf(Right(PP.RemotePath, 1) <> "\", "\", "") & "LOG" & "\"
             M_Log.LOGPATH = PP.LogPath
             M_Log.LOGFILENAME = "MilevexEmails"
 
@@ -298,8 +298,9 @@ Err_Go_CreateObject_WSCRIPTSHELL:
             If AuxConnStr <> "" Then
                 ' Keys are found case-insensitively, but values keep their original case. Each
                 ' value runs up to the next ";". For example, "Data Source=S1;Initial Catalog=JG;"
-                ' gives Database "JG". A value with no ";" after it makes Mid get length -1, which
-                ' throws, and the function returns False.
+                ' gives Database "JG". A ";" is appended when the string lacks a final one, so the
+                ' last value is read too.
+                If Right(AuxConnStr, 1) <> ";" Then AuxConnStr = AuxConnStr & ";"
                 a1 = "INITIAL CATALOG="
                 aStart = InStr(UCase(AuxConnStr), a1)
                 PP.Database = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
@@ -308,14 +309,15 @@ Err_Go_CreateObject_WSCRIPTSHELL:
                 PP.DataSource = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
                 a1 = "USER ID="
                 aStart = InStr(UCase(AuxConnStr), a1)
-                PP.UserName = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
+                If aStart > 0 Then PP.UserName = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
                 a1 = "PASSWORD="
                 aStart = InStr(UCase(AuxConnStr), a1)
-                PP.Password = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
+                If aStart > 0 Then PP.Password = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
             Else
                 'Tenta ir buscar em WOW6432Node
                 AuxConnStr = myRegistry.Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\WOW6432Node\SELNEFEN\MILEVEX", "ConnectionString")
                 If AuxConnStr <> "" Then
+                    If Right(AuxConnStr, 1) <> ";" Then AuxConnStr = AuxConnStr & ";"
                     a1 = "INITIAL CATALOG="
                     aStart = InStr(UCase(AuxConnStr), a1)
                     PP.Database = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
@@ -324,10 +326,10 @@ Err_Go_CreateObject_WSCRIPTSHELL:
                     PP.DataSource = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
                     a1 = "USER ID="
                     aStart = InStr(UCase(AuxConnStr), a1)
-                    PP.UserName = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
+                    If aStart > 0 Then PP.UserName = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
                     a1 = "PASSWORD="
                     aStart = InStr(UCase(AuxConnStr), a1)
-                    PP.Password = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
+                    If aStart > 0 Then PP.Password = Mid(AuxConnStr, (aStart + Len(a1)), InStr(Mid(AuxConnStr, (aStart + Len(a1))), ";") - 1)
                 End If
             End If
 
@@ -370,7 +372,7 @@ Err_Go_CreateObject_WSCRIPTSHELL:
                     " INNER JOIN DET" & _
                     " ON EMAILS.ID_DET=DET.ID_DET" & _
                     " where  EMAILS.TDATA='" & Replace(myDate, "'", "''") & "' AND " & _
-                    " (EMAILS.DE_ENDERECO = '" & Trim(PreparaSQLString(SenderEmailAddress)) & "') or (EMAILS.DE_ENDERECO = '')"
+                    " ((EMAILS.DE_ENDERECO = '" & Trim(PreparaSQLString(SenderEmailAddress)) & "') or (EMAILS.DE_ENDERECO = ''))"
 
             myReader = cSQL_local.JExecuteSQL(myMainSQL, True, False)
 
@@ -386,7 +388,7 @@ Err_Go_CreateObject_WSCRIPTSHELL:
                             If myReader("TIPO") = 1 Then
                                 ' A second connection is needed because the first one is still
                                 ' busy with the open outer reader.
-                                cSQL_Det.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, False)
+                                cSQL_Det.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                                 myMailSQL = "SElect PASTAS.NUMERO AS PASTA_NUMERO, PASTAS.DES AS PASTA_DES, CLIENTES.NUMERO as CLI_NUMERO, PESSOAS.NOME AS CLI_NOME" & _
                                             " from DET WITH (NOLOCK) inner JOIN tarefas " & _
                                             " on det.id_det = tarefas.id_det INNER JOIN pastas " & _
@@ -407,7 +409,7 @@ Err_Go_CreateObject_WSCRIPTSHELL:
                                     End If
                                 End If
                             Else
-                                cSQL_Det.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, False)
+                                cSQL_Det.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                                 myMailSQL = "SELECT [PROC].NUMERO AS PROC_NUMERO, [PROC].DES AS PROC_DES, CLIENTES.NUMERO as CLI_NUMERO, PESSOAS.NOME AS CLI_NOME" & _
                                             " from DET WITH (NOLOCK) INNER JOIN ACTOS WITH (NOLOCK) " & _
                                             " on det.id_det = ACTOS.id_det INNER JOIN [PROC]" & _
