@@ -235,12 +235,12 @@ Partial Public Module Principal
                 Else
                     ClsSQL = New cSQL
                     ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
-                    ClsSQL.JExecuteSQL("delete from emails where id_email=" & myId_Det, True, False)
+                    ClsSQL.JExecuteSQL("delete from emails where id_email=" & myIdEmailRule, True, False)
                     ClsSQL.SqlCloseConnection()
 
                     ClsSQL = New cSQL
                     ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
-                    ClsSQL.JExecuteSQL("delete from r_contactosemails where id_email=" & myId_Det, True, False)
+                    ClsSQL.JExecuteSQL("delete from r_contactosemails where id_email=" & myIdEmailRule, True, False)
                     ClsSQL.SqlCloseConnection()
 
                 End If
