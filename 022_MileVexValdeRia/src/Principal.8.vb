@@ -96,8 +96,10 @@ Partial Public Module Principal
                                         mydebug = ""
                                         mydebug = "IDPROC=" & myIDPROC
                                         ProcessError("NewTrata_ReceberEmail_Folder", 0, mydebug, " ")
-                                        ClsSQL.JEndExecuteSQL(myreader)
-                                        ClsSQL.SqlCloseConnection()
+                                        If Not (myTagNPasta = "1" Or myTagPasNInterno = "1" Or myTagPasNContrato = "1") Then
+                                            ClsSQL.JEndExecuteSQL(myreader)
+                                            ClsSQL.SqlCloseConnection()
+                                        End If
                                     End If
                                 End If
                                 If myTagNPasta = "1" Or myTagPasNInterno = "1" Or myTagPasNContrato = "1" Then
