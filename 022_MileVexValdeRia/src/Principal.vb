@@ -351,13 +351,13 @@ Partial Public Module Principal
                     ' For example, name Silva with number 123 gives "Silva - 123" here and "123 -
                     ' Silva" otherwise.
                     If OrdenaNome Then
-                        If Not IsDBNull(MyReader("NOME").ToString) Then
+                        If Not IsDBNull(MyReader("NOME")) Then
                             myStr = Trim(Cifrar(MyReader("NOME"), False)) & " - " & Trim(MyReader("CLI_NUMERO"))
                         Else
                             myStr = Trim(MyReader("CLI_NUMERO"))
                         End If
                     Else
-                        If Not IsDBNull(MyReader("NOME").ToString) Then
+                        If Not IsDBNull(MyReader("NOME")) Then
                             myStr = Trim(MyReader("CLI_NUMERO")) & " - " & Trim(Cifrar(MyReader("NOME"), False))
                         Else
                             myStr = Trim(MyReader("CLI_NUMERO"))
@@ -410,7 +410,7 @@ Partial Public Module Principal
                 Fill_cmbExecutante = True
                 Do While MyReader.Read()
                     myStr = ""
-                    If Not IsDBNull(MyReader("NOME").ToString) Then
+                    If Not IsDBNull(MyReader("NOME")) Then
                         myStr = Trim(Cifrar(MyReader("NOME"), False))
                         myCmb.Items.Add(New ValueDescriptionPair(MyReader("P_IDPESSOA"), myStr))
                         myCmb.Enabled = True
@@ -613,6 +613,9 @@ Partial Public Module Principal
             Using ClsSQL As New cSQL
                 ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                 Using myReader As SqlDataReader = ClsSQL.JExecuteSQL(myQuery, True, False)
+                    If ClsSQL.ErrorDescription <> "" Then
+                        ProcessError("Fill_cmbClientes Module:Principal", 0, ClsSQL.ErrorDescription, myQuery, True, Trim(GetLoginUtilizador))
+                    End If
                     If myReader IsNot Nothing AndAlso myReader.HasRows Then
                         Do While myReader.Read
                             Fill_cmbClientes = True
