@@ -46,6 +46,11 @@ Public Class Registry
 
         Catch ex As Exception
 
+        Finally
+            If Not oReg Is Nothing Then
+                oReg.Close()
+            End If
+
         End Try
 
         Return RetVal
@@ -61,7 +66,11 @@ Public Class Registry
         Try
 
             RetVal = False
-            oReg = Set_RegistryHive(TipoRegKey, SubKey, True)
+            oReg = Set_RegistryHive(TipoRegKey, SubKey, False)
+            If Not oReg Is Nothing Then
+                oReg.Close()
+                oReg = Set_RegistryHive(TipoRegKey, SubKey, True)
+            End If
             If Not oReg Is Nothing Then
 
                 oReg.DeleteValue(Name)
@@ -71,6 +80,11 @@ Public Class Registry
             End If
 
         Catch ex As Exception
+
+        Finally
+            If Not oReg Is Nothing Then
+                oReg.Close()
+            End If
 
         End Try
 
