@@ -456,6 +456,7 @@ Module M_Base
                 .domicilioConvencionado.MandatoryField = True
                 .domicilioConvencionado.AllowSpaces = False
             End With
+            ReturnValue = True
         Catch ex As Exception
             ProcessError("Fill_InfoValidator", ex.ToString)
         End Try
