@@ -149,6 +149,8 @@ Module M_DBFunctions
                 End If
             Next
 
+            Go_ReformTables4Confirmado = (iErrorCount = 0)
+
         Catch ex As System.Exception
             Call M_Log.ProcessError(ThisProcName, ex.ToString)
             MsgBox("Erro (" & ThisProcName & ") : " & ex.ToString, MsgBoxStyle.Critical, "Atenção")
@@ -197,9 +199,9 @@ Module M_DBFunctions
                         ReDim Preserve aIDs4Fichs(lCtr) : ReDim Preserve aFP2Change(lCtr)
 
                         aIDs4Fichs(lCtr) = jdrTempSQL.Item("ID_FICHEIRO")
-                        ' Replace removes every "DOC\" in the path, not only the leading one. For
+                        ' Replace removes only the first "DOC\" in the path, the leading one. For
                         ' example, "DOC\Proc\f1.pdf" becomes "Proc\f1.pdf".
-                        aFP2Change(lCtr) = Replace(Trim(jdrTempSQL.Item("FILEPATH")), "DOC\", "")
+                        aFP2Change(lCtr) = Replace(Trim(jdrTempSQL.Item("FILEPATH")), "DOC\", "", 1, 1)
 
                         ' DoEvents keeps the form responsive while many rows are processed.
                         System.Windows.Forms.Application.DoEvents()
@@ -229,6 +231,8 @@ Module M_DBFunctions
                        "preparação da informação da nova versão!" & vbNewLine & _
                        "Feche o programa o volte a tentar mais tarde.", MsgBoxStyle.Critical, "Atenção")
             End If
+
+            Go_ReformTables4DocPaths = (iErrorCount = 0)
 
         Catch ex As System.Exception
             Call M_Log.ProcessError(ThisProcName, ex.ToString)
@@ -307,6 +311,7 @@ Module M_DBFunctions
         Catch ex As System.Exception
             Call M_Log.ProcessError(ThisProcName, ex.ToString)
         Finally
+            jdbDB.SqlCloseConnection()
             jdbDB = Nothing
         End Try
 
