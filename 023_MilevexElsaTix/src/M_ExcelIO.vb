@@ -355,37 +355,37 @@ Module M_ExcelIO
                         End If
                         Application.DoEvents()
                     Next
-                    xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j + l_c))).Borders.LineStyle = 1
+                    xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j + l_c))).Borders.LineStyle = 1
                     If l_c Mod 2 = 0 Then
-                        xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j + l_c))).Interior.ColorIndex = 36
+                        xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j + l_c))).Interior.ColorIndex = 36
                     End If
                     Application.DoEvents()
                 Next
 
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Interior.ColorIndex = 33
                 ' Linha dos Dados
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Interior.ColorIndex = 33
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Font.Bold = True
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Font.Bold = True
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.LineStyle = 1
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.Weight = 2
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.LineStyle = 1
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.Weight = 2
                 ' Dados
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_rDados))).Font.Name = "Courier New"
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_rDados))).Font.Size = 9
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_rDados))).Font.Name = "Courier New"
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_rDados))).Font.Size = 9
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Interior.ColorIndex = 33
                 ' Header
                 xlsSheet.Range("A" & Trim(Str(l_j))).AutoFilter(Field:=1)
 
                 ' Cores ------------------------------------------------------------------------
                 ' Linha do Rodape
                 l_rDados = l_rDados + 1
-                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_rDados))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_rDados))).Interior.ColorIndex = 33
                 ' Linha do Rodape
-                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.LineStyle = 1
-                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.Weight = 2
+                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.LineStyle = 1
+                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.Weight = 2
                 ' Produzido por MileVex
                 xlsSheet.Cells(l_rDados + 2, 1) = "Produzido por MileVex"
                 ' Autofits
@@ -428,6 +428,16 @@ Module M_ExcelIO
 
             If xlCulture IsNot Nothing Then Threading.Thread.CurrentThread.CurrentCulture = xlCulture
         End Try
+    End Function
+
+    ' Devolve a letra (ou letras) da coluna Excel para um número de coluna começado em 1
+    Private Function ColumnLetter(ByVal theColumn As Integer) As String
+        Dim l_Letter As String = ""
+        While theColumn > 0
+            l_Letter = Chr(65 + (theColumn - 1) Mod 26) & l_Letter
+            theColumn = (theColumn - 1) \ 26
+        End While
+        Return l_Letter
     End Function
 
     ''' <summary>
