@@ -46,11 +46,11 @@ L1:
                 Next
                 Dim Dec_Separator2 As String
                 Dec_Separator2 = "."
-                ' The first non-digit in the input is taken as its separator and swapped for the
-                ' culture's, so "12.5" also converts to 12.5 under a comma culture. Inputs are
-                ' expected to hold digits and at most one separator.
+                ' The first non-digit other than a minus sign in the input is taken as its separator
+                ' and swapped for the culture's, so "12.5" also converts to 12.5 under a comma
+                ' culture. Inputs are expected to hold digits and at most one separator.
                 For CNT = 1 To Len(str)
-                    If IsNumeric(Mid(str, CNT, 1)) = False Then
+                    If IsNumeric(Mid(str, CNT, 1)) = False And Mid(str, CNT, 1) <> "-" Then
                         Dec_Separator2 = Mid(str, CNT, 1)
                         Exit For
                     End If
@@ -140,7 +140,7 @@ L1:
                                 Num_Str = Num_Str & Mid(CpostalDes, CNT, 1)
                             Else
                                 Num = Num + 1
-                                If Num = 1 And Num_Str <> "" Then
+                                If Num_Str <> "" Then
                                     Exit For
                                 End If
                             End If
@@ -153,7 +153,7 @@ L1:
                             If IsNumeric(Mid(CpostalDes, CNT, 1)) = True Then
                                 Num_Str = Num_Str & Mid(CpostalDes, CNT, 1)
                             Else
-                                Num = Num + 1
+                                If Num_Str <> "" Then Num = Num + 1
                                 If Num > 1 And Num_Str <> "" Then
                                     Exit For
                                 End If
@@ -162,6 +162,7 @@ L1:
                                 Num_Str = ""
                             End If
                         Next
+                        If Num = 0 Then Num_Str = ""
                         Get_CPostalPart = Format(Val(Num_Str), "000")
                     Case 3
                         Num_Str = ""
