@@ -275,21 +275,33 @@ Public Class clsMilevexDBStore
                             ' Cifrar first except CP4, CP3 and CPLOCALIDADE, which are stored as
                             ' given.
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "NIF", Cifrar(Trim(NIF), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "BI", Cifrar(Trim(BI), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "NOME", Cifrar(Trim(NOME), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "MORADA", Cifrar(Trim(MORADA), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "MORADACOMPLEMENTO", Cifrar(Trim(MORADACOMPLEMENTO), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "CP4", Trim(CP4))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "CP3", Trim(CP3))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "CPLOCALIDADE", Trim(CPLOCALIDADE))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "TELEFONE", Cifrar(Trim(TELEFONE), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "FAX", Cifrar(Trim(FAX), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "EMAIL", Cifrar(Trim(EMAIL), False))
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
                             aSQL.JExecuteSQL(aSQLString, "PESSOAS_INJUNCOES", "CEDULA", Cifrar(Trim(CEDULA), False))
-                            GravarPESSOAS_INJUNCOES = ID_PESSOA
+                            bOK = bOK And (aSQL.ErrorNumber = 0)
+                            If bOK Then GravarPESSOAS_INJUNCOES = ID_PESSOA
                         End If
-                        aSQL.SqlCloseConnection()
                     End If
+                    aSQL.JEndExecuteSQL(aSqlDataReader)
                 Else
                     MsgBox("Erro no acesso aos dados!", MsgBoxStyle.Critical, "Atenção")
                 End If
@@ -297,6 +309,7 @@ Public Class clsMilevexDBStore
         Catch ex As Exception
             Call ProcessError("GravarPESSOAS_INJUNCOES", ex.ToString)
         Finally
+            aSQL.SqlCloseConnection()
             aSQL = Nothing
         End Try
 
