@@ -221,6 +221,11 @@ Public Class frmFindEntidade
             Call M_Log.ProcessError("Find_Records", ex.ToString)
         Finally
 
+            If rBase IsNot Nothing AndAlso Not rBase.IsClosed Then
+                rBase.Close()
+                Call Bases.SqlCloseConnection()
+            End If
+
             Bases = Nothing
 
         End Try
