@@ -596,7 +596,7 @@ Public Class frmManageExported
 
                                 theNewId = mCnn.JGetNextValue("R_PROC_TINJUNCAOESTADO", "ID_R_PROC_TINJUNCAOESTADO")
 
-                                theSQL = "INSERT INTO R_PROC_TINJUNCAOESTADO(ID_R_PROC_TINJUNCAOESTADO,ID_PROC,ID_INJUNCAOEXPORTACAO,ID_T_INJUNCAOESTADO,DATA) VALUES (" & theNewId & ", " & theIdProc & ", " & DataGridViewInjuncoes.SelectedRows(0).Cells("Injunção").Value & ", " & theEstado & ", " & "'" & theData & "')"
+                                theSQL = "INSERT INTO R_PROC_TINJUNCAOESTADO(ID_R_PROC_TINJUNCAOESTADO,ID_PROC,ID_INJUNCAOEXPORTACAO,ID_T_INJUNCAOESTADO,DATA) VALUES (" & theNewId & ", " & theIdProc & ", " & DataGridViewInjuncoes.Rows(theSeq - 1).Cells("Injunção").Value & ", " & theEstado & ", " & "'" & theData & "')"
                                 mCnn.JExecuteSQL(theSQL, True)
                                 If mCnn.ErrorNumber <> 0 Then
                                     theTotErros += 1
