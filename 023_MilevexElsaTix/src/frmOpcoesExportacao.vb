@@ -411,6 +411,8 @@ Public Class frmOpcoesExportacao
                         Ised.InnerText = CInt(OpcoesExportacao.ExcluirCamposOpcionais_ValoresInvalidos)
                         IsedExcluirCamposOpcionais.AppendChild(Ised)
 
+                    Else
+                        Exit Function
                     End If
 
                 Else
