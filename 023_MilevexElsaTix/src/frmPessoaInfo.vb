@@ -85,6 +85,7 @@ Public Class frmPessoaInfo
             ' The dialog stays open when the save fails, so the user keeps the typed data and can
             ' retry.
             If Gravar_Dados() Then
+                FrmResult = FrmIdPessoa
                 Me.Close()
             Else
                 MsgBox("Erro na gravação dos dados!", MsgBoxStyle.Critical, "Atenção")
@@ -312,6 +313,7 @@ Public Class frmPessoaInfo
         Catch ex As Exception
             ProcessError("Fill_DadosEcra", ex.ToString)
         Finally
+            MileVexDB.SqlCloseConnection()
             MileVexDB = Nothing
         End Try
     End Function
