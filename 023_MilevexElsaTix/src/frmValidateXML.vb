@@ -75,7 +75,11 @@ Public Class frmValidateXML
 
         Catch excep As Exception
             MsgBox("Erro (ValidateIt) : " & excep.ToString, MsgBoxStyle.Critical, "Atenção")
+            AuxStrXMLvsXSDValidation = AuxStrXMLvsXSDValidation & vbCrLf & excep.Message
+            AuxCtrXMLvsXSDValidation = AuxCtrXMLvsXSDValidation + 1
         Finally
+            vr.Close()
+            tr.Close()
             'REMOVER A MEMORIA ALOCADA
             tr = Nothing
             vr = Nothing
