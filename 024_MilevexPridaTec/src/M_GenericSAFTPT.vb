@@ -106,8 +106,8 @@ Public Module M_GenericSAFTPT
 
     ''' <summary>
     ''' Stores one export run in SAFT_EXPORT with ID_FICHEIRO set to the current maximum plus
-    ''' one. Exceptions are logged, not rethrown. The return value is set to True after the ID
-    ''' lookup and before the INSERT, so it does not reflect whether the INSERT succeeded.
+    ''' one. Exceptions are logged, not rethrown. The return value is True only when the ID
+    ''' lookup and the INSERT both succeeded.
     ''' </summary>
     Public Function Gravar_SAFT_Export(ByVal theID_UTILIZA As Long, _
                                    ByVal theDATA As String, _
@@ -157,12 +157,12 @@ Public Module M_GenericSAFTPT
 
                 End If
             Else
-                ' Execution continues after this branch, and numF keeps the value it had.
+                ' The function stops here and returns False without inserting.
                 MsgBox("Erro na gravação da exportação SAFT em base de dados (SAFT_EXPORT)!", MsgBoxStyle.Critical, "Atenção")
                 M_Log.WriteLog("Erro na gravação da exportação SAFT em base de dados (SAFT_EXPORT)!", clsMain.eLogtype.ErrorLog, False)
+                cSQL1.SqlCloseConnection()
+                Exit Function
             End If
-
-            Gravar_SAFT_Export = True
 
             ' Ends the reader before the INSERT is issued through the same cSQL instance.
             cSQL1.JEndExecuteSQL(rsResults)
@@ -178,6 +178,7 @@ Public Module M_GenericSAFTPT
              cSQL1.PrepareDoubleToSQL(theTOTALDOCS_WD.ToString.Trim) & ", " & cSQL1.PrepareDoubleToSQL(theTOTALDEBIT_WD.ToString.Trim) & ", " & cSQL1.PrepareDoubleToSQL(theTOTALCREDIT_WD.ToString.Trim) & ", " & cSQL1.PrepareDoubleToSQL(theTOTALIVA_WD.ToString.Trim) & ", '" & cSQL1.PrepareStringToSQL(FileContent) & "')"
 
             cSQL1.JExecuteSQL(tsSQL, True)
+            Gravar_SAFT_Export = (cSQL1.ErrorNumber = 0)
 
             cSQL1.SqlCloseConnection()
 
