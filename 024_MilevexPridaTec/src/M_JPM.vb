@@ -77,7 +77,7 @@ Module M_JPM
                     WriteLog("Modulo não disponivel «MileVex.JPM»", Util.o.Log.clsMain.eLogtype.Report, False)
                 End If
             Else
-                RegJ.Set_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", PropName, Info)
+                Retorno = RegJ.Set_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", PropName, Info)
             End If
             Retorno = Trim(Retorno)
         Catch EXT As Exception
