@@ -33,8 +33,8 @@ Module M_PridaTec
             ' Determinar Configuração de Acesso à Base de Dados
             PP.Database = "Milevex"
             PP.DataSource = "DBSERVER\SQLEXPRESS"
-            PP.UserName = "sa"
-            PP.Password = "<password>"
+            PP.UserName = ""
+            PP.Password = ""
 
             Dim DB_Auth, ConexProperty As String
             Dim i As Int64
@@ -58,11 +58,11 @@ Module M_PridaTec
 
                 ConexProperty = "USER ID="
                 i = InStr(UCase(DB_Auth), ConexProperty)
-                PP.UserName = Mid(DB_Auth, i + Len(ConexProperty), InStr(Mid(DB_Auth, i + Len(ConexProperty)), ";") - 1)
+                If i > 0 Then PP.UserName = Mid(DB_Auth, i + Len(ConexProperty), InStr(Mid(DB_Auth, i + Len(ConexProperty)), ";") - 1)
 
                 ConexProperty = "PASSWORD="
                 i = InStr(UCase(DB_Auth), ConexProperty)
-                PP.Password = Mid(DB_Auth, i + Len(ConexProperty), InStr(Mid(DB_Auth, i + Len(ConexProperty)), ";") - 1)
+                If i > 0 Then PP.Password = Mid(DB_Auth, i + Len(ConexProperty), InStr(Mid(DB_Auth, i + Len(ConexProperty)), ";") - 1)
             End If
             Fill_ProgramProperties = True
 
@@ -166,6 +166,8 @@ Module M_PridaTec
                     'Não há registos
                 End If
 
+                Fill_SAFTPT_MasterFiles_TaxTable_TaxType = True
+
             Else
                 ' Erro no Executa SQL
                 MsgBox("Erro no acesso aos dados de Taxas!", MsgBoxStyle.Critical, "Atenção")
@@ -175,8 +177,6 @@ Module M_PridaTec
             cSQL1.JEndExecuteSQL(dr)
             cSQL1.SqlCloseConnection()
 
-
-            Fill_SAFTPT_MasterFiles_TaxTable_TaxType = True
 
         Catch ex As Exception
             WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.TraceData, False)
@@ -681,13 +681,13 @@ Module M_PridaTec
                 Else
                     ' Não há registos
                 End If
+
+                Fill_SAFTPT_MasterFiles_Product = True
             Else
                 ' Erro no Executa SQL
                 MsgBox("Erro no acesso aos dados de Produtos/Serviços!", MsgBoxStyle.Critical, "Atenção")
                 WriteLog("Erro no acesso aos dados de Produtos/Serviços!", Util.o.Log.clsMain.eLogtype.TraceData, False)
             End If
-
-            Fill_SAFTPT_MasterFiles_Product = True
 
 
             cSQL1.JEndExecuteSQL(dr)
@@ -973,7 +973,7 @@ Module M_PridaTec
 
                                         ' CreditNote  Componente Complexa  0..1   
 
-                                        If (SAFTPT_103.SourceDocuments.SalesInvoices.Invoice(i).InvoiceType = "NC" Or SAFTPT_103.SourceDocuments.SalesInvoices.Invoice(i).InvoiceType = "ND") And dr.Item("ID_PARENT") > 0 Then
+                                        If (SAFTPT_103.SourceDocuments.SalesInvoices.Invoice(i).InvoiceType = "NC" Or SAFTPT_103.SourceDocuments.SalesInvoices.Invoice(i).InvoiceType = "ND") AndAlso IsDBNull(dr.Item("ID_PARENT")) = False AndAlso dr.Item("ID_PARENT") > 0 Then
 
                                             ReDim .Line(iLine).References.CreditNote(0)
 
@@ -1112,7 +1112,7 @@ Module M_PridaTec
                                 .Line(iLine).TaxPointDate = FormatStrDate(.InvoiceDate)
 
                                 ' CreditNote  Componente Complexa  0..1   
-                                If (.InvoiceType = "NC" Or .InvoiceType = "ND") And dr.Item("ID_PARENT") > 0 Then
+                                If (.InvoiceType = "NC" Or .InvoiceType = "ND") AndAlso IsDBNull(dr.Item("ID_PARENT")) = False AndAlso dr.Item("ID_PARENT") > 0 Then
 
                                     ReDim .Line(iLine).References.CreditNote(0)
                                     If IsDBNull(dr.Item("ID_PARENT")) = False Then
@@ -1196,6 +1196,12 @@ Module M_PridaTec
 
         Catch ex As Exception
             WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.TraceData, False)
+            Try
+                If dr2 IsNot Nothing Then dr2.Close()
+                If dr IsNot Nothing Then dr.Close()
+                cSQL1.SqlCloseConnection()
+            Catch
+            End Try
         Finally
             cSQL1 = Nothing
             dr = Nothing
