@@ -416,6 +416,14 @@ Partial Module M_PridaTec_104
 
                     WriteLog("Erro no acesso aos dados de Facturação!", eLogtype.ErrorLog, False)
                 End If
+            Else
+                MsgBox("Erro no acesso aos dados de Facturação!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Atenção")
+
+                WriteLog("Erro no acesso aos dados de Facturação!" & oSQL.ErrorNumber & " - " & oSQL.ErrorDescription, eLogtype.ErrorLog, False)
+
+                oSQL.JEndExecuteSQL(oDataReader)
+                oSQL.SqlCloseConnection()
+                Return False
             End If
 
             ' NumberOfEntries is the count of all documents read, annulled ones included.
@@ -581,7 +589,7 @@ Partial Module M_PridaTec_104
                         ' A non-blank CODIGO gives an exemption code and reason, which are
                         ' passed to the detail fill. An empty MENCAO gets the default reason
                         ' text.
-                        If Trim(oDataReader.Item("CODIGO")) <> "" Then
+                        If Not Information.IsDBNull(oDataReader.Item("CODIGO")) AndAlso Trim(oDataReader.Item("CODIGO")) <> "" Then
                             myreasoncode = Trim(oDataReader.Item("CODIGO"))
                             myreason = Trim(oDataReader.Item("MENCAO"))
                             If myreason = "" Then
