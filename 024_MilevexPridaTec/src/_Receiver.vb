@@ -59,6 +59,8 @@ Friend Class _Receiver
             strMSGdescript = ByteConverter.GetString(decrypted)
         Catch ex As Exception
             WriteFile(My.Application.Info.DirectoryPath + "\CERTIFICATES.LOG", "ClsRSA: Encrypt - " & ex.Message, False)
+        Finally
+            rsa.Clear()
         End Try
         strMSGcript = strMSGdescript
         Return strMSGcript
