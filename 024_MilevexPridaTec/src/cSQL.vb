@@ -225,7 +225,7 @@ Public Class cSQL
 
         SQLPrepareDate2String = xSQL
 
-        xPos = InStr(1, SQLPrepareDate2String, "DATE(")
+        xPos = FindDateToken(SQLPrepareDate2String)
         If xPos > 0 Then
             ' Estou a contar com : DATE(yyyy,mm,dd)
             anoStr = Val(Mid$(SQLPrepareDate2String, xPos + 5, 4))
@@ -236,7 +236,7 @@ Public Class cSQL
             xPosFim = InStr(CInt(xPos), SQLPrepareDate2String, ")")
             theDateStr = Mid$(SQLPrepareDate2String, xPos, xPosFim - xPos + 1)
             theDate = "'" & Format(anoStr, "0000") & "-" & Format(mesStr, "00") & "-" & Format(diaStr, "00") & "'"
-            SQLPrepareDate2String = Replace(SQLPrepareDate2String, theDateStr, theDate)
+            SQLPrepareDate2String = Replace(SQLPrepareDate2String, theDateStr, theDate, 1, -1, CompareMethod.Binary)
             ' Each pass rewrites the first DATE(yyyy,mm,dd) found, and every identical copy of it,
             ' as 'yyyy-mm-dd', then calls itself again until no DATE( is left. For example,
             ' DATE(1900,01,01) becomes '1900-01-01'.
@@ -244,6 +244,17 @@ Public Class cSQL
         End If
 
 
+    End Function
+
+    Private Function FindDateToken(ByVal theSQL As String) As Long
+        Dim p As Long = InStr(1, theSQL, "DATE(", CompareMethod.Binary)
+        Do While p > 0
+            If Mid$(theSQL, p, 16) Like "DATE(####,##,##)" Then
+                If p = 1 OrElse Not (Mid$(theSQL, p - 1, 1) Like "[A-Za-z0-9_]") Then Return p
+            End If
+            p = InStr(p + 1, theSQL, "DATE(", CompareMethod.Binary)
+        Loop
+        Return 0
     End Function
 
     Public Function GetNewID(theIDFieldName As String, theIDTableName As String) As Integer
@@ -454,7 +465,6 @@ Public Class cSQL
             m_ErrorDescription = ex.ToString
             Util.o.Log.M_Log.WriteLog(ex.ToString(), Util.o.Log.clsMain.eLogtype.Erro, False)
         End Try
-        SqlOpenConnection = False
     End Function
 
     Public Function JGetNextValue(TabName As String, TabField As String) As Long
@@ -475,8 +485,9 @@ Public Class cSQL
                 End If
             Loop
         End If
-        theRs = Nothing
 Sair:
+        JEndExecuteSQL(theRs)
+        theRs = Nothing
 
         Return theMaxValue
 Erro:
