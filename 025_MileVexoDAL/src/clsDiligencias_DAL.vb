@@ -130,8 +130,8 @@ Public Class clsDiligencias_DAL
                                         SQLT.dbcommand.Parameters.AddWithValue("@ID_DET", Id_Det)
                                         SQLT.Go_ExecuteCommand(SQLstring, Util.o.SQLT.clsSQLT.sExecuteType.INSERT)
 
-                                        If SQLT.ErrorNumber = 0 Then
-                                            allOK = True
+                                        If SQLT.ErrorNumber <> 0 Then
+                                            allOK = False
                                         End If
 
                                     End If
@@ -151,8 +151,8 @@ Public Class clsDiligencias_DAL
                                         SQLT.dbcommand.Parameters.AddWithValue("@ID_DET", Id_Det)
                                         SQLT.Go_ExecuteCommand(SQLstring, Util.o.SQLT.clsSQLT.sExecuteType.INSERT)
 
-                                        If SQLT.ErrorNumber = 0 Then
-                                            allOK = True
+                                        If SQLT.ErrorNumber <> 0 Then
+                                            allOK = False
                                         End If
 
                                     End If
