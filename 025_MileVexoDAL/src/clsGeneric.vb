@@ -54,7 +54,7 @@ Public Class clsGeneric
                 End If
             End If
         Catch ex As Exception
-            WriteLog("", ex.ToString, True, False)
+            WriteLog(Me._logPath, ex.ToString, True, False)
         Finally
             ' This runs on every exit, so the connection is closed whether or not the query
             ' succeeded.
