@@ -141,11 +141,12 @@ Public Class clsUsers_DAL
 
                     If SQLT_Connection.ErrorNumber = 0 Then
                         If dbReader.HasRows Then
-                            dbReader.Read()
-                            nregs = dbReader.Item("ID_PRIV")
+                            While dbReader.Read()
+                                nregs = dbReader.Item("ID_PRIV")
 
-                            ReDim Results(nregs)
-                            Results(nregs) = True
+                                ReDim Preserve Results(nregs)
+                                Results(nregs) = True
+                            End While
                         End If
                         dbReader.Close()
                     Else
@@ -162,7 +163,7 @@ Public Class clsUsers_DAL
                 WriteLog(SQLT_Connection.ErrorNumber & " - " & SQLT_Connection.ErrorDescription, clsMain.eLogtype.LogType_Error, False, _logPath)
             End If
 
-            If nregs > 0 Then
+            If Len(DefStr) > 0 Then
                 For ctr As Int64 = 1 To nregs
                     Results(ctr) = Val(Mid$(DefStr, ctr, 1)) = 1
                 Next
@@ -540,6 +541,7 @@ Public Class clsUsers_DAL
                 End If
 
                 SQLT_Connection.Go_SqlCloseConnection()
+                SQLT_Connection.Go_SqlOpenConnection(_SQLConnectionString)
 
                 MSQL = "SELECT R_GRU_PR.ID_PRIV FROM R_GRU_PR (NOLOCK) INNER JOIN GR_UTIL (NOLOCK) ON R_GRU_PR.ID_GRUPO=GR_UTIL.ID_GRUPO" &
                         " WHERE GR_UTIL.ID_UTILIZA=" & IdUtiliza & " " &
