@@ -1502,7 +1502,7 @@ Public Class clsValores_DAL
 
                     If tSucess = True Then
                         cSQLT.Go_SqlCommitTransaction()
-                        Write_CUSTOAUX = IdMovCusto
+                        Write_CUSTOAUX = cValoresData_VO.IdCusto
                     Else : cSQLT.Go_SqlRollBackTransaction()
                     End If
 
@@ -1587,7 +1587,7 @@ Public Class clsValores_DAL
 
                     If tSucess = True Then
                         cSQLT.Go_SqlCommitTransaction()
-                        Write_CUSTOS_EXT = IdMovCusto
+                        Write_CUSTOS_EXT = cValoresData_VO.IdCusto
                     Else : cSQLT.Go_SqlRollBackTransaction()
                     End If
 
