@@ -65,7 +65,7 @@ Module mod_Main
 
                     If Not IsDBNull(programKey.GetValue("DisplayName")) Then
                         If programKey.GetValue("DisplayName") = Description Then
-                            If Not IsDBNull(programKey.GetValue("InstallLocation")) Then
+                            If programKey.GetValue("InstallLocation") IsNot Nothing Then
                                 sPath = programKey.GetValue("InstallLocation")
 
                                 If Strings.Right(sPath, 1) <> "\" Then sPath = sPath & "\"
