@@ -545,7 +545,7 @@ Partial Public Class ClsSAFTPT2XML_103
                             Or .ShipToAddress.AddressDetail <> "" Or .ShipToAddress.City <> "" _
                             Or .ShipToAddress.PostalCode <> "" Or .ShipToAddress.Region <> "" _
                             Or .ShipToAddress.Country <> "" Then
-                            XsdXmlElement_aux = Add_XmlElement(DocXML, XsdXmlElement, "ShipToAddress", "", False)
+                            XsdXmlElement_aux = Add_XmlElement(DocXML, XsdXmlElement, "ShipToAddress", "", True)
                             With .ShipToAddress
                                 Add_XmlElement(DocXML, XsdXmlElement_aux, "BuildingNumber", .BuildingNumber, False)
                                 Add_XmlElement(DocXML, XsdXmlElement_aux, "StreetName", .StreetName, False)
@@ -617,6 +617,7 @@ Partial Public Class ClsSAFTPT2XML_103
             ' First pass: collect each distinct TaxCountryRegion once, in the order first seen.
             ' n_members is -1 until the first region is stored, and after that it is the number of
             ' regions held in aux_array_str.
+            If Not SAFTPT.MasterFiles.TaxTable.TaxTableEntry Is Nothing Then
             For idx_tte = 0 To UBound(SAFTPT.MasterFiles.TaxTable.TaxTableEntry)
 
                 bFound = False
@@ -640,6 +641,7 @@ Partial Public Class ClsSAFTPT2XML_103
                 End If
 
             Next
+            End If
 
             Go_Memory2Xml_MasterFiles_TaxTable = False
 
@@ -688,6 +690,7 @@ Partial Public Class ClsSAFTPT2XML_103
 
             ' Same region grouping as Go_Memory2Xml_MasterFiles_TaxTable: distinct regions first,
             ' in first-seen order.
+            If Not SAFTPT.MasterFiles.TaxTable.TaxTableEntry Is Nothing Then
             For idx_tte = 0 To UBound(SAFTPT.MasterFiles.TaxTable.TaxTableEntry)
                 bFound = False
                 For idx_tte_aux = 0 To n_members - 1
@@ -710,6 +713,7 @@ Partial Public Class ClsSAFTPT2XML_103
                 End If
 
             Next
+            End If
 
             Go_Memory2Xml_MasterFiles_TaxTable_3 = False
 
@@ -964,14 +968,14 @@ Partial Public Class ClsSAFTPT2XML_103
                         Add_XmlElement(DocXML, xsdXmlElement, "CustomerID", .CustomerID, True)
 
                         If .ShipTo.DeliveryID <> "" Or .ShipTo.DeliveryDate <> "" Then
-                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipTo", "", False)
+                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipTo", "", True)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryID", .ShipTo.DeliveryID, False)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryDate", .ShipTo.DeliveryDate, False)
                             If .ShipTo.Address.BuildingNumber <> "" Or .ShipTo.Address.StreetName <> "" _
                             Or .ShipTo.Address.AddressDetail <> "" Or .ShipTo.Address.City <> "" _
                             Or .ShipTo.Address.PostalCode <> "" Or .ShipTo.Address.Region <> "" _
                             Or .ShipTo.Address.Country <> "" Then
-                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", False)
+                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", True)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "BuildingNumber", .ShipTo.Address.BuildingNumber, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "StreetName", .ShipTo.Address.StreetName, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "AddressDetail", .ShipTo.Address.AddressDetail, True)
@@ -983,14 +987,14 @@ Partial Public Class ClsSAFTPT2XML_103
                         End If
 
                         If .ShipFrom.DeliveryID <> "" Or .ShipFrom.DeliveryDate <> "" Then
-                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipFrom", "", False)
+                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipFrom", "", True)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryID", .ShipFrom.DeliveryID, False)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryDate", .ShipFrom.DeliveryDate, False)
                             If .ShipFrom.Address.BuildingNumber <> "" Or .ShipFrom.Address.StreetName <> "" _
                                 Or .ShipFrom.Address.AddressDetail <> "" Or .ShipFrom.Address.City <> "" _
                                 Or .ShipFrom.Address.PostalCode <> "" Or .ShipFrom.Address.Region <> "" _
                                 Or .ShipFrom.Address.Country <> "" Then
-                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", False)
+                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", True)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "BuildingNumber", .ShipFrom.Address.BuildingNumber, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "StreetName", .ShipFrom.Address.StreetName, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "AddressDetail", .ShipFrom.Address.AddressDetail, True)
@@ -1107,14 +1111,14 @@ Partial Public Class ClsSAFTPT2XML_103
                         ' field is set. AddressDetail, City, PostalCode and Country are then
                         ' always present, empty if unset.
                         If .ShipTo.DeliveryID <> "" Or .ShipTo.DeliveryDate <> "" Then
-                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipTo", "", False)
+                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipTo", "", True)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryID", .ShipTo.DeliveryID, False)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryDate", .ShipTo.DeliveryDate, False)
                             If .ShipTo.Address.BuildingNumber <> "" Or .ShipTo.Address.StreetName <> "" _
                             Or .ShipTo.Address.AddressDetail <> "" Or .ShipTo.Address.City <> "" _
                             Or .ShipTo.Address.PostalCode <> "" Or .ShipTo.Address.Region <> "" _
                             Or .ShipTo.Address.Country <> "" Then
-                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", False)
+                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", True)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "BuildingNumber", .ShipTo.Address.BuildingNumber, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "StreetName", .ShipTo.Address.StreetName, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "AddressDetail", .ShipTo.Address.AddressDetail, True)
@@ -1127,14 +1131,14 @@ Partial Public Class ClsSAFTPT2XML_103
 
                         ' ShipFrom follows the same presence rules as ShipTo.
                         If .ShipFrom.DeliveryID <> "" Or .ShipFrom.DeliveryDate <> "" Then
-                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipFrom", "", False)
+                            xsdXmlElement_aux_aux = Add_XmlElement(DocXML, xsdXmlElement, "ShipFrom", "", True)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryID", .ShipFrom.DeliveryID, False)
                             Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "DeliveryDate", .ShipFrom.DeliveryDate, False)
                             If .ShipFrom.Address.BuildingNumber <> "" Or .ShipFrom.Address.StreetName <> "" _
                                 Or .ShipFrom.Address.AddressDetail <> "" Or .ShipFrom.Address.City <> "" _
                                 Or .ShipFrom.Address.PostalCode <> "" Or .ShipFrom.Address.Region <> "" _
                                 Or .ShipFrom.Address.Country <> "" Then
-                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", False)
+                                xsdXmlElement_aux_aux_aux = Add_XmlElement(DocXML, xsdXmlElement_aux_aux, "Address", "", True)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "BuildingNumber", .ShipFrom.Address.BuildingNumber, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "StreetName", .ShipFrom.Address.StreetName, False)
                                 Add_XmlElement(DocXML, xsdXmlElement_aux_aux_aux, "AddressDetail", .ShipFrom.Address.AddressDetail, True)
@@ -1278,6 +1282,7 @@ Partial Public Class ClsSAFTPT2XML_103
             M_Log.WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Error, False)
         Finally
             sc = Nothing
+            vread.Close()
             vread = Nothing
             vreader = Nothing
             xd = Nothing
@@ -1310,6 +1315,7 @@ Partial Public Class ClsSAFTPT2XML_103
             M_Log.WriteLog(ex.ToString, Util.o.Log.clsMain.eLogtype.Error, False)
         Finally
             sc = Nothing
+            vread.Close()
             vread = Nothing
             vreader = Nothing
             xd = Nothing
