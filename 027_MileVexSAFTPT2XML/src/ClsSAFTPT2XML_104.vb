@@ -141,7 +141,7 @@ Public Class ClsSAFTPT2XML_104
 
                         If (.ShipToAddress.BuildingNumber <> vbNullString Or .ShipToAddress.StreetName <> vbNullString Or .ShipToAddress.AddressDetail <> vbNullString _
                             Or .ShipToAddress.City <> vbNullString Or .ShipToAddress.PostalCode <> vbNullString Or .ShipToAddress.Region <> vbNullString Or .ShipToAddress.Country <> vbNullString) Then
-                            Tag = Add_XmlElement(DocXML, Customer, "ShipToAddress", "", False)
+                            Tag = Add_XmlElement(DocXML, Customer, "ShipToAddress", "", True)
                             Add_XmlElement(DocXML, Tag, "BuildingNumber", .ShipToAddress.BuildingNumber, False)
                             Add_XmlElement(DocXML, Tag, "StreetName", .ShipToAddress.StreetName, False)
                             Add_XmlElement(DocXML, Tag, "AddressDetail", .ShipToAddress.AddressDetail, True)
@@ -464,13 +464,13 @@ Public Class ClsSAFTPT2XML_104
                         Add_XmlElement(DocXML, Invoice, "CustomerID", .CustomerID, True)
 
                         If (.ShipTo.DeliveryID <> vbNullString Or .ShipTo.DeliveryDate <> vbNullString) Then
-                            Header = Add_XmlElement(DocXML, Invoice, "ShipTo", "", False)
+                            Header = Add_XmlElement(DocXML, Invoice, "ShipTo", "", True)
                             Add_XmlElement(DocXML, Header, "DeliveryID", .ShipTo.DeliveryID, False)
                             Add_XmlElement(DocXML, Header, "DeliveryDate", .ShipTo.DeliveryDate, False)
 
                             If (.ShipTo.Address.BuildingNumber <> vbNullString Or .ShipTo.Address.StreetName <> vbNullString Or .ShipTo.Address.AddressDetail <> vbNullString _
                                 Or .ShipTo.Address.City <> vbNullString Or .ShipTo.Address.PostalCode <> vbNullString Or .ShipTo.Address.Region <> vbNullString Or .ShipTo.Address.Country <> vbNullString) Then
-                                Address = Add_XmlElement(DocXML, Header, "Address", "", False)
+                                Address = Add_XmlElement(DocXML, Header, "Address", "", True)
                                 Add_XmlElement(DocXML, Address, "BuildingNumber", .ShipTo.Address.BuildingNumber, False)
                                 Add_XmlElement(DocXML, Address, "StreetName", .ShipTo.Address.StreetName, False)
                                 Add_XmlElement(DocXML, Address, "AddressDetail", .ShipTo.Address.AddressDetail, True)
@@ -482,13 +482,13 @@ Public Class ClsSAFTPT2XML_104
                         End If
 
                         If (.ShipFrom.DeliveryID <> vbNullString Or .ShipFrom.DeliveryDate <> vbNullString) Then
-                            Header = Add_XmlElement(DocXML, Invoice, "ShipFrom", "", False)
+                            Header = Add_XmlElement(DocXML, Invoice, "ShipFrom", "", True)
                             Add_XmlElement(DocXML, Header, "DeliveryID", .ShipFrom.DeliveryID, False)
                             Add_XmlElement(DocXML, Header, "DeliveryDate", .ShipFrom.DeliveryDate, False)
 
                             If (.ShipFrom.Address.BuildingNumber <> vbNullString Or .ShipFrom.Address.StreetName <> vbNullString Or .ShipFrom.Address.AddressDetail <> vbNullString _
                                 Or .ShipFrom.Address.City <> vbNullString Or .ShipFrom.Address.PostalCode <> vbNullString Or .ShipFrom.Address.Region <> vbNullString Or .ShipFrom.Address.Country <> vbNullString) Then
-                                Address = Add_XmlElement(DocXML, Header, "Address", "", False)
+                                Address = Add_XmlElement(DocXML, Header, "Address", "", True)
                                 Add_XmlElement(DocXML, Address, "BuildingNumber", .ShipFrom.Address.BuildingNumber, False)
                                 Add_XmlElement(DocXML, Address, "StreetName", .ShipFrom.Address.StreetName, False)
                                 Add_XmlElement(DocXML, Address, "AddressDetail", .ShipFrom.Address.AddressDetail, True)
