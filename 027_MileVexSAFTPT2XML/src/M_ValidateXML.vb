@@ -25,13 +25,13 @@ Module M_ValidateXML
             ' Loading through the validating reader runs the validation; schema errors go to the
             ' handler, while malformed XML throws.
             xml.Load(vr)
-
-            tr.Close()
-            vr.Close()
         Catch ex As Exception
             ' Log type 1 is passed as a literal.
             M_Log.WriteLog(ex.ToString, 1, False)
+            AuxStrXMLvsXSDValidation &= vbCrLf & ex.Message
         Finally
+            vr.Close()
+            tr.Close()
             tr = Nothing
             vr = Nothing
             xsc = Nothing
