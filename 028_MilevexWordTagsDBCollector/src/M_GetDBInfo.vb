@@ -1016,11 +1016,12 @@ Module M_GetDBInfo
             Dim ArrayListIds() As Long
 
             ' Pass 1 handles the kind named by the IdPasPro prefix, and pass 2 handles the other
-            ' kind. With any other prefix, pass 2 exits at once. Is4Pasta is False only on a
-            ' process pass that follows a folder. So pass 1 always queries, and that process pass
-            ' runs only in the FCO1 modes.
+            ' kind. With any other prefix, pass 1 exits at once. Is4Pasta is False only on a
+            ' process pass that follows a folder. So pass 1 queries whenever it runs, and that
+            ' process pass runs only in the FCO1 modes.
             For IntA = 1 To 2
                 ProxCifra = Mid(IdPasPro, 1, 3)
+                If ProxCifra <> "PAS" AndAlso ProxCifra <> "PRO" Then Exit For
                 Is4Pasta = True
                 If IntA = 1 Then
                     'PRO or PAS Existing
@@ -1237,6 +1238,7 @@ Module M_GetDBInfo
             For IntA = 1 To 2
 
                 ProxCifra = Mid(IdPasPro, 1, 3)
+                If ProxCifra <> "PAS" AndAlso ProxCifra <> "PRO" Then Exit For
                 Is4Pasta = True
                 If IntA = 1 Then
                     'PRO or PAS Existing
@@ -1396,6 +1398,7 @@ Module M_GetDBInfo
             TagVerify = ""
             For IntA = 1 To 2
                 ProxCifra = Mid(IdPasPro, 1, 3)
+                If ProxCifra <> "PAS" AndAlso ProxCifra <> "PRO" Then Exit For
                 Is4Pasta = True
                 If IntA = 1 Then
                     'PRO or PAS Existing
@@ -1507,10 +1510,12 @@ Module M_GetDBInfo
                                             ElseIf RefValueType Then
                                                 ListaTags2Replce(CountA).Info2Replace = "Falso"
 
-                                                ' Only the exact text "0" keeps Falso. Any other
-                                                ' non-null value, empty text included, gives
+                                                ' Only the text "0", FALSE or FALSO keeps Falso. Any
+                                                ' other non-null value, empty text included, gives
                                                 ' Verdadeiro.
-                                                If UCase(Get_StringCifra(ResOriginal.Item(IntC))) <> "0" Or _
+                                                If (UCase(Get_StringCifra(ResOriginal.Item(IntC))) <> "0" And _
+                                                    UCase(Get_StringCifra(ResOriginal.Item(IntC))) <> "FALSE" And _
+                                                    UCase(Get_StringCifra(ResOriginal.Item(IntC))) <> "FALSO") Or _
                                                     UCase(Get_StringCifra(ResOriginal.Item(IntC))) = "TRUE" Or _
                                                     UCase(Get_StringCifra(ResOriginal.Item(IntC))) = "VERDADEIRO" Then
 
@@ -1631,6 +1636,10 @@ Ultimo:
             WriteLog("", ex.ToString, eLogtype.lt_Error, True)
 
         Finally
+            If Get_DBInfo <> 0 Then
+                If Not ResOriginal Is Nothing AndAlso Not ResOriginal.IsClosed Then ResOriginal.Close()
+                mySQL.SqlCloseConnection()
+            End If
             mySQL = Nothing
             ResOriginal = Nothing
 
