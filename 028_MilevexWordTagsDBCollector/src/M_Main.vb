@@ -49,30 +49,31 @@ Public Module M_Main
             ' These defaults stay in place when no ConnectionString is configured.
             PP.Database = "Milevex"
             PP.DataSource = "dbserver.example\SQLINSTANCE"
-            PP.UserName = "sa"
-            PP.Password = "<DB_PASSWORD>"
+            PP.UserName = ""
+            PP.Password = ""
 
             CnnProp = Get_MileVexProperty("ConnectionString", True)
             If CnnProp <> "" Then
+                CnnProp = CnnProp & ";"
                 Pattern = "INITIAL CATALOG="
                 ' Only the search is upper-cased, so each extracted value keeps its original case.
                 A = InStr(UCase$(CnnProp), Pattern)
                 ' The value runs up to the next ";". For "Initial Catalog=Db;Data Source=S;" A is
                 ' 1, the value starts at 17, ";" is found at 3 in the rest, and the result is "Db"
                 ' (length 2).
-                PP.Database = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
+                If A > 0 Then PP.Database = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
 
                 Pattern = "DATA SOURCE="
                 A = InStr(UCase$(CnnProp), Pattern)
-                PP.DataSource = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
+                If A > 0 Then PP.DataSource = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
 
                 Pattern = "USER ID="
                 A = InStr(UCase$(CnnProp), Pattern)
-                PP.UserName = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
+                If A > 0 Then PP.UserName = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
 
                 Pattern = "PASSWORD="
                 A = InStr(UCase$(CnnProp), Pattern)
-                PP.Password = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
+                If A > 0 Then PP.Password = Mid$(CnnProp, A + Len(Pattern), InStr(Mid$(CnnProp, A + Len(Pattern)), ";") - 1)
             End If
 
             ' Reached only when nothing above throws; otherwise the result stays False and the
