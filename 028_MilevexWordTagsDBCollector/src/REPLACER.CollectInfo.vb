@@ -226,6 +226,7 @@ Public Class ClsWordTagsDBCollector
             Call WriteLog("", ex.ToString, Util.o.Log.clsMain.eLogtype.ERR, True)
         Finally
             myForm.LabProgress.Text = "..."
+            myForm.Dispose()
             myForm = Nothing
             Windows.Forms.Cursor.Current = tempCursor
         End Try
