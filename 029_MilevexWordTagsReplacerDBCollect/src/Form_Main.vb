@@ -902,7 +902,7 @@ Public Class Form_Main
                     DataGridUserDefinedTagDB.Rows.Item(DataRow_Index).Cells.Item(1).Value = ""
                 End If
             Next
-            DataGridUserDefinedTagDB.BeginEdit(False)
+            DataGridUserDefinedTagDB.EndEdit()
 
 
             EndTime = Now
