@@ -465,7 +465,7 @@ Partial Public NotInheritable Class PribeTec
                 myForm.Refresh()
             End If
 
-            Dim myReceivedtime As Date = Item.receivedtime
+            Dim myReceivedtime As Date = Now()
             Dim vAno As Integer = 0
             Dim vMes As Integer = 0
             Dim vDia As Integer = 0
@@ -517,6 +517,8 @@ Partial Public NotInheritable Class PribeTec
 
             If myIdDet > 0 Then
                 GravaEmailRule(myIdDet, vData, "", Trim(myItemConversationTopic), "", 1)
+            Else
+                Continue For
             End If
 
             '*** Associação dos destinatários (Para, Cc e CcOculta) para DE_PARA
@@ -525,7 +527,7 @@ Partial Public NotInheritable Class PribeTec
                     If (Item.Recipients.Item(i).Type = 1) Then '*** Para
 
                         Dim vEmail As String = ""
-                        If (Item.Recipients.Item(i).AddressEntry.Type = "EX") Then
+                        If (Item.Recipients.Item(i).AddressEntry.Type = "EX") AndAlso (Item.Recipients.Item(i).AddressEntry.GetExchangeUser() IsNot Nothing) Then
                             vEmail = Item.Recipients.Item(i).AddressEntry.GetExchangeUser().PrimarySmtpAddress
                         Else
                             vEmail = Item.Recipients.Item(i).Address
@@ -536,7 +538,7 @@ Partial Public NotInheritable Class PribeTec
                     ElseIf (Item.Recipients.Item(i).Type = 2) Then '*** Cc
 
                         Dim vEmail As String = ""
-                        If (Item.Recipients.Item(i).AddressEntry.Type = "EX") Then
+                        If (Item.Recipients.Item(i).AddressEntry.Type = "EX") AndAlso (Item.Recipients.Item(i).AddressEntry.GetExchangeUser() IsNot Nothing) Then
                             vEmail = Item.Recipients.Item(i).AddressEntry.GetExchangeUser().PrimarySmtpAddress
                         Else
                             vEmail = Item.Recipients.Item(i).Address
@@ -547,7 +549,7 @@ Partial Public NotInheritable Class PribeTec
                     ElseIf (Item.Recipients.Item(i).Type = 3) Then '*** CcOculta
 
                         Dim vEmail As String = ""
-                        If (Item.Recipients.Item(i).AddressEntry.Type = "EX") Then
+                        If (Item.Recipients.Item(i).AddressEntry.Type = "EX") AndAlso (Item.Recipients.Item(i).AddressEntry.GetExchangeUser() IsNot Nothing) Then
                             vEmail = Item.Recipients.Item(i).AddressEntry.GetExchangeUser().PrimarySmtpAddress
                         Else
                             vEmail = Item.Recipients.Item(i).Address
@@ -758,7 +760,8 @@ Partial Public NotInheritable Class PribeTec
 
                 For xId As Integer = 0 To UBound(myDB)
 
-                    mItem = CType(Application.Session.GetItemFromID(myDB(xId)), Outlook.MailItem)
+                    mItem = TryCast(Application.Session.GetItemFromID(myDB(xId)), Outlook.MailItem)
+                    If mItem Is Nothing Then Continue For
 
                     Dim vHOver As Integer = 0
                     Dim vEmailAcaoJudicial As String = ""
