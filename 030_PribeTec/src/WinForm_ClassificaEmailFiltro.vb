@@ -82,7 +82,7 @@ Public Class WinForm_ClassificaEmailFiltro
             ' With ";" each term adds its own group of eight LIKE tests joined by OR, plus that
             ' term's client ID list. A row matches if any term matches any field.
             If InStr(mySearchAll, ";", CompareMethod.Text) > 0 Then
-                Dim mySearch() As String = mySearchAll.Split(";")
+                Dim mySearch() As String = mySearchAll.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
 
                 For imySearch As Int32 = 0 To mySearch.Length - 1
                     mySearchItem = mySearch(imySearch)
@@ -148,6 +148,7 @@ Public Class WinForm_ClassificaEmailFiltro
                 ' "no records" message appears only when no reader is returned.
                 If Not IsNothing(myReader) Then
                     tFIlter = True
+                    ReDim aResultFiltro(0)
                     Do Until myReader.Read = False
                         myCounter += 1
 
@@ -457,9 +458,8 @@ Public Class WinForm_ClassificaEmailFiltro
                     If Not IsNothing(myItem) Then
                         If myItem.count = 0 Then GoTo Quit
                         tOK = True
-                        ' With more than one item selected, Principal.myItem is not replaced here
-                        ' and keeps its earlier value.
-                        If myItem.count = 1 Then
+                        ' With more than one item selected, the first item is used.
+                        If myItem.count >= 1 Then
                             Principal.myItem = Nothing
                             Principal.myItem = myItem.item(1)
                             Principal.IdentificaEmail(Principal.myItem)
@@ -520,6 +520,8 @@ Quit:       tOK = False
     Private Sub UltraGridFiltro_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles UltraGridFiltro.CellContentClick
         Dim nrRow As Int32 = 0
         nrRow = e.RowIndex
+        If nrRow < 0 Then Exit Sub
+        Dim nrDados As Int32 = TabelaFiltro.Rows.IndexOf(CType(UltraGridFiltro.Rows(nrRow).DataBoundItem, Data.DataRowView).Row) + 1
 
         ' Column 0 is Tarefa and column 1 is Acto. Ticking either one clears the other, so each
         ' row asks for a task or an act, never both. The grid is read-only, so the ticks are set
@@ -527,26 +529,26 @@ Quit:       tOK = False
         If e.ColumnIndex = 0 Then
             If UltraGridFiltro.Rows(nrRow).Cells(0).Value = True Then
                 UltraGridFiltro.Rows(nrRow).Cells(0).Value = False
-                ' Grid row n maps to aResultFiltro(n + 1), because the array is filled from index
-                ' 1. This holds only while the grid rows stay in the order FormatGridFiltro added
-                ' them.
-                Me.aResultFiltro(nrRow + 1).ECriarTarefa = False
+                ' The data row at position n in TabelaFiltro maps to aResultFiltro(n + 1), because
+                ' the array is filled from index 1. The position is taken from the bound row, so
+                ' it holds whatever order the grid shows.
+                Me.aResultFiltro(nrDados).ECriarTarefa = False
             Else
-                Me.aResultFiltro(nrRow + 1).ECriarTarefa = True
+                Me.aResultFiltro(nrDados).ECriarTarefa = True
                 UltraGridFiltro.Rows(nrRow).Cells(0).Value = True
                 UltraGridFiltro.Rows(nrRow).Cells(1).Value = False
-                Me.aResultFiltro(nrRow + 1).ECriarActo = False
+                Me.aResultFiltro(nrDados).ECriarActo = False
             End If
 
         ElseIf e.ColumnIndex = 1 And CLng(Val(UltraGridFiltro.Rows(nrRow).Cells(4).Value.ToString > 0)) Then
             If UltraGridFiltro.Rows(nrRow).Cells(1).Value = True Then
                 UltraGridFiltro.Rows(nrRow).Cells(1).Value = False
-                Me.aResultFiltro(nrRow + 1).ECriarActo = False
+                Me.aResultFiltro(nrDados).ECriarActo = False
             Else
-                Me.aResultFiltro(nrRow + 1).ECriarActo = True
+                Me.aResultFiltro(nrDados).ECriarActo = True
                 UltraGridFiltro.Rows(nrRow).Cells(1).Value = True
                 UltraGridFiltro.Rows(nrRow).Cells(0).Value = False
-                Me.aResultFiltro(nrRow + 1).ECriarTarefa = False
+                Me.aResultFiltro(nrDados).ECriarTarefa = False
             End If
         Else
             ' Clicks in any other column change nothing.
