@@ -169,9 +169,19 @@ Partial Public Class WinForm_ClassificarEmail
             Cursor.Current = Cursors.WaitCursor
             Application.DoEvents()
 
+            Dim myIDCli As Long = 0
+            If cmbClientes.SelectedItem IsNot Nothing Then myIDCli = CType(cmbClientes.SelectedItem, ValueDescriptionPair).Value
+
             Fill_cmbClientes(cmbClientes, 0, 0, OrdenaItem, eIncluiHistoric, myIDADV, myNQUEM)
 
-            cmbClientes.SelectedIndex = OrdenaItem
+            Dim myIndex As Integer = OrdenaItem
+            For i As Integer = 0 To cmbClientes.Items.Count - 1
+                If myIDCli > 0 AndAlso CType(cmbClientes.Items(i), ValueDescriptionPair).Value = myIDCli Then
+                    myIndex = i
+                    Exit For
+                End If
+            Next
+            cmbClientes.SelectedIndex = myIndex
 
         Catch ex As Exception
             M_Log.ProcessError("WinForm_ClassificarEmail_cmbOrdenaClientes_SelectedIndexChanged ", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
@@ -395,8 +405,8 @@ Partial Public Class WinForm_ClassificarEmail
             Catch ex As Exception
                 M_Log.ProcessError("WinForm_ClassificaEmail_ResultadoPesquisa ", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
             Finally
-                ' Closes the connection used by all three lookups; mySQLServer is not used after
-                ' this point.
+                ' Closes the connection used by the lookups on this path; the other paths close it
+                ' at the end of the Sub.
                 mySQLServer.SqlCloseConnection()
                 mySQLServer = Nothing
                 mySQLReader = Nothing
@@ -416,6 +426,11 @@ Partial Public Class WinForm_ClassificarEmail
                     Exit For
                 End If
             Next
+        End If
+
+        If mySQLServer IsNot Nothing Then
+            If mySQLReader IsNot Nothing AndAlso Not mySQLReader.IsClosed Then mySQLReader.Close()
+            mySQLServer.SqlCloseConnection()
         End If
 
     End Sub
