@@ -215,7 +215,7 @@ Partial Public Class WinForm_ClassificarEmail
             ' Value is the 1-based position in myEmail2Classify, and the combo index is one lower.
             ' For example, Value 3 selects cmbDe index 2 and lists the attachments of
             ' myEmail2Classify(3).
-            Me.cmbDe.SelectedIndex = iindex
+            Me.cmbDe.SelectedIndex = iindex - 1
             Me.cmbDe.Refresh()
             Dim k = Me.cmbDe.Items(iindex - 1).ToString
             Me.cmbDe.SelectedIndex = iindex - 1
@@ -233,6 +233,7 @@ Partial Public Class WinForm_ClassificarEmail
             Next
             clickAssunto = False
         Catch ex As Exception
+            clickAssunto = False
             M_Log.ProcessError("WinForm_ClassificarEmail_cmbAssunto_SelectedIndexChanged ", 0, ex.Message, ex.ToString, True, Trim(MileVex.ValdeRia.Principal.GetLoginUtilizador))
             Exit Sub
         End Try
@@ -253,7 +254,7 @@ Partial Public Class WinForm_ClassificarEmail
             Me.cmbFicheiros.Items.Clear()
             Me.cmbFicheiros.Refresh()
             For j = 1 To UBound(Principal.myEmail2Classify(iindex).myAttach_FileName)
-                Me.cmbFicheiros.Items.Add(New MileVex.ValdeRia.ValueDescriptionPair(iindex - 1, Principal.myEmail2Classify(iindex).myAttach_FileName(j)))
+                Me.cmbFicheiros.Items.Add(New MileVex.ValdeRia.ValueDescriptionPair(iindex, Principal.myEmail2Classify(iindex).myAttach_FileName(j)))
             Next
             clickDe = False
         Catch ex As Exception
