@@ -164,9 +164,9 @@ Partial Public Class WinForm_CriaRules
         'Trabalhar o array de novo
         For index1 = 1 To items
             ' Matches each sorted name back to its entry by full path; the first entry with that
-            ' path takes the sorted position.
+            ' path not yet placed takes the sorted position.
             For index2 = 1 To items
-                If strFolders(index1) = myFolders(index2).folder_name Then
+                If strFolders(index1) = myFolders(index2).folder_name AndAlso myFolders(index2).n_entrada = 0 Then
 
                     'Coloca id da pasta ordenada
                     myFolders(index2).n_entrada = index1
