@@ -40,7 +40,7 @@ Partial Public Class WinForm_CriaRules
             If Trim(txtNomeRegraAssunto.Text) <> "" Then
                 myNomeRule = Trim(txtNomeRegraAssunto.Text)
             Else
-                myNomeRule = "Regra_" & CStr(myIDRuleNew)
+                myNomeRule = "Regra_" & CStr(If(Principal.myAuxIdRegraForEdit > 0, Principal.myAuxIdRegraForEdit, myIDRuleNew))
             End If
 
             ' Tags are read from index 1, so index 0 of myTagAssunto is never stored. Tags "A" and
@@ -71,8 +71,11 @@ Partial Public Class WinForm_CriaRules
 
             ' Without both folder IDs nothing is saved and no message is shown. Leaving here also
             ' skips the Me.Close at the end, so the form stays open.
-            If myPastaOutlook_ID = "" Then Exit Sub
-            If myPastaOutlook_StoreID = "" Then Exit Sub
+            If myPastaOutlook_ID = "" OrElse myPastaOutlook_StoreID = "" Then
+                cmdClassificar.Enabled = True
+                Cursor.Current = Cursors.Default
+                Exit Sub
+            End If
 
 
             'Inicia as tags de acordo com o estado do formularo
@@ -372,14 +375,14 @@ Partial Public Class WinForm_CriaRules
             If Trim(txtEnderecoDomain.Text) <> "" Then myTAG_EMAILDEDOMAIN = "@" & Trim(txtEnderecoDomain.Text)
             If Trim(txtEnderecoUser.Text) <> "" Then myTAG_EMAILDEUSER = Trim(txtEnderecoUser.Text)
 
-            ' The client name comes from cmbPCsRule when its SelectedText isn't empty, otherwise
+            ' The client name comes from cmbPCsRule when it has a selected item, otherwise
             ' from cmbClientesRule.
             If Principal.Cli_ItemSelected <> 0 Then
                 'trata cliente
                 myTAG_IDCLIENTE = Principal.Cli_ItemSelected
                 myTAG_NOMECLIENTE = Trim(cmbClientesRule.SelectedItem.ToString)
                 'trata pc
-                If cmbPCsRule.SelectedText.ToString <> "" Then myTAG_NOMECLIENTE = Trim(cmbPCsRule.SelectedItem.ToString)
+                If cmbPCsRule.SelectedItem IsNot Nothing AndAlso Trim(cmbPCsRule.SelectedItem.ToString) <> "" Then myTAG_NOMECLIENTE = Trim(cmbPCsRule.SelectedItem.ToString)
             End If
             'trata pasta
             If Principal.Pas_ItemSelected <> 0 Then
