@@ -14,7 +14,7 @@ Partial Public Class WinForm_CriaRules
     Private Sub cmbOrderPCsRule_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbOrderPCsRule.SelectedIndexChanged
         Try
             OrdenaItem = 0
-            OrdenaItem = CType(cmbOrderCliRule.SelectedItem, ValueDescriptionPair).Value
+            OrdenaItem = CType(cmbOrderPCsRule.SelectedItem, ValueDescriptionPair).Value
             Cursor.Current = Cursors.WaitCursor
             Dim idClientes As Long = 0
             idClientes = CType(cmbClientesRule.SelectedItem, ValueDescriptionPair).Value
@@ -238,6 +238,7 @@ Partial Public Class WinForm_CriaRules
                     cmbProcessosRule.Items.Clear()
                     If CarregaProcessos(Me.cmbProcessosRule, Pas_ItemSelected, False, True, False) Then
                         Me.cmbProcessosRule.Enabled = True
+                        Me.cmbOrderProRule.Enabled = True
                         ' Selecting the first process raises
                         ' cmbProcessosRule_SelectedIndexChanged, which sets Proc_ItemSelected.
                         Me.cmbProcessosRule.SelectedIndex = 0
@@ -286,6 +287,9 @@ Partial Public Class WinForm_CriaRules
 
     Private Sub GETINFO()
         Dim cn As New cSQL
+        Dim dr As SqlDataReader = Nothing
+        myCounter = 0
+        Erase myAuxRotina
         Try
             cn.SetSQLServer(Principal.PP.DataSource, _
                           Principal.PP.Database, _
@@ -295,7 +299,7 @@ Partial Public Class WinForm_CriaRules
             ' Doubling the single quote keeps the folder name inside the SQL literal, so O'Neil is
             ' sent as O''Neil. This local sSql hides the field of the same name.
             Dim sSql As String = "select clientes.id_cliente as CLI_IDCLIENTE, pastas.id_pasta as PAS_IDPASTA, pessoas.nome as CLI_NOME From clientes inner join pessoas on clientes.ID_pessoa=pessoas.id_pessoa inner join pastas on CLIentes.ID_CLIENTE=PASTAS.ID_CLIENTE where (pastas.des ='" & Replace(Trim(TXTNomePasta.Text), "'", "''") & "')"
-            Dim dr As SqlDataReader = cn.JExecuteSQL(sSql, True, False)
+            dr = cn.JExecuteSQL(sSql, True, False)
             If cn.ErrorDescription <> "" Then
                 M_Log.ProcessError("WinForm_CriaRules - Tab Rotina", 0, cn.ErrorDescription, sSql, True, Trim(GetLoginUtilizador))
             Else
@@ -323,8 +327,8 @@ Partial Public Class WinForm_CriaRules
                         LBLProcessa.Refresh()
                     End While
 
-                    ' The connection is closed here only when the query reported no error and
-                    ' returned a reader.
+                    ' The connection is closed here when the query reported no error and
+                    ' returned a reader. On the other paths the Finally block closes it.
                     cn.SqlCloseConnection()
                     cn = Nothing
                     dr = Nothing
@@ -332,13 +336,18 @@ Partial Public Class WinForm_CriaRules
                 End If
             End If
         Catch ex As Exception
+            M_Log.ProcessError("WinForm_CriaRules - Tab Rotina GETINFO", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
+            Throw
+        Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
+            If cn IsNot Nothing Then cn.SqlCloseConnection()
         End Try
     End Sub
     Private Sub INJECTINFO()
         Dim cn As New cSQL
         Try
-            ' If GETINFO found no rows, myAuxRotina is Nothing and UBound raises. The empty Catch
-            ' below then ends the run without a message, and the label keeps its last text.
+            ' If GETINFO found no rows, myAuxRotina is Nothing and UBound raises. The Catch
+            ' below then logs the error and ends the run, and the label keeps its last text.
             For myCounter = 1 To UBound(myAuxRotina)
                 ' The connection is set again on every pass because a successful insert closes it
                 ' further down.
@@ -369,6 +378,7 @@ Partial Public Class WinForm_CriaRules
             LBLProcessa.Text = "a processar - INJECTINFO - FIM"
             LBLProcessa.Refresh()
         Catch ex As Exception
+            M_Log.ProcessError("WinForm_CriaRules - Tab Rotina INJECTINFO", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
         End Try
     End Sub
 
