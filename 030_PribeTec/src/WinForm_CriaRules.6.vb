@@ -80,6 +80,7 @@ Partial Public Class WinForm_CriaRules
                             myCx.JExecuteSQL(sSql, True, False)
                             If myCx.ErrorDescription <> "" Then
                                 MsgBox("erro - Insert into EmailsImport " & myCx.ErrorDescription, MsgBoxStyle.Information)
+                                myCx.SqlCloseConnection()
                             Else
                                 myCx.SqlCloseConnection()
                                 ' The progress line shows the total count and the current index,
@@ -148,7 +149,10 @@ Partial Public Class WinForm_CriaRules
                     LeTabelaPasswords.Read()
                     myTotalLinhas = LeTabelaPasswords.Item("MYCount")
                     ' With no unmatched rows there is nothing to compare, so the routine stops.
-                    If myTotalLinhas = 0 Then Exit Sub
+                    If myTotalLinhas = 0 Then
+                        ipal.SqlCloseConnection()
+                        Exit Sub
+                    End If
                 End If
             End If
             ipal.SqlCloseConnection()
@@ -181,6 +185,7 @@ Partial Public Class WinForm_CriaRules
                                 ' On a failed update the remaining names are skipped and the next
                                 ' email is read.
                                 If ipal2.ErrorDescription <> "" Then
+                                    ipal2.SqlCloseConnection()
                                     Exit For
                                 End If
                                 ipal2.SqlCloseConnection()
@@ -245,7 +250,10 @@ Partial Public Class WinForm_CriaRules
                 If Not IsNothing(LeTabelaPasswords) Then
                     LeTabelaPasswords.Read()
                     myTotalLinhas = LeTabelaPasswords.Item("MYCount")
-                    If myTotalLinhas = 0 Then Exit Sub
+                    If myTotalLinhas = 0 Then
+                        ipal.SqlCloseConnection()
+                        Exit Sub
+                    End If
                 End If
             End If
             ipal.SqlCloseConnection()
@@ -268,6 +276,7 @@ Partial Public Class WinForm_CriaRules
 
                                 ipal2.JExecuteSQL(sSql, True, False)
                                 If ipal2.ErrorDescription <> "" Then
+                                    ipal2.SqlCloseConnection()
                                     Exit For
 
                                 End If
@@ -325,6 +334,7 @@ Partial Public Class WinForm_CriaRules
             End If
         End If
 
+        ipal.SqlCloseConnection()
         ' Nothing was matched, so Outlook is not opened.
         If myCounter = 0 Then Exit Sub
         myMailBoxes = cmbPastaOutlook.Text                ' get the Name of the Mailboxes
