@@ -287,8 +287,7 @@ eSair_LeAssunto:
                         mySQL = "update emailsimport set id_cliente=" & myIdCliente & ", id_pasta=" & myIdPasta & " where conversationid='" & Replace(Trim(myConversationId), "'", "''") & "'"
                         cSQL.JExecuteSQL(mySQL, True, False)
                         ' If the update reports an error, the loop keeps going, and the next
-                        ' matching word retries the same update. Exceptions are swallowed without
-                        ' logging.
+                        ' matching word retries the same update. Exceptions are logged.
                         If cSQL.ErrorDescription = "" Then
                             cSQL.SqlCloseConnection()
                             Exit Sub
@@ -297,7 +296,7 @@ eSair_LeAssunto:
                 End If
             Next
         Catch ex As Exception
-
+            Call ValdeRiaLog.M_Log.ProcessError("WinForm_CriaRules_OnlyOneName", 0, ex.Message, ex.ToString, True, Trim(ValdeRia.Principal.GetLoginUtilizador))
         End Try
     End Sub
     ''' <summary>
