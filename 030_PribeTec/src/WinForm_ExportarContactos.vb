@@ -43,6 +43,7 @@ Public Class WinForm_ExportarContactos
             lblWho.Refresh()
 
         Catch ex As Exception
+            Call M_Log.ProcessError("WinForm_ExportarContactos_Load WinForm_ExportarContactos", 0, ex.Message, ex.ToString, True, "")
         End Try
     End Sub
 
@@ -132,7 +133,7 @@ Public Class WinForm_ExportarContactos
 
         ' Every selected row reuses the same detail form. With several rows selected, its title
         ' ends as the last one.
-        For i = 0 To ListView1.Items.Count
+        For i = 0 To ListView1.Items.Count - 1
 
             If ListView1.Items(i).Selected Then
                 myNewForm.Text = ListView1.Items(i).Text
@@ -286,31 +287,39 @@ Public Class WinForm_ExportarContactos
                                     " AND ((EMAIL <> '') OR (EMAIL2 <> '')) " &
                                     " AND (EXTINTO = 0)"
 
-                readerEnts = myOBJ_SQLServer.JExecuteSQL(Principal.mySQL, 0)
+                Try
+                    readerEnts = myOBJ_SQLServer.JExecuteSQL(Principal.mySQL, 0)
 
-                If Not IsNothing(readerEnts) Then
-                    Do While readerEnts.Read = True
-                        myCounter = myCounter + 1
-                        ReDim Preserve myArrayContactosENT(myCounter)
-                        myArrayContactosENT(myCounter).myEmail = Trim(readerEnts("ENTEMAIL"))
-                        myArrayContactosENT(myCounter).myEmail2 = Trim(readerEnts("ENTEMAIL2"))
-                    Loop
-                End If
-
-                ' The connection is closed only after every row has been read.
-                myOBJ_SQLServer.SqlCloseConnection()
+                    If Not IsNothing(readerEnts) Then
+                        Do While readerEnts.Read = True
+                            myCounter = myCounter + 1
+                            ReDim Preserve myArrayContactosENT(myCounter)
+                            myArrayContactosENT(myCounter).myEmail = Trim(readerEnts("ENTEMAIL"))
+                            myArrayContactosENT(myCounter).myEmail2 = Trim(readerEnts("ENTEMAIL2"))
+                        Loop
+                    End If
+                Finally
+                    If Not IsNothing(readerEnts) Then readerEnts.Close()
+                    ' The connection is closed after every row has been read, or when reading fails.
+                    myOBJ_SQLServer.SqlCloseConnection()
+                End Try
 
                 ' No existing e-mails were found, so every ticked row is exported. Each row is
-                ' taken from slot i + 1 by position, without the name check used below.
+                ' looked up in myTmpContactos by name.
                 If myCounter = 0 Then
                     For i = 0 To ListView1.Items.Count - 1 Step 1
                         If ListView1.Items(i).Checked Then
-                            With Principal.myTmpContactos(i + 1)
-                                myJ_ENTCounter = myJ_ENTCounter + 1
-                                Principal.GravarENT_JENT(0, .myFileAs, .myMorada, .myLocalidade,
-                                               .myCPostal, .myTelefone1, .myTelefone2, .myFax,
-                                               "", 5, .myEmail, 0, "", .myEmail2, "", "ENT")
-                            End With
+                            For s = 1 To UBound(Principal.myTmpContactos)
+                                If Principal.myTmpContactos(s).myFileAs = ListView1.Items(i).Text Then Exit For
+                            Next
+                            If s <= UBound(Principal.myTmpContactos) Then
+                                With Principal.myTmpContactos(s)
+                                    myJ_ENTCounter = myJ_ENTCounter + 1
+                                    Principal.GravarENT_JENT(0, .myFileAs, .myMorada, .myLocalidade,
+                                                   .myCPostal, .myTelefone1, .myTelefone2, .myFax,
+                                                   "", 5, .myEmail, 0, "", .myEmail2, "", "ENT")
+                                End With
+                            End If
                         End If
                     Next
                     Cursor.Current = Cursors.Arrow
@@ -372,10 +381,9 @@ Public Class WinForm_ExportarContactos
                     End If
                 Next
 
-                ' Only the contact's myEmail is compared, and only against the EMAIL column. A
-                ' contact whose address sits in a row's EMAIL2 is still exported. Rows written in
-                ' this run are not added to the list, so two ticked contacts with the same address
-                ' are both exported.
+                ' Only the contact's myEmail is compared, against the EMAIL and EMAIL2 columns.
+                ' Addresses written in this run are added to the list, so a second ticked contact
+                ' with the same address is not exported.
                 For myCounter = 1 To UBound(myArrayContactosTMP)
 
                     temExiste = False
@@ -384,7 +392,7 @@ Public Class WinForm_ExportarContactos
 
                     For s = 1 To UBound(myArrayContactosENT)
 
-                        If myTmpEmail = myArrayContactosENT(s).myEmail Then
+                        If myTmpEmail = myArrayContactosENT(s).myEmail OrElse (myTmpEmail <> "" AndAlso myTmpEmail = myArrayContactosENT(s).myEmail2) Then
                             temExiste = True
                             Exit For
                         End If
@@ -398,6 +406,10 @@ Public Class WinForm_ExportarContactos
                                        myArrayContactosTMP(myCounter).myCPostal, myArrayContactosTMP(myCounter).myTelefone1,
                                        myArrayContactosTMP(myCounter).myTelefone2, myArrayContactosTMP(myCounter).myFax,
                                        "", 5, myArrayContactosTMP(myCounter).myEmail, 0, "", myArrayContactosTMP(myCounter).myEmail2, "", "ENT")
+                        If myTmpEmail <> "" Then
+                            ReDim Preserve myArrayContactosENT(UBound(myArrayContactosENT) + 1)
+                            myArrayContactosENT(UBound(myArrayContactosENT)).myEmail = myTmpEmail
+                        End If
                     Else
                         myENTCounter = myENTCounter + 1
                     End If
