@@ -78,7 +78,7 @@ Partial Class WinForm_Login
         Me.txtPwd.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txtPwd.Location = New System.Drawing.Point(140, 150)
         Me.txtPwd.MaxLength = 200
-        Me.txtPwd.Multiline = True
+        Me.txtPwd.Multiline = False
         Me.txtPwd.Name = "txtPwd"
         Me.txtPwd.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.txtPwd.Size = New System.Drawing.Size(219, 20)
