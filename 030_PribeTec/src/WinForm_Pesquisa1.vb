@@ -124,6 +124,7 @@ Public Class WinForm_Pesquisa1
         For i = 0 To chkClientePc.Items.Count - 1
             chkClientePc.SetItemCheckState(i, CheckState.Unchecked)
         Next
+        mySearchSQL = ""
     End Sub
 
     ''' <summary>
@@ -425,6 +426,7 @@ Public Class WinForm_Pesquisa1
         ' Reset on every selection, so an option that does not set it searches the typed text as
         ' entered.
         eCampoCifrado = False
+        eNumber = False
         ' Unchecking every item and then checking only the one at GuardaIndiceCli, which
         ' chkClientePC_Click stores, makes the list behave as a single choice.
         For i = 0 To chkClientePc.Items.Count - 1
@@ -508,6 +510,7 @@ Public Class WinForm_Pesquisa1
     Private Sub chkPastas_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkPastas.SelectedIndexChanged
         Dim myXML As New XmlDocument()
         eCampoCifrado = False
+        eNumber = False
         mySearchSQL = ""
         aa = ""
         aa = Trim(sender.text)
@@ -568,6 +571,7 @@ Public Class WinForm_Pesquisa1
     Private Sub chkProcessos_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkProcessos.SelectedIndexChanged
         Dim myXML As New XmlDocument()
         eCampoCifrado = False
+        eNumber = False
         mySearchSQL = ""
         aa = ""
         aa = Trim(sender.text)
@@ -782,20 +786,21 @@ Public Class WinForm_Pesquisa1
         ' literal, as the WHERE clauses set for Nr.Contribuinte show, so O'Neil becomes O''Neil.
         ' This runs after ciphering, so quotes produced by the cipher are doubled too.
         xnTxt = Replace(xnTxt, "'", "''")
-        ' The template is overwritten in place. After this line mySearchSQL no longer contains
-        ' [JSEARCH_TXT], and only the chk*_SelectedIndexChanged handlers rebuild it from the XML
-        ' file.
-        mySearchSQL = Replace(mySearchSQL, "[JSEARCH_TXT]", xnTxt)
+        ' The text is substituted into a copy, so mySearchSQL keeps [JSEARCH_TXT] for the next
+        ' search with the same option.
+        Dim myQuery As String
+        myQuery = Replace(mySearchSQL, "[JSEARCH_TXT]", xnTxt)
         ' Every template's FROM clause must expose a HISTORIC table with ID_HISTOR, otherwise this
         ' appended condition makes the query fail.
-        mySearchSQL = mySearchSQL & " AND HISTORIC.ID_HISTOR IS NULL"
+        myQuery = myQuery & " AND HISTORIC.ID_HISTOR IS NULL"
         ' DoEvents lets the wait cursor appear before the query blocks the UI thread.
         Cursor = Cursors.WaitCursor
         Application.DoEvents()
+        Try
         mySQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
-        mySQLResult = mySQL.JExecuteSQL(mySearchSQL, True, False)
+        mySQLResult = mySQL.JExecuteSQL(myQuery, True, False)
         If mySQL.ErrorDescription <> "" Then
-            M_Log.ProcessError("cmdPesquisa_Click WinForm_Pesquisa", 0, mySQL.ErrorDescription, mySearchSQL, True, Trim(GetLoginUtilizador))
+            M_Log.ProcessError("cmdPesquisa_Click WinForm_Pesquisa", 0, mySQL.ErrorDescription, myQuery, True, Trim(GetLoginUtilizador))
         Else
             ' The message only appears when JExecuteSQL returns Nothing. A reader with no rows
             ' shows no message: the grid stays empty and OK is disabled below.
@@ -945,8 +950,12 @@ Public Class WinForm_Pesquisa1
                 MsgBox("Não existem registos.", MsgBoxStyle.Information)
             End If
         End If
-        mySQL.SqlCloseConnection()
-        Cursor = Cursors.Arrow
+        Catch ex As Exception
+            M_Log.ProcessError("cmdPesquisa_Click WinForm_Pesquisa", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
+        Finally
+            mySQL.SqlCloseConnection()
+            Cursor = Cursors.Arrow
+        End Try
         mySQL = Nothing
         mySQLResult = Nothing
         Principal.mySQL = ""
