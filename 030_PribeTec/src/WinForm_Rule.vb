@@ -202,8 +202,8 @@ Public Class WinForm_Rule
                     If Not IsNothing(Reader) Then
                         ' The query is keyed on rule id and user, so only the first row is read.
                         Reader.Read()
-                        ' This test guards only the block up to the diligence checks.
-                        ' TAG_CRIADILIGENCIA and the fields after it are read outside it.
+                        ' This test guards every field read below, including the diligence
+                        ' checks.
                         If Reader.HasRows Then
 
                             ' FOLDER_NAME, TAG_ASSUNTO, TAG_MSG and the TAG_NPROC, TAG_PROC*,
@@ -476,8 +476,6 @@ Public Class WinForm_Rule
 
                             End If
 
-                        End If
-
                         'verificação de agendamento de diligência e pastas e dlv para enviadas
                         If Reader("TAG_CRIADILIGENCIA") = "1" Then
                             myCounter = myCounter + 1
@@ -520,6 +518,8 @@ Public Class WinForm_Rule
                                 strArray(myCounter) = Reader("TAG_PosFolderName")
                                 rtbDetalhe.Text = rtbDetalhe.Text & vbCrLf & vbCrLf & "Após Classificação a mensagem é movida para a pasta : " & vbCrLf & strArray(myCounter)
                             End If
+                        End If
+
                         End If
 
                         'colocar em negrito
@@ -709,6 +709,9 @@ Public Class WinForm_Rule
             mySQL = "DELETE FROM REGRAS_MILEVEXEMAILS " & _
                 "WHERE (ID_REGRAOUTLOOK=" & myIDRegra & ") AND (ID_UTILIZADOR=" & ID_UTILIZADOR_CORRENTE & ")"
             Call xSQL.JExecuteSQL(mySQL, True, False)
+            If xSQL.ErrorDescription <> "" Then
+                ProcessError("cmdApagar_Click WinForm_Rule", 0, xSQL.ErrorDescription, mySQL, True, Trim(principal.GetLoginUtilizador))
+            End If
             CarregaRegras()
 
         Catch ex As Exception
@@ -744,6 +747,11 @@ Public Class WinForm_Rule
 
             'apagar regras anteriores
             Call xSQL.JExecuteSQL("delete from DEF_MILEVEXEMAILS WHERE (ID_UTILIZADOR=" & ID_UTILIZADOR_CORRENTE & ")", True, False)
+            If xSQL.ErrorDescription <> "" Then
+                ProcessError("cmdRegraDef_Click WinForm_Rule", 0, xSQL.ErrorDescription, "", True, Trim(principal.GetLoginUtilizador))
+                Me.Close()
+                Exit Sub
+            End If
 
             'proceder à gravação
             If chkRegras_01.Checked Then
@@ -796,6 +804,9 @@ Public Class WinForm_Rule
 
         Catch ex As Exception
             ProcessError("cmdRegraDef_Click WinForm_Rule", 0, ex.Message, ex.ToString, True, Trim(principal.GetLoginUtilizador))
+        Finally
+            xSQL.SqlCloseConnection()
+            xSQL = Nothing
         End Try
 
         Me.Close()
@@ -942,8 +953,8 @@ Public Class WinForm_Rule
 
             If cmbRegras.SelectedItem Is Nothing Then Exit Sub
 
-            ' This disables cmdGoRegraCheck, not cmdCheckRegra. It is re-enabled only on the path
-            ' that reaches the end of the method.
+            ' This disables cmdGoRegraCheck, not cmdCheckRegra. It is re-enabled on both paths
+            ' that finish filling the editor.
             cmdGoRegraCheck.Enabled = False
             Cursor.Current = Cursors.WaitCursor
             System.Windows.Forms.Application.DoEvents()
@@ -1082,10 +1093,12 @@ Public Class WinForm_Rule
 
                 'ver se Tab-2 (Condições de Regras) para posterior apresentação
                 If myFindtoTabPage2 = True Then
-                    ' This early return leaves this form open and cmdGoRegraCheck disabled. Only
-                    ' the full path below disposes the form.
+                    ' This early return skips the e-mail and client conditions, and closes this
+                    ' form as the full path below does.
                     myRegras.BringToFront()
+                    cmdGoRegraCheck.Enabled = True
                     Cursor.Current = Cursors.Default
+                    Me.Dispose()
                     Exit Sub
                 End If
 
@@ -1135,9 +1148,9 @@ Public Class WinForm_Rule
 
                     If xSQL.ErrorDescription = "" Then
                         If Not IsNothing(Reader) Then
-                            ' When the client id has no row, the read below throws. The Catch then
-                            ' ends the fill with the editor already shown.
-                            Reader.Read()
+                            ' When the client id has no row, nothing is read and FindFlag stays
+                            ' False.
+                            If Reader.Read() Then
                             ' A non-zero id_parent means the client sits under another client. In
                             ' that case the parent is selected in cmbClientesRule and the client
                             ' itself in cmbPCsRule. With 0, the client goes straight into
@@ -1147,6 +1160,7 @@ Public Class WinForm_Rule
                             Else
                                 FindFlag = True
                                 xIDCliente = CLng(Reader("id_parent"))
+                            End If
                             End If
                         End If
 
@@ -1238,6 +1252,7 @@ Public Class WinForm_Rule
 
         Catch ex As Exception
             ProcessError("cmdCheckRegra_Click WinForm_Rule", 0, ex.Message, ex.ToString, True, Trim(principal.GetLoginUtilizador))
+            If Not IsNothing(xSQL) Then xSQL.SqlCloseConnection()
         End Try
 
     End Sub
