@@ -202,23 +202,24 @@ Public Class WinForm_SharedCalendar
         If myRecipient.Resolved Then
             Try
 
+                CalendarFolder = Nothing
                 CalendarFolder = myNamespace.GetSharedDefaultFolder(myRecipient, Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderCalendar)
                 ' The organizer filter applies only when the box is checked and an organizer is
                 ' selected. Otherwise the else branch runs, which ignores the organizer.
                 If chkCalendarOrganizer.Checked And Trim(myOrg) <> "" Then
-                    ' The name sits between single quotes in the Restrict filter, so it must not
-                    ' contain a quote itself.
-                    myFilter = "[Organizer] = '" & Trim(myOrg) & "'"
+                    ' The name sits between double quotes in the Restrict filter, so an apostrophe
+                    ' in it does not end the string.
+                    myFilter = "[Organizer] = " & Chr(34) & Trim(myOrg) & Chr(34)
                     If chkDataIntervalo.Checked Then
 
                         myDataIStr = Trim(StartOfDay.Text)
-                        myDataFStr = Trim(EndOfDay.Text)
+                        myDataFStr = Trim(EndOfDay.Value.Date.AddDays(1).ToShortDateString)
 
                         ' Keeps only appointments that both start and end inside the range. For
                         ' example, one that starts the day before the start date is left out. The
-                        ' dates are the pickers' short-format text.
+                        ' dates are short-format text; the end bound is the day after the end date.
                         myFilter = myFilter & " AND [Start] >= '" & myDataIStr.ToString & "'" & " AND " & _
-                                              "[End] <= '" & myDataFStr.ToString & "'"
+                                              "[End] < '" & myDataFStr.ToString & "'"
                     End If
                     ' This count sizes the array in GetDados, which applies the same filter again.
                     myTotal = CalendarFolder.Items.Restrict(myFilter).Count
@@ -233,10 +234,10 @@ Public Class WinForm_SharedCalendar
                     If chkDataIntervalo.Checked Then
 
                         myDataIStr = Trim(StartOfDay.Text)
-                        myDataFStr = Trim(EndOfDay.Text)
+                        myDataFStr = Trim(EndOfDay.Value.Date.AddDays(1).ToShortDateString)
 
                         myFilter = "[Start] >= '" & myDataIStr.ToString & "'" & " AND " & _
-                                              "[End] <= '" & myDataFStr.ToString & "'"
+                                              "[End] < '" & myDataFStr.ToString & "'"
                         myTotal = CalendarFolder.Items.Restrict(myFilter).Count
                     Else
                         myTotal = CalendarFolder.Items.Count
@@ -355,6 +356,7 @@ Public Class WinForm_SharedCalendar
         Dim cont As Long
         Dim myCont As Long
         Dim myAchei As Boolean
+        Dim myItem As Object
         If chkCalendarOrganizer.Checked Then
             ' Checking one box clears its partner. Unchecking does not check the other, so both
             ' can be off.
@@ -383,7 +385,9 @@ Public Class WinForm_SharedCalendar
                     If myRecipient.Resolved Then
                         CalendarFolder = myNamespace.GetSharedDefaultFolder(myRecipient, Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderCalendar)
                         colMyAppts = CalendarFolder.Items
-                        For Each objAppt In colMyAppts
+                        For Each myItem In colMyAppts
+                            If Not TypeOf myItem Is Microsoft.Office.Interop.Outlook.AppointmentItem Then Continue For
+                            objAppt = myItem
                             ' Slot 0 is never used. Organizers are kept from index 1, so UBound
                             ' equals the number of distinct organizers.
                             If cont = 0 Then
