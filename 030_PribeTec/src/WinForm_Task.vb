@@ -535,6 +535,7 @@ Public Class WinForm_Task
         Dim myObservacoes As String = ""
         Dim myContactos As String = ""
         Dim myExecutante As Long = 0
+        Dim myGravou As Boolean = False
 
         myDescricao = Trim(txtDescricao.Text)
         myObservacoes = Trim(txtObservacoes.Text)
@@ -566,7 +567,7 @@ Public Class WinForm_Task
             Dim myName As String = Trim(txtName.Text)
         End If
 
-        myExecutante = CType(cmbExecutante.SelectedItem, ValueDescriptionPair).Value
+        If cmbExecutante.SelectedIndex <> -1 Then myExecutante = CType(cmbExecutante.SelectedItem, ValueDescriptionPair).Value
 
         If cmbPastas.SelectedIndex <> -1 Then
 
@@ -585,12 +586,13 @@ Public Class WinForm_Task
                 If Pas_ItemSelected > 0 And Proc_ItemSelected = 0 Then
                     Call GravaTask(Cli_ItemSelected, True, Pas_ItemSelected, myDescricao, myObservacoes, dtinicio1.Text, dtinicio2.Text, dtAvisar1.Text, dtAvisar2.Text, dtExecutar1.Text, dtExecutar2.Text, myContactos, myExecutante)
                 End If
+                myGravou = True
 
                 ' This sits in the same Try as the save, so a save that throws skips the
-                ' appointment. Start and end come from the date pickers' Value, so their time of
-                ' day is the date pickers' own, not that of dtinicio2 or dtExecutar2.
+                ' appointment. Start and end take the date from the date pickers and the time of
+                ' day from dtinicio2 and dtExecutar2.
                 If chkCalendar.CheckState = CheckState.Checked Then
-                    Call CriaAppointment(myDescricao, myObservacoes, dtinicio1.Value, dtExecutar1.Value, myContactos)
+                    Call CriaAppointment(myDescricao, myObservacoes, dtinicio1.Value.Date.Add(dtinicio2.Value.TimeOfDay), dtExecutar1.Value.Date.Add(dtExecutar2.Value.TimeOfDay), myContactos)
                 End If
 
             Catch ex As Exception
@@ -598,8 +600,8 @@ Public Class WinForm_Task
             End Try
 
             Cursor.Current = Cursors.Arrow
-            ' Closes the form whether the save succeeded or was logged as failed.
-            MyBase.Dispose()
+            ' Closes the form once the save succeeded; after a failed save it stays open.
+            If myGravou Then MyBase.Dispose()
 
         End If
 
@@ -782,6 +784,7 @@ Public Class WinForm_Task
                 End If
 
             Catch ex As Exception
+                Call M_Log.ProcessError("ResultadoPesquisaTask WinForm_Task", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
             Finally
                 oSQL.SqlCloseConnection()
                 oSQL = Nothing
@@ -944,8 +947,8 @@ Public Class WinForm_Task
     Private Sub BTNAtualizar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BTNAtualizar.Click
 
         Try
-            ' This throws when nothing is selected in CMBADV (index -1). The catch only resets
-            ' isFormLoading, so the lists stay as they were.
+            ' This throws when nothing is selected in CMBADV (index -1). The catch logs it and
+            ' resets isFormLoading, so the lists stay as they were.
             Dim myADV As Long = CMBADV.Items(CMBADV.SelectedIndex).value
             Dim myQuem As Integer = CMBQuem.SelectedIndex
             ' Unlike PreencheDados, this passes the history flag, the lawyer and the role index as
@@ -979,6 +982,7 @@ Public Class WinForm_Task
 
             isFormLoading = False
         Catch ex As Exception
+            Call M_Log.ProcessError("BTNAtualizar_Click WinForm_Task", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
             isFormLoading = False
         End Try
     End Sub
