@@ -67,6 +67,7 @@ Public Class frmFind
             LabelHeader.Text = Titulo
             frmRefObj = RefObj
             frmResultType = ResultType
+            If frmResultType = 0 Then frmResult = "" Else frmResult = "-1"
             Go_FillInfo("")
             ' Must re-enable the list before ShowDialog, because the Finally only runs after the
             ' dialog closes.
@@ -130,7 +131,7 @@ Public Class frmFind
         Try
             ProcessinInfo(True)
 
-            ' With no selection, frmResult keeps its earlier value, which is Nothing on first use.
+            ' With no selection, frmResult keeps the cancel value set when the dialog opened.
             If ListData.SelectedIndex >= 0 Then
                 If frmResultType = 0 Then
                     frmResult = ListData.Items(ListData.SelectedIndex).ToString()
