@@ -14,7 +14,7 @@ Public Class Form2
 
 
         ' Set initial directory
-        openDialog.InitialDirectory = "%USERPROFILE%\My Documents\Downloads"
+        openDialog.InitialDirectory = Environment.ExpandEnvironmentVariables("%USERPROFILE%\My Documents\Downloads")
 
         ' Set Filter
         openDialog.Filter = "Xml File(.xml)|*.xml"
@@ -31,8 +31,13 @@ Public Class Form2
             ' Whitespace nodes are kept, so the document is sent with the layout it was loaded
             ' with.
             XmlDoc.PreserveWhitespace = True
-            ' This load is outside the Try, so a malformed file raises out of the handler.
-            XmlDoc.Load(myFile)
+            ' A file that cannot be loaded is reported and nothing is sent.
+            Try
+                XmlDoc.Load(myFile)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message)
+                Exit Sub
+            End Try
 
             'Update filename
             lblfilename.Text = openDialog.SafeFileName
@@ -81,8 +86,8 @@ Public Class Form2
 
         Try
 
-            ' The list is cleared first, so a failed query leaves it empty or partly filled, since
-            ' errors are swallowed below.
+            ' The list is cleared first, so a failed query leaves it empty or partly filled, and
+            ' the error is shown below.
             ListaDocumentos.Items.Clear()
 
             If rbFaturas.Checked Then
@@ -134,7 +139,7 @@ Public Class Form2
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -153,7 +158,8 @@ Public Class Form2
 
         ' The item text starts with the ID, e.g. "42 ->A/7" gives 42. Appending " ->" makes sure
         ' the separator is found, so text without it is taken whole. With nothing selected the
-        ' text is empty, the conversion to Long throws, and no Try catches it here.
+        ' text is empty and nothing is sent.
+        If myitem = "" Then Exit Sub
         myDocID = Mid(myitem, 1, InStr(myitem & " ->", " ->") - 1)
 
         ' If neither of the first two buttons is checked, including when none is, the type is "D".
@@ -201,7 +207,7 @@ Public Class Form2
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -213,6 +219,7 @@ Public Class Form2
         Dim saph As New ClassSaphetyApi
         Dim myitem As String = ListaDocumentos.GetItemText(ListaDocumentos.SelectedItem)
 
+        If myitem = "" Then Exit Sub
         myDocID = Mid(myitem, 1, InStr(myitem & " ->", " ->") - 1)
         If rbFaturas.Checked Then
             myDocType = "F"
