@@ -17,9 +17,9 @@ Public Class Form_InterfaceMileVex
         Me.Close()
     End Sub
 
-    Private Sub BtnFileCIUS_Click(sender As Object, e As EventArgs) Handles BtnFileCIUS.Click
+    Private Async Sub BtnFileCIUS_Click(sender As Object, e As EventArgs) Handles BtnFileCIUS.Click
         Dim myOpenFileDialog = New OpenFileDialog With {
-            .InitialDirectory = "%USERPROFILE%\My Documents\Downloads",
+            .InitialDirectory = Environment.ExpandEnvironmentVariables("%USERPROFILE%\My Documents\Downloads"),
             .Filter = "Xml File(.xml)|*.xml",
             .FilterIndex = 1,
             .RestoreDirectory = True,
@@ -34,15 +34,15 @@ Public Class Form_InterfaceMileVex
             myDoc = New XmlDocument With {
                 .PreserveWhitespace = True ' Para preservar espaços em branco na formatação
             }
-            myDoc.Load(myFilePath)
             myFileName = myOpenFileDialog.SafeFileName
 
             Try
+                myDoc.Load(myFilePath)
                 Cursor.Current = Cursors.WaitCursor
                 Dim obj As New ClassSaphetyApi
                 ' The issuer tax number is sent with a "PT" country prefix added in front of the
                 ' value given on the command line.
-                obj.SendFileCIUSPTAsync(myDoc, myFileName, myDocumentType, "PT" & myNIFemissor, myUserAuthentication, myPwdAuthentication,
+                Await obj.SendFileCIUSPTAsync(myDoc, myFileName, myDocumentType, "PT" & myNIFemissor, myUserAuthentication, myPwdAuthentication,
                                          PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity, "Envio CIUS_PT")
                 Cursor.Current = Cursors.Default
             Catch ex As Exception
@@ -93,7 +93,7 @@ Public Class Form_InterfaceMileVex
 
             Cursor.Current = Cursors.WaitCursor
 
-            If myIDDocument = 0 Then MessageBox.Show("Selecione um documento a enviar.")
+            If myIDDocument = 0 Then MessageBox.Show("Selecione um documento a enviar.") : Cursor.Current = Cursors.Default : Exit Sub
             ' The document is identified by myIDDocument plus the one-letter type, so the type
             ' mapping above must stay the same as in the status and link buttons.
             ClassSaphetyApi.TrataEnvioPDFSaphety(myIDDocument, myDocTypeSaphety, myFilePath, PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity, myUserAuthentication, myPwdAuthentication)
@@ -117,11 +117,11 @@ Public Class Form_InterfaceMileVex
         Try
             Cursor = Cursors.WaitCursor
 
-            ' This comparison is exact-case, unlike the send button. Only upper-case INVOICE or
+            ' This comparison is case-insensitive, like the send button. Only INVOICE or
             ' CREDIT_NOTE map to F or C, and anything else becomes "D".
-            If myDocumentType = "INVOICE" Then
+            If UCase(myDocumentType) = "INVOICE" Then
                 myDocTypeSaphety = "F"
-            ElseIf myDocumentType = "CREDIT_NOTE" Then
+            ElseIf UCase(myDocumentType) = "CREDIT_NOTE" Then
                 myDocTypeSaphety = "C"
             Else
                 myDocTypeSaphety = "D"
@@ -154,11 +154,11 @@ Public Class Form_InterfaceMileVex
         Try
             Cursor = Cursors.WaitCursor
 
-            ' Same exact-case mapping as the status button, so both look up the same stored
+            ' Same case-insensitive mapping as the status button, so both look up the same stored
             ' record.
-            If myDocumentType = "INVOICE" Then
+            If UCase(myDocumentType) = "INVOICE" Then
                 myDocTypeSaphety = "F"
-            ElseIf myDocumentType = "CREDIT_NOTE" Then
+            ElseIf UCase(myDocumentType) = "CREDIT_NOTE" Then
                 myDocTypeSaphety = "C"
             Else
                 myDocTypeSaphety = "D"
