@@ -94,14 +94,16 @@ Public Module Principal
                 'USER ID 
                 AuxStr = "USER ID="
                 AuxPos = InStr(UCase(AuxConnStr), AuxStr)
-                PP.UserName = Mid(AuxConnStr,
+                PP.UserName = ""
+                If AuxPos > 0 Then PP.UserName = Mid(AuxConnStr,
                             AuxPos + Len(AuxStr),
                             InStr(Mid(AuxConnStr, AuxPos + Len(AuxStr)), ";") - 1)
 
                 'PASSWORD 
                 AuxStr = "PASSWORD="
                 AuxPos = InStr(UCase(AuxConnStr), AuxStr)
-                PP.Password = Mid(AuxConnStr,
+                PP.Password = ""
+                If AuxPos > 0 Then PP.Password = Mid(AuxConnStr,
                             AuxPos + Len(AuxStr),
                             InStr(Mid(AuxConnStr, AuxPos + Len(AuxStr)), ";") - 1)
 
@@ -128,14 +130,16 @@ Public Module Principal
                     'USER ID 
                     AuxStr = "USER ID="
                     AuxPos = InStr(UCase(AuxConnStr), AuxStr)
-                    PP.UserName = Mid(AuxConnStr,
+                    PP.UserName = ""
+                    If AuxPos > 0 Then PP.UserName = Mid(AuxConnStr,
                                 AuxPos + Len(AuxStr),
                                 InStr(Mid(AuxConnStr, AuxPos + Len(AuxStr)), ";") - 1)
 
                     'PASSWORD 
                     AuxStr = "PASSWORD="
                     AuxPos = InStr(UCase(AuxConnStr), AuxStr)
-                    PP.Password = Mid(AuxConnStr,
+                    PP.Password = ""
+                    If AuxPos > 0 Then PP.Password = Mid(AuxConnStr,
                                 AuxPos + Len(AuxStr),
                                 InStr(Mid(AuxConnStr, AuxPos + Len(AuxStr)), ";") - 1)
 
@@ -144,7 +148,11 @@ Public Module Principal
             'log.path 
             PP.LogPath = R.Get_RegistryValue(Win32.RegistryHive.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\Milevex.exe", "Path")
             ' An empty value name reads the key's default value.
-            If PP.LogPath = "" Then PP.LogPath = R.Get_RegistryValue(Win32.RegistryHive.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\Milevex.exe", "")
+            If PP.LogPath = "" Then
+                AuxStr = Replace(R.Get_RegistryValue(Win32.RegistryHive.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\Milevex.exe", ""), """", "")
+                ' The default value is the executable's full path, so only its folder is kept.
+                If AuxStr <> "" Then PP.LogPath = System.IO.Path.GetDirectoryName(AuxStr)
+            End If
             ' LogPath stays empty when neither value exists.
             If PP.LogPath <> "" Then PP.LogPath &= "\LOG\"
 
@@ -313,12 +321,13 @@ trata_erro:
                             myAux(myCounter).mySerie = Trim(tmpRS("serie"))
                             myAux(myCounter).myNrDoc = tmpRS("nrdoc")
                         Loop
-                        ClsSQL.SqlCloseConnection()
                     End If
                 End If
             End If
+            ClsSQL.SqlCloseConnection()
         Catch ex As Exception
             GetData = False
+            ClsSQL.SqlCloseConnection()
             Exit Function
         End Try
     End Function
@@ -407,17 +416,17 @@ trata_erro:
                             If myTipo = "F" Then
                                 If Val(myAux(0)) = 1 Then
                                     GetEmailContact = Trim(tmpRS("email"))
-                                    Exit Function
+                                    Exit Do
                                 End If
                             ElseIf myTipo = "C" Then
                                 If Val(myAux(2)) = 1 Then
                                     GetEmailContact = Trim(tmpRS("email"))
-                                    Exit Function
+                                    Exit Do
                                 End If
                             Else
                                 If Val(myAux(3)) = 1 Then
                                     GetEmailContact = Trim(tmpRS("email"))
-                                    Exit Function
+                                    Exit Do
                                 End If
                             End If
                         Loop
@@ -503,7 +512,11 @@ trata_erro:
                         ClsSQL.SqlCloseConnection()
                     End If
 
+                Else
+                    ClsSQL.SqlCloseConnection()
                 End If
+            Else
+                ClsSQL.SqlCloseConnection()
             End If
 
         Catch ex As Exception
