@@ -20,7 +20,7 @@ Partial Public Module Principal
         Dim myLoopBcc As Long
         Dim cSQL1 As New cSQL
         Dim myNext As Int64
-        Dim xData As Date
+        Dim xData As String
 
         ' Slot 0 stays empty. Addresses are stored from index 1, matching the source arrays, whose
         ' element 0 is never read.
@@ -151,6 +151,7 @@ Partial Public Module Principal
                             End If
                         End If
                     End While
+                    cSQL1.SqlCloseConnection()
                 End If
             End If
 
@@ -162,6 +163,7 @@ Partial Public Module Principal
                 If myNext > 0 Then
                     xData = System.DateTime.Today.ToString("yyyy-MM-dd")
 
+                    cSQL1.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                     'insere o novo contacto
                     mySQL = "insert into ENT(ID_ENT,NOME,MORADA,LOCALIDADE,CPOSTAL,TELEFONE1,TELEFONE2,FAX,CONTACTO,ID_T_ENT,EMAIL,EXTINTO,OBSERVA,EMAIL2,LOCALMORADA,DATAINSERCAO,DATAALTERACAO,WEBPAGE) values(" & myNext & ",'" & Replace(myContactos(ContC).Email, "'", "''") & "', '', '', '', '', '', '', '', 5, '" & Replace(myContactos(ContC).Email, "'", "''") & "', 0, '', '', '','" & xData & "','" & xData & "', '')"
                     cSQL1.JExecuteSQL(mySQL, True, False)
@@ -176,6 +178,7 @@ Partial Public Module Principal
                             M_Log.ProcessError("GravaToCcBcc Principal", 0, cSQL1.ErrorDescription, mySQL, True)
                         End If
                     End If
+                    cSQL1.SqlCloseConnection()
 
                 End If
             End If
@@ -188,8 +191,8 @@ Partial Public Module Principal
 
     ''' <summary>
     ''' Every selected item shares the same xIDEmail and xIDDET. Each one gets its own DOC id, file
-    ''' and R_DEMAIL row. An empty Catch means one failure, such as a non-mail item at the cast
-    ''' below, silently ends the loop, and earlier items keep their files and rows.
+    ''' and R_DEMAIL row. One failure, such as a non-mail item at the cast below, is logged and
+    ''' ends the loop, and earlier items keep their files and rows.
     ''' </summary>
     Public Sub SaveMessageAsMsg(xIDEmail As System.Int64, xIDDET As System.Int64, xData As Date)
 
@@ -273,6 +276,7 @@ Partial Public Module Principal
 
             Next
         Catch ex As Exception
+            M_Log.ProcessError("SaveMessageAsMsg Principal", 0, ex.Message, "", True)
         End Try
     End Sub
 
@@ -447,7 +451,7 @@ Partial Public Module Principal
             Next
 
         Catch ex As Exception
-
+            M_Log.ProcessError("SaveMessageAsMsg_Array Principal", 0, ex.Message, "", True)
         End Try
 
     End Sub
