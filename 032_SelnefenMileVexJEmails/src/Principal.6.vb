@@ -89,16 +89,16 @@ Partial Public Module Principal
 
                 tmpCode = "USER ID="
                 RCords = InStr(UCase(AuxConnStr), tmpCode)
-                ' The key must be present and its value must end with ";". Without the ";" the
-                ' length becomes -1, Mid raises, and the outer Catch makes the whole load return
-                ' False.
-                PP.UserName = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
+                ' A missing key leaves the value as it was. The value must end with ";". Without
+                ' the ";" the length becomes -1, Mid raises, and the outer Catch makes the whole
+                ' load return False.
+                If RCords > 0 Then PP.UserName = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
                 tmpCode = "PASSWORD="
                 RCords = InStr(UCase(AuxConnStr), tmpCode)
-                PP.Password = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
+                If RCords > 0 Then PP.Password = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
@@ -129,13 +129,13 @@ Partial Public Module Principal
 
                     tmpCode = "USER ID="
                     RCords = InStr(UCase(AuxConnStr), tmpCode)
-                    PP.UserName = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
+                    If RCords > 0 Then PP.UserName = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
 
                     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
                     tmpCode = "PASSWORD="
                     RCords = InStr(UCase(AuxConnStr), tmpCode)
-                    PP.Password = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
+                    If RCords > 0 Then PP.Password = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
 
                     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
