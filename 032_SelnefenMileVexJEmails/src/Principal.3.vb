@@ -137,7 +137,7 @@ UTILITARIOS_ERR:
 
         HTML2Txt = ""
         cTXT = ""
-        cTXT = Len(theHTML)
+        cTXT = Space(Len(theHTML))
 
         ' Empty input returns "" without calling JHTML2TXT.
         If theHTML <> "" Then
