@@ -348,19 +348,20 @@ Namespace Microsoft.Office.Interop.Outlook
             _list.Remove(item)
         End Sub
 
-        ''' <summary>The items that meet every "[Property] op 'value'" term joined by AND; dates compare as dates.</summary>
+        ''' <summary>The items that meet every "[Property] op 'value'" (or "value" in double quotes) term joined by AND; dates compare as dates.</summary>
         Public Function Restrict(Filter As String) As Items
             Dim result As New Items(_folder)
-            Dim terms = Text.RegularExpressions.Regex.Matches(Filter, "\[(\w+)\]\s*(<=|>=|<>|=|<|>)\s*'([^']*)'").Cast(Of Text.RegularExpressions.Match)()
+            Dim terms = Text.RegularExpressions.Regex.Matches(Filter, "\[(\w+)\]\s*(<=|>=|<>|=|<|>)\s*(?:'([^']*)'|""([^""]*)"")").Cast(Of Text.RegularExpressions.Match)()
             For Each it As OutlookItem In _list
                 Dim keep As Boolean = True
                 For Each t In terms
                     Dim v As Object = CallByName(it, t.Groups(1).Value, CallType.Get)
+                    Dim w As String = t.Groups(3).Value & t.Groups(4).Value
                     Dim c As Integer
                     If TypeOf v Is Date Then
-                        c = CDate(v).CompareTo(CDate(t.Groups(3).Value))
+                        c = CDate(v).CompareTo(CDate(w))
                     Else
-                        c = String.Compare(CStr(v), t.Groups(3).Value, StringComparison.OrdinalIgnoreCase)
+                        c = String.Compare(CStr(v), w, StringComparison.OrdinalIgnoreCase)
                     End If
                     Select Case t.Groups(2).Value
                         Case "=" : keep = c = 0
