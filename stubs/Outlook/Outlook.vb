@@ -580,6 +580,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Property MailingAddressStreet As String = ""
         Public Property MailingAddressCity As String = ""
         Public Property MailingAddressPostalCode As String = ""
+        Public Property BusinessFaxNumber As String = ""
         Public Property Email1Address As String = ""
         Public Property Email2Address As String = ""
 
