@@ -38,6 +38,7 @@ public class LoginTests
     {
         Assert.AreEqual(2701, Login().Go_ValidateLogin("rui", "segredo2"));
         Assert.AreEqual(0, Login().Go_ValidateLogin("rui", "outra"));
+        Assert.AreEqual(0, Login().Go_ValidateLogin("rui", null), "a check that fails lets no one in");
     }
 
     [Test]

@@ -312,6 +312,8 @@ Public Class OutlookAddInTests
         Dim search = Application.OpenForms.OfType(Of PribeTec.WinForm_Pesquisa1).Single()
         search.chkClientePc.SelectedIndex = 2
         CallMember(search, "chkClientePC_Click", search.chkClientePc, EventArgs.Empty)
+        search.txtPesquisa.Text = "C9999"
+        Handle(search, "cmdPesquisa_Click_1")
         search.txtPesquisa.Text = "C3001"
         Handle(search, "cmdPesquisa_Click_1")
         Dim rows = search.UltraGrid1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value) & "|" & CStr(r.Cells(2).Value)).ToArray()
