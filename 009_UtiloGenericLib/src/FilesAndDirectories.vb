@@ -125,7 +125,7 @@ Public Class FilesAndDirectories
                         Dim fName As String = IO.Path.GetFileName(plist(c))
                         If Not ProgBar Is Nothing Then ProgBar.Value = c + 1
                         If Not LabDesc Is Nothing Then LabDesc.text = fName
-                        If Not IO.File.Exists(SourcePath) AndAlso DateTime.Compare(IO.File.GetCreationTimeUtc(SourcePath), CDate(RefDate)) > 0 Then
+                        If Not IO.File.Exists(SourcePath) AndAlso DateTime.Compare(IO.File.GetCreationTimeUtc(plist(c)), CDate(RefDate)) < 0 Then
                             ' File.Move throws when the target exists, so any existing destination
                             ' file is deleted first.
                             If IO.File.Exists(DestinationPath & fName) Then IO.File.Delete(DestinationPath & fName)
