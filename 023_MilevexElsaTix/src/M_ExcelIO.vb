@@ -127,39 +127,39 @@ Module M_ExcelIO
                     Next
                     ' The end column letter comes from the column count: 3 columns gives Chr(67),
                     ' "C". A single letter covers at most 26 columns.
-                    xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j + l_c))).Borders.LineStyle = 1
+                    xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j + l_c))).Borders.LineStyle = 1
                     ' Even data rows get the second fill colour, which gives the zebra pattern.
                     ' Odd rows keep only their borders.
                     If l_c Mod 2 = 0 Then
-                        xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j + l_c))).Interior.ColorIndex = 36
+                        xlsSheet.Range("A" & Trim(Str(l_j + l_c)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j + l_c))).Interior.ColorIndex = 36
                     End If
                     Application.DoEvents()
                 Next
 
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Interior.ColorIndex = 33
                 ' Linha dos Dados
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Interior.ColorIndex = 33
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Font.Bold = True
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Font.Bold = True
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.LineStyle = 1
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.Weight = 2
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.LineStyle = 1
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.Weight = 2
                 ' Dados
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_rDados))).Font.Name = "Courier New"
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_rDados))).Font.Size = 9
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_rDados))).Font.Name = "Courier New"
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_rDados))).Font.Size = 9
                 ' Linha do Titulo
-                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_j)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Interior.ColorIndex = 33
                 ' Header
                 xlsSheet.Range("A" & Trim(Str(l_j))).AutoFilter(Field:=1)
 
                 ' Cores ------------------------------------------------------------------------
                 ' Linha do Rodape
                 l_rDados = l_rDados + 1
-                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_rDados))).Interior.ColorIndex = 33
+                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_rDados))).Interior.ColorIndex = 33
                 ' Linha do Rodape
-                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.LineStyle = 1
-                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & Chr(65 + l_nrColunas - 1) & Trim(Str(l_j))).Borders.Weight = 2
+                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.LineStyle = 1
+                xlsSheet.Range("A" & Trim(Str(l_rDados)) & ":" & ColumnLetter(l_nrColunas) & Trim(Str(l_j))).Borders.Weight = 2
                 ' Produzido por MileVex
                 xlsSheet.Cells(l_rDados + 2, 1) = "Produzido por MileVex"
                 ' Autofits
