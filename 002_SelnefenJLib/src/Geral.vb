@@ -43,7 +43,6 @@ Public Class Web
             ' result is False.
             bOK = True
 
-            oWebResponse.Close()
             oStreamReader.Close()
 
         Catch ex As Exception
@@ -125,7 +124,6 @@ Public Class Registry
             If Not oRegKey Is Nothing Then
                 oRegKey.DeleteValue(Name)
                 bOK = True
-                oRegKey.Close()
             End If
 
         Catch ex As Exception

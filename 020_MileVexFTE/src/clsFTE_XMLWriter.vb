@@ -87,7 +87,6 @@ Public Class clsFTE_XMLWriter
 
             writer.WriteEndDocument()
             writer.Flush()
-            writer.Close()
 
             ' Reached only when no exception escaped this method. The CIUS_PT_ helpers other than
             ' CIUS_PT_InitialCustomization catch and log their own exceptions, so an error inside
@@ -163,7 +162,6 @@ Public Class clsFTE_XMLWriter
 
             writer.WriteEndDocument()
             writer.Flush()
-            writer.Close()
 
             success = True
         Catch e As Exception
@@ -230,7 +228,6 @@ Public Class clsFTE_XMLWriter
 
             writer.WriteEndDocument()
             writer.Flush()
-            writer.Close()
 
             success = True
         Catch e As Exception

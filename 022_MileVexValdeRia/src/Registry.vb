@@ -40,8 +40,6 @@ Public Class Registry
 
                 oReg.SetValue(Name, Valor)
                 RetVal = True
-
-                oReg.Close()
             End If
 
         Catch ex As Exception
@@ -75,8 +73,6 @@ Public Class Registry
 
                 oReg.DeleteValue(Name)
                 RetVal = True
-
-                oReg.Close()
             End If
 
         Catch ex As Exception

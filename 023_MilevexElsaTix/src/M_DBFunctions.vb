@@ -298,7 +298,6 @@ Module M_DBFunctions
                 Loop
 
                 jdbDB.JEndExecuteSQL(jdrDB)
-                jdbDB.SqlCloseConnection()
 
                 ' The function returns True only when the query ran. It returns False on a query
                 ' error or an exception.

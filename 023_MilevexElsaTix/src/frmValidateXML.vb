@@ -68,11 +68,6 @@ Public Class frmValidateXML
             ' lands in the Catch.
             xdoc.Load(vr)
 
-
-            tr.Close()
-            vr.Close()
-
-
         Catch excep As Exception
             MsgBox("Erro (ValidateIt) : " & excep.ToString, MsgBoxStyle.Critical, "Atenção")
             AuxStrXMLvsXSDValidation = AuxStrXMLvsXSDValidation & vbCrLf & excep.Message
