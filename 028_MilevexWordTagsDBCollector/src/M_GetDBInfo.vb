@@ -1513,11 +1513,7 @@ Module M_GetDBInfo
                                                 ' Only the text "0", FALSE or FALSO keeps Falso. Any
                                                 ' other non-null value, empty text included, gives
                                                 ' Verdadeiro.
-                                                If (UCase(Get_StringCifra(ResOriginal.Item(IntC))) <> "0" And _
-                                                    UCase(Get_StringCifra(ResOriginal.Item(IntC))) <> "FALSE" And _
-                                                    UCase(Get_StringCifra(ResOriginal.Item(IntC))) <> "FALSO") Or _
-                                                    UCase(Get_StringCifra(ResOriginal.Item(IntC))) = "TRUE" Or _
-                                                    UCase(Get_StringCifra(ResOriginal.Item(IntC))) = "VERDADEIRO" Then
+                                                If Array.IndexOf({"0", "FALSE", "FALSO"}, UCase(Get_StringCifra(ResOriginal.Item(IntC)))) < 0 Then
 
                                                     ListaTags2Replce(CountA).Info2Replace = "Verdadeiro"
                                                 End If
