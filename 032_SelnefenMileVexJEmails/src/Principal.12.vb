@@ -210,7 +210,7 @@ Partial Module Principal
         CheckRulesOnEntrance = False
 
         Dim tmpStringItem As String
-        Dim myResultRS As SqlDataReader
+        Dim myResultRS As SqlDataReader = Nothing
 
         Try
             tmpStringItem = "select VALOR_REGRAJEMAILS from DEF_MILEVEXEMAILS where NR_REGRAJEMAILS=1" & _
@@ -241,6 +241,10 @@ Partial Module Principal
 
         Catch ex As Exception
             CheckRulesOnEntrance = False
+        Finally
+            If Not IsNothing(myResultRS) Then
+                ClsSQL.JEndExecuteSQL(myResultRS)
+            End If
         End Try
 
 
@@ -298,6 +302,13 @@ Partial Module Principal
             ' An exception partway through the loop returns False, but any ids already stored stay
             ' in the array.
             CheckRulesOnExit = False
+        Finally
+            If Not IsNothing(ClsSQL) Then
+                If Not IsNothing(tmpRS) Then
+                    ClsSQL.JEndExecuteSQL(tmpRS)
+                End If
+                ClsSQL.SqlCloseConnection()
+            End If
         End Try
 
 
