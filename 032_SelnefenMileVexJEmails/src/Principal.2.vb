@@ -8,7 +8,7 @@ Partial Module Principal
     '-----------------------------------
     Public Function CarregaTarefas(ByRef myCmb As ComboBox, ByVal myIdPasta As Integer, ByVal OrderBy As Integer) As Boolean
         Dim cdb As New cSQL
-        CarregaTarefas = True
+        CarregaTarefas = False
         myCmb.Items.Clear()
         tmpRS = Nothing
         Try
@@ -263,8 +263,8 @@ Partial Module Principal
                     cdb.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                     mySQL = ""
                     ' Empty addresses are never inserted.
-                    If myIndicaEndereco <> "" Then
-                        mySQL = "INSERT INTO R_CONTACTOSEMAILS(ID_EMAIL,EMAIL,ID_TIPO) values(" & myIdEmail & ",'" & Replace(myIndicaEndereco, "'", "''") & "'," & myTipo & ")"
+                    If Trim(myIndicaEndereco) <> "" Then
+                        mySQL = "INSERT INTO R_CONTACTOSEMAILS(ID_EMAIL,EMAIL,ID_TIPO) values(" & myIdEmail & ",'" & Replace(Trim(myIndicaEndereco), "'", "''") & "'," & myTipo & ")"
                         cdb.JExecuteSQL(mySQL, True, False)
                         If cdb.ErrorDescription <> "" Then
                             M_Log.ProcessError("GravaDeParaCcBcc Principal", 0, cdb.ErrorDescription, mySQL, True)
