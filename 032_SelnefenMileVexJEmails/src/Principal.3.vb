@@ -247,6 +247,7 @@ UTILITARIOS_ERR:
 
                 If mySQL.ErrorDescription <> "" Then
                     M_Log.ProcessError("GravarDET Principal", 0, mySQL.ErrorDescription, SqlStr, True)
+                    retID = 0
                 End If
             End If
             mySQL.SqlCloseConnection()
@@ -260,6 +261,7 @@ UTILITARIOS_ERR:
                 ' Truncated to 252 characters before Cifrar; shorter text is kept whole.
                 theDES = Left(theDES, 252)
                 mySQL.JExecuteSQL(SqlStr, "DET", "DES", Cifrar(Trim(theDES), False))
+                mySQL.SqlCloseConnection()
 
             End If
 
@@ -268,8 +270,8 @@ UTILITARIOS_ERR:
             M_Log.ProcessError("GravarDET Principal", 0, ex.Message, ex.ToString, True)
 
         Finally
-            ' Set in Finally, so the caller gets the ID even when the INSERT only logged an error
-            ' or an exception came after the ID was taken. 0 means no ID was assigned.
+            ' Set in Finally, so the caller gets the ID even when an exception came after the ID
+            ' was taken. 0 means no ID was assigned or the INSERT reported an error.
             GravarDET = retID
             mySQL = Nothing
             tmpRS = Nothing
