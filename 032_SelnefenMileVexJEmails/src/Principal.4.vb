@@ -374,9 +374,10 @@ Err_Trap:
 
             i1 = 0
             myStr = ""
+            Dim strTodosAttendees As String = strAttendees
 
-            ' Each address before a ";" is added, resolved and sent on its own; the rest of the
-            ' string is kept for the next pass.
+            ' Each address before a ";" is added and resolved, and the assignment is sent once
+            ' with the last one; the rest of the string is kept for the next pass.
             For i = 1 To Len(strAttendees)
 
                 i1 = 0
@@ -389,9 +390,6 @@ Err_Trap:
 
                     myItem.Assign.Recipients.Add(myStr)
                     myItem.Assign.Recipients.ResolveAll()
-
-                    myItem.Assign.Save()
-                    myItem.Assign.Send()
                 Else
                     myStr = strAttendees
                     myItem.Assign.Recipients.Add(myStr)
@@ -408,6 +406,8 @@ Err_Trap:
                 Info2Show = Len(strAttendees)
                 i = 1
             Next
+
+            strAttendees = strTodosAttendees
 
 
         End If
