@@ -65,10 +65,6 @@ Partial Public Module Principal
 
                     End If
 
-                    Appointment1.Save()
-                    Appointment1.Send()
-                    Appointment1.Display(False)
-
                     myMails = Mid(myMails, myPos + 1)
                     myLen = Len(myMails)
                     ' i is set back to 1 on every pass, so the For bound never ends this loop. It
@@ -120,7 +116,11 @@ Partial Public Module Principal
             myJSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
 
             ' Only the two year numbers are built into the text. Rows come back ordered by DATA.
-            mySQL = "SELECT * FROM J_FERIADOS WHERE (DATA LIKE '" & Year(Now) & "%') OR (DATA LIKE '" & Year(Now) + 1 & "%') ORDER BY DATA"
+            If Val(myJGR.Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\Selnefen\Milevex\", "MilevexEmails_" & (Year(Now) - 1) & "/" & Year(Now))) = 1 Then
+                mySQL = "SELECT * FROM J_FERIADOS WHERE (DATA LIKE '" & Year(Now) + 1 & "%') ORDER BY DATA"
+            Else
+                mySQL = "SELECT * FROM J_FERIADOS WHERE (DATA LIKE '" & Year(Now) & "%') OR (DATA LIKE '" & Year(Now) + 1 & "%') ORDER BY DATA"
+            End If
 
             tmpRS = myJSQL.JExecuteSQL(mySQL, True, False)
             If Not IsNothing(tmpRS) Then
@@ -204,6 +204,7 @@ Partial Public Module Principal
         Dim oContact As Object = Nothing
         Dim myContactos As Object = Nothing
         Dim j As Integer = 0
+        Dim n As Integer = 0
         ReDim myTmpContactos(0)
 
         Try
@@ -222,9 +223,12 @@ Partial Public Module Principal
 
                 oContact = myContactos.Item(i)
 
-                ReDim Preserve myTmpContactos(i)
+                If oContact.Class <> 40 Then Continue For
 
-                With myTmpContactos(i)
+                n += 1
+                ReDim Preserve myTmpContactos(n)
+
+                With myTmpContactos(n)
                     .myFileAs = (oContact.FileAs)
                     .myFirstName = (oContact.FirstName)
                     .myLastName = (oContact.LastName)
