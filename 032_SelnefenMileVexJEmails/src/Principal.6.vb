@@ -202,7 +202,7 @@ Partial Public Module Principal
                     "from   emails WITH (NOLOCK)  " & _
                             "inner join utiliza on Emails.id_utiliza = utiliza.id_utiliza  " & _
                             "INNER JOIN DET ON EMAILS.ID_DET=DET.ID_DET " & _
-                    "where  EMAILS.TDATA='" & Replace(myDate, "'", "''") & "' AND  (EMAILS.DE_ENDERECO = '" & Trim(PreparaSQLString(SenderEmailAddress)) & "') or (EMAILS.DE_ENDERECO = '')"
+                    "where  EMAILS.TDATA='" & Replace(myDate, "'", "''") & "' AND  ((EMAILS.DE_ENDERECO = '" & Trim(PreparaSQLString(SenderEmailAddress)) & "') or (EMAILS.DE_ENDERECO = ''))"
 
 
             tmpRS = cSQL.JExecuteSQL(SQLStr, True, False)
@@ -220,7 +220,7 @@ Partial Public Module Principal
                                 ' A second connection is used because tmpRS still holds the first
                                 ' one open while it is being read. A SqlDataReader keeps its
                                 ' connection busy until it is closed.
-                                cSQL2.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, False)
+                                cSQL2.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                                 xSQLString = "SElect PASTAS.NUMERO AS PASTA_NUMERO, PASTAS.DES AS PASTA_DES, CLIENTES.NUMERO as CLI_NUMERO, PESSOAS.NOME AS CLI_NOME from DET WITH (NOLOCK) inner JOIN tarefas  on det.id_det = tarefas.id_det INNER JOIN pastas  on tarefas.id_pasta = pastas.id_pasta INNER JOIN clientes  on pastas.id_cliente = clientes.id_cliente  INNER JOIN PESSOAS  ON CLIENTES.ID_PESSOA=PESSOAS.ID_PESSOA  where (det.id_det =" & tmpRS("EMAILS_IDDET") & ")"
                                 Dim tmpRS2 As SqlClient.SqlDataReader
                                 tmpRS2 = cSQL2.JExecuteSQL(xSQLString, True, False)
@@ -242,7 +242,7 @@ Partial Public Module Principal
                             Else
                                 ' PROCESSO
 
-                                cSQL2.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, False)
+                                cSQL2.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
                                 xSQLString = "SELECT [PROC].NUMERO AS PROC_NUMERO, [PROC].DES AS PROC_DES, CLIENTES.NUMERO as CLI_NUMERO, PESSOAS.NOME AS CLI_NOME from DET WITH (NOLOCK) INNER JOIN ACTOS WITH (NOLOCK)  on det.id_det = ACTOS.id_det INNER JOIN [PROC] ON ACTOS.ID_PROC=[PROC].ID_PROC INNER JOIN PASTAS ON [PROC].ID_PASTA=PASTAS.ID_PASTA INNER JOIN clientes  on pastas.id_cliente = clientes.id_cliente INNER JOIN PESSOAS  ON CLIENTES.ID_PESSOA=PESSOAS.ID_PESSOA  where (det.id_det =" & tmpRS("EMAILS_IDDET") & ")"
                                 Dim tmpRS2 As SqlDataReader
                                 tmpRS2 = cSQL2.JExecuteSQL(xSQLString, True, False)
