@@ -28,7 +28,7 @@ Partial Public Module Principal
             Dim myMsgErro As String
 
             ' Both blocks can run for one message. When both ids are positive, the folder block
-            ' runs second and its DetalheID is the one used from here on.
+            ' runs second and its DetalheID, when it finds or creates one, is the one used from here on.
             If myIDPROC > 0 Then
                 '' --- TAG - Cria Diligência ---
                 If FoundEmail(myDataEmail, myAuxSubject, "") = False Then
@@ -64,7 +64,7 @@ Partial Public Module Principal
             If myIDPASTA > 0 Then
                 '' --- TAG - Cria Diligência ---
                 If FoundEmail(myDataEmail, myAuxSubject, "") = False Then
-                    DetalheID = 0
+                    Dim DetalheProc As Long = DetalheID
                     If myTagCriaDiligencia = 1 Then
                         ' The fourth argument is True here and False in the process block above.
                         DetalheID = Grava_EmailClassificado(myIDPASTA, myAuxSubject, myDataEmail, True, 0, 0, 0)
@@ -87,6 +87,7 @@ Partial Public Module Principal
                             ProcessError("NewTrata_ReceberEmail_Folder", 0, myMsgErro, " ", True)
                         End If
                     End If
+                    If DetalheID <= 0 Then DetalheID = DetalheProc
                 End If
 
             End If
