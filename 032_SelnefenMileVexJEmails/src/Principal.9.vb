@@ -15,6 +15,7 @@ Partial Public Module Principal
 
         Dim myReader1 As SqlDataReader = Nothing
         Dim myLog As String
+        Dim myEncontrou As Boolean = False
 
         Try
 
@@ -100,6 +101,7 @@ Partial Public Module Principal
                                     'Limpa Variável de Log de Erro
                                     myLog = ""
                                     myLog = "IDPROC=" & CStr(myIDPROC)
+                                    myEncontrou = True
                                     M_Log.ProcessError("NewTrata_ReceberEmail_Folder", 0, myLog, " ", True)
 
                                     myCSQL.JEndExecuteSQL(myReader1)
@@ -118,6 +120,7 @@ Partial Public Module Principal
                                     'Limpa Variável de Log de Erro
                                     myLog = ""
                                     myLog = "IDPASTA=" & CStr(myIDPASTA)
+                                    myEncontrou = True
                                     M_Log.ProcessError("NewTrata_ReceberEmail_Folder", 0, myLog, " ", True)
 
                                     myCSQL.JEndExecuteSQL(myReader1)
@@ -129,6 +132,8 @@ Partial Public Module Principal
 
                             myCSQL.JEndExecuteSQL(myReader1)
                             myCSQL.SqlCloseConnection()
+
+                            If myEncontrou Then Exit For
 
                         End If
 
