@@ -453,13 +453,14 @@ Partial Public Module Principal
             ClsSQL.SetSQLServer(PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity)
             mySQL = ""
 
-            ' With the setting on, IDPARENT and CONTENCIOSO do not filter the list. Only clients
+            ' With the setting on, IDPARENT and CONTENCIOSO filter the list as well. Only clients
             ' with at least one folder that are not in HISTORIC are returned.
             If Server_106 = True Then
                 mySQL = "SELECT DISTINCT CLIENTES.ID_CLIENTE AS CLI_IDCLIENTE, NOME, CLIENTES.NUMERO AS CLI_NUMERO " & _
                     "FROM CLIENTES WITH (NOLOCK) INNER JOIN PESSOAS (NOLOCK) ON CLIENTES.ID_PESSOA=PESSOAS.ID_PESSOA " & _
                     "INNER JOIN PASTAS ON CLIENTES.ID_CLIENTE=PASTAS.ID_CLIENTE " & _
-                    "WHERE CLIENTES.ID_CLIENTE NOT IN (SELECT ID_CLIENTE FROM HISTORIC WHERE ID_CLIENTE>0)"
+                    "WHERE CLIENTES.ID_CLIENTE NOT IN (SELECT ID_CLIENTE FROM HISTORIC WHERE ID_CLIENTE>0)" & _
+                    " AND (CLIENTES.CONTENCIOSO = " & CStr(CONTENCIOSO) & ") AND (CLIENTES.ID_PARENT = " & CStr(IDPARENT) & ")"
             Else
                 mySQL = "SELECT DISTINCT CLIENTES.ID_CLIENTE AS CLI_IDCLIENTE,CLIENTES.NUMERO AS CLI_NUMERO, NOME, " & _
                         "CLIENTES.ID_BLOQUE AS CLI_IDBLOQUE, CLIENTES.ID_ADV " & _
