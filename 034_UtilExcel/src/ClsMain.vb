@@ -177,8 +177,8 @@ Public Class ClsMain
             Else
                 MsgBox("Caminho do Ficheiro não definido!", MsgBoxStyle.Critical, "Atenção")
             End If
-            ' Close is reached only when no exception is thrown. On the exception path only the
-            ' reference below is cleared.
+            ' Close is reached only when no exception is thrown. On the exception path the window
+            ' is disposed below.
             f.Close()
             Me.Finalize()
 
@@ -186,6 +186,7 @@ Public Class ClsMain
             ' usar a rotina de erro
             ProcessError(ex.ToString)
         Finally
+            If f IsNot Nothing Then f.Dispose()
             f = Nothing
         End Try
         Return XlsMainAct
@@ -228,6 +229,7 @@ Public Class ClsMain
             ' usar a rotina de erro
             ProcessError(ex.ToString)
         Finally
+            If f IsNot Nothing Then f.Dispose()
             f = Nothing
         End Try
         Return XlsMainAct
