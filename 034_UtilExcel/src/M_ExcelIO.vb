@@ -91,7 +91,7 @@ Module M_ExcelIO
         Try
             ' UBound of 0 means there are no sheets to export. The function then returns ""
             ' without starting Excel.
-            If UBound(TheArray) Then
+            If UBound(TheArray) > 0 Then
 
                 ' The thread culture is set to en-US for the whole automation session. Keeping
                 ' oldRegion set is what lets the Finally block restore it, including on error or
@@ -116,7 +116,7 @@ Module M_ExcelIO
                         ' exist yet.
                         objExcel_SheetBook = objExcel_WorkBook.Worksheets.Item(i + 1)
                     Else
-                        objExcel_SheetBook = objExcel_WorkBook.Worksheets.Add
+                        objExcel_SheetBook = objExcel_WorkBook.Worksheets.Add(After:=objExcel_WorkBook.Worksheets(objExcel_WorkBook.Worksheets.Count))
                     End If
 
                     'Set the worksheet name
@@ -560,7 +560,7 @@ Module M_ExcelIO
                             IsNumeric_Result = False
 
                             ' Same text-forcing rule applied to each grid cell value.
-                            If (IsNumeric(Trim(DataGridV.Rows(z - 1).Cells(y - 1).Value)) And Len(Trim(DataGridV.Rows(z - 1).Cells(y - 1).Value)) > 11) Or (InStr(1, DataGridV.Rows(z - 1).Cells(y - 1).Value, Chr(13)) > 0 Or InStr(1, DataGridV.Rows(z - 1).Cells(y - 1).Value, Chr(10))) Then
+                            If (IsNumeric(Trim(Convert.ToString(DataGridV.Rows(z - 1).Cells(y - 1).Value))) And Len(Trim(Convert.ToString(DataGridV.Rows(z - 1).Cells(y - 1).Value))) > 11) Or (InStr(1, Convert.ToString(DataGridV.Rows(z - 1).Cells(y - 1).Value), Chr(13)) > 0 Or InStr(1, Convert.ToString(DataGridV.Rows(z - 1).Cells(y - 1).Value), Chr(10))) Then
                                 IsNumeric_Result = True
                             End If
 

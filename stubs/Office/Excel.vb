@@ -63,7 +63,7 @@ Namespace Microsoft.Office.Interop.Excel
             Using fs As New Global.System.IO.FileStream(CStr(fileName), Global.System.IO.FileMode.Open, Global.System.IO.FileAccess.Read)
                 Dim book As IWorkbook = WorkbookFactory.Create(fs)
                 For i As Integer = 0 To book.NumberOfSheets - 1
-                    Dim ws As Worksheet = wb.Worksheets.Add()
+                    Dim ws As Worksheet = wb.Worksheets.Add(If(i = 0, Nothing, wb.Worksheets(i)))
                     ws.Name = book.GetSheetAt(i).SheetName
                     For Each r As IRow In book.GetSheetAt(i)
                         For Each cell As ICell In r.Cells
@@ -154,9 +154,10 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public Function Add() As Worksheet
+        ''' <summary>A new sheet after After or, as Excel does without it, before the active sheet (the first).</summary>
+        Public Function Add(Optional After As Object = Nothing) As Worksheet
             Dim ws As New Worksheet("Folha" & (_sheets.Count + 1))
-            _sheets.Add(ws)
+            _sheets.Insert(If(After Is Nothing, 0, _sheets.IndexOf(DirectCast(After, Worksheet)) + 1), ws)
             Return ws
         End Function
 
