@@ -82,6 +82,7 @@ Public Class ClsMain
                 fMain.txtLog.Text = sSTR & vbTab & ul_PrefStrLog & vbTab & ul_StrLog & vbNewLine
                 ' The caller is blocked until the window is closed.
                 fMain.ShowDialog()
+                fMain.Dispose()
             End If
         Catch ex As Exception
             MsgBox("Erro : " & ex.ToString, vbCritical, "Atenção")
