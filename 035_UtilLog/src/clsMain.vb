@@ -4,6 +4,8 @@ Public Class clsMain
 
 #Region "---PROP"
 
+    Private pv_AutoFileName As String = ""
+
     ''' <summary>
     ''' Values are written as numbers into the TipoLog column, so renumbering changes the meaning of
     ''' existing logs.
@@ -136,8 +138,9 @@ Public Class clsMain
     Public Sub New()
         Try
             pv_FilePath = My.Application.Info.DirectoryPath & "\LOG\"
-            ' The name is fixed when the object is created, not at each write.
+            ' The default name follows the current date at each write unless a name is set.
             pv_FileName = Format(Now, "yyyyMMdd") & ".log"
+            pv_AutoFileName = pv_FileName
             pv_AppName = ""
             pv_AppVersion = ""
             pv_logType = eLogtype.Indefinido
@@ -157,6 +160,10 @@ Public Class clsMain
 
         Dim frm As frmLogInfo
         Try
+            If pv_FileName = pv_AutoFileName Then
+                pv_FileName = Format(Now, "yyyyMMdd") & ".log"
+                pv_AutoFileName = pv_FileName
+            End If
             Dim DateAndHourOfLogBFile As String = ""
             DateAndHourOfLogBFile = ""
             ' Builds year.month.day hour:minute:second, each part zero-padded, so month 3 becomes
@@ -224,10 +231,12 @@ Public Class clsMain
                 ' until then.
                 frm.ShowDialog()
             End If
+            Go_ProcessLog = True
 
         Catch ex As Exception
 
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             frm = Nothing
         End Try
     End Function
