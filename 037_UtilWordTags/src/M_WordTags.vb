@@ -150,6 +150,7 @@ TrataErr:
         Dim iHead As Integer
 
         Dim TagsCounter As Integer = 0
+        Dim ReplaceOk As Boolean = True
 
         ' Finally quits Word and clears WordApp, so each call normally starts a new instance here.
         Check_Set_WordApp()
@@ -169,14 +170,14 @@ TrataErr:
             Application.DoEvents()
 
             ' Item(1) relies on the freshly opened file being the only open document.
-            Go_FindAndReplaceAll(WordFiles.Item(1).Range, ListaInfo2Replce, TagsCounter)
+            ReplaceOk = Go_FindAndReplaceAll(WordFiles.Item(1).Range, ListaInfo2Replce, TagsCounter) And ReplaceOk
 
 
             ' The document Range covers only the main text story. Text in floating shapes has to
             ' be searched through each shape's TextFrame.
             For iShape = 1 To WordFiles.Item(1).Shapes.Count
                 If WordFiles.Item(1).Shapes.Item(iShape).TextFrame.HasText Then
-                    Go_FindAndReplaceAll(WordFiles.Item(1).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter)
+                    ReplaceOk = Go_FindAndReplaceAll(WordFiles.Item(1).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter) And ReplaceOk
                 End If
                 Application.DoEvents()
                 If AbortReplacer Then
@@ -188,7 +189,7 @@ TrataErr:
             For ISec = 1 To WordFiles.Item(1).Sections.Count
                 ' Header and footer indexes 1 to 3 are primary, first page and even pages.
                 For iHead = 1 To 3
-                    Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Range, ListaInfo2Replce, TagsCounter)
+                    ReplaceOk = Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Range, ListaInfo2Replce, TagsCounter) And ReplaceOk
                     Application.DoEvents()
                     If AbortReplacer Then
                         Go_ReplaceWordTagsInDoc = 0
@@ -206,7 +207,7 @@ TrataErr:
                 For iHead = 1 To 3
                     For iShape = 1 To WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Count
                         If WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Item(iShape).TextFrame.HasText Then
-                            Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter)
+                            ReplaceOk = Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter) And ReplaceOk
                         End If
                         Application.DoEvents()
                         If AbortReplacer Then
@@ -229,7 +230,7 @@ TrataErr:
 
             For ISec = 1 To WordFiles.Item(1).Sections.Count
                 For iHead = 1 To 3
-                    Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Range, ListaInfo2Replce, TagsCounter)
+                    ReplaceOk = Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Range, ListaInfo2Replce, TagsCounter) And ReplaceOk
                     Application.DoEvents()
                     If AbortReplacer Then
                         Go_ReplaceWordTagsInDoc = 0
@@ -247,7 +248,7 @@ TrataErr:
                 For iHead = 1 To 3
                     For iShape = 1 To WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Count
                         If WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Item(iShape).TextFrame.HasText Then
-                            Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter)
+                            ReplaceOk = Go_FindAndReplaceAll(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter) And ReplaceOk
                         End If
                         Application.DoEvents()
                         If AbortReplacer Then
@@ -270,6 +271,9 @@ TrataErr:
 
             ' Any abort exits before this point. Finally then closes the document without saving,
             ' so the file on disk stays untouched.
+            If Not ReplaceOk Then
+                Exit Function
+            End If
             WordFiles.Save()
 
             Go_ReplaceWordTagsInDoc = TagsCounter
