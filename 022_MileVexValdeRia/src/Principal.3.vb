@@ -276,7 +276,10 @@ ErrHandler:
                       Trim(Str(theDATAHORA)) &
                       ", 0)"
                 oSQL.JExecuteSQL(SQL, 0)
-                If oSQL.ErrorDescription <> "" Then ProcessError("GravarDET Principal", 0, oSQL.ErrorDescription, SQL, True, "")
+                If oSQL.ErrorDescription <> "" Then
+                    ProcessError("GravarDET Principal", 0, oSQL.ErrorDescription, SQL, True, "")
+                    IDDET = 0
+                End If
             End If
 
             oSQL.SqlCloseConnection()
@@ -303,8 +306,8 @@ ErrHandler:
         Catch ex As Exception
             ProcessError("GravarDET Principal", 0, ex.Message, ex.ToString, True, Trim(GetLoginUtilizador))
         Finally
-            ' The ID is returned even when a step failed, so a nonzero result does not prove the
-            ' row was written. It is 0 only if no ID was passed in and none was obtained.
+            ' The ID is returned even when a later step failed. It is 0 if no ID was passed in and
+            ' none was obtained, or if the INSERT reported an error.
             GravarDET = IDDET
             oSQL = Nothing
         End Try
