@@ -21,7 +21,7 @@ Partial Public Module Principal
         Dim myItems As Object = Nothing
         Dim myICount As Integer = 0
         ' Resets the shared list. Index 0 is never filled, so entries run from 1 to the upper
-        ' bound and match the Outlook item index.
+        ' bound.
         ReDim myTmpContactos(0)
 
         Try
@@ -33,14 +33,16 @@ Partial Public Module Principal
                 Exit Sub
             End If
 
-            ' Outlook collections are 1-based. Properties are read late-bound, so an item lacking
-            ' one of them throws, the loop stops, and the array keeps the contacts added before
-            ' it.
+            ' Outlook collections are 1-based. Items that are not contacts (Class 40), such as
+            ' distribution lists, are skipped, so the array holds the contacts only.
+            Dim n As Integer = 0
             For ix As Integer = 1 To myICount
                 i = myItems.Item(ix)
+                If i.Class <> 40 Then Continue For
 
-                ReDim Preserve myTmpContactos(ix)
-                With myTmpContactos(ix)
+                n += 1
+                ReDim Preserve myTmpContactos(n)
+                With myTmpContactos(n)
                     .myFileAs = i.FileAs
                     .myFirstName = i.FirstName
                     .myLastName = i.LastName

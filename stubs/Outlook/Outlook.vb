@@ -407,6 +407,13 @@ Namespace Microsoft.Office.Interop.Outlook
         Public MustOverride ReadOnly Property MessageClass As String
         Protected MustOverride ReadOnly Property DefaultFolder As OlDefaultFolders
 
+        ''' <summary>The item's OlObjectClass: 40 a contact, 43 a mail, 26 an appointment, 48 a task.</summary>
+        Public ReadOnly Property [Class] As Integer
+            Get
+                Return If(TypeOf Me Is ContactItem, 40, If(TypeOf Me Is MailItem, 43, If(TypeOf Me Is AppointmentItem, 26, 48)))
+            End Get
+        End Property
+
         Public Sub Save()
             If Parent Is Nothing Then Application.Session.GetDefaultFolder(DefaultFolder).Items.Add(Me)
         End Sub
