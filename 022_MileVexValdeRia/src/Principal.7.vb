@@ -54,12 +54,12 @@ Partial Public Module Principal
                 End If
             End If
 
-            ' Both blocks may run; when both ids are set, the folder's id replaces the case's in
-            ' myId_Det for every later step.
+            ' Both blocks may run; when both ids are set, the folder's id, when it finds or creates
+            ' one, replaces the case's in myId_Det for every later step.
             If myIDPASTA > 0 Then
                 'regista processo email(id_PASTA)
                 If FoundEmail(myDataEmail, myAuxSubject, "") = False Then
-                    myId_Det = 0
+                    Dim myId_DetProc As Long = myId_Det
 
                     If myTagCriaDiligencia = 1 Then
                         'cria tarefa
@@ -81,6 +81,7 @@ Partial Public Module Principal
                             Call ProcessError("NewTrata_ReceberEmail_Folder", 0, _tag, " ", True, Trim(GetLoginUtilizador))
                         End If
                     End If
+                    If myId_Det <= 0 Then myId_Det = myId_DetProc
                 End If
             End If
 
