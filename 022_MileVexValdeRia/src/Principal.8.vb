@@ -114,6 +114,9 @@ Partial Public Module Principal
                                 End If
                                 ClsSQL.JEndExecuteSQL(myreader)
                                 ClsSQL.SqlCloseConnection()
+                                ' The first word that finds a case or folder decides; later words
+                                ' do not replace it.
+                                If myIDPROC > 0 Or myIDPASTA > 0 Then Exit For
                             End If
                         Else
 
