@@ -44,10 +44,11 @@ Public Module M_Log
             Dim tmpLogHour As String = ""
 
             ' Each entry is stamped as yyyy.MM.dd HH.mm.ss, then " - " and the text.
-            tmpLogHour = tmpLogHour & Format(Today.Year, "0000") & "."
-            tmpLogHour = tmpLogHour & Format(Today.Month, "00") & "."
-            tmpLogHour = tmpLogHour & Format(Today.Day, "00") & " "
-            tmpLogHour = tmpLogHour & Format(Now.Hour, "00") & "." & Format(Now.Minute, "00") & "." & Format(Now.Second, "00")
+            Dim dNow As Date = Now
+            tmpLogHour = tmpLogHour & Format(dNow.Year, "0000") & "."
+            tmpLogHour = tmpLogHour & Format(dNow.Month, "00") & "."
+            tmpLogHour = tmpLogHour & Format(dNow.Day, "00") & " "
+            tmpLogHour = tmpLogHour & Format(dNow.Hour, "00") & "." & Format(dNow.Minute, "00") & "." & Format(dNow.Second, "00")
 
             ' The yyyyMMdd_ prefix gives each day its own file.
             LogFileName = Trim(Format(Today.Year, "0000")) & Format(Today.Month, "00") & Format(Today.Day, "00") & "_" & LogFileName

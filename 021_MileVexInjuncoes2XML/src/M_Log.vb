@@ -15,10 +15,11 @@ Module M_Log
             Write_Generic_Logs = False
 
             WRK_String = ""
-            WRK_String = WRK_String & Format(Today.Year, "0000") & "."
-            WRK_String = WRK_String & Format(Today.Month, "00") & "."
-            WRK_String = WRK_String & Format(Today.Day, "00") & " "
-            WRK_String = WRK_String & Format(Date.Now.Hour, "00") & ":" & Format(Date.Now.Minute, "00") & ":" & Format(Date.Now.Second, "00")
+            Dim dNow As Date = Date.Now
+            WRK_String = WRK_String & Format(dNow.Year, "0000") & "."
+            WRK_String = WRK_String & Format(dNow.Month, "00") & "."
+            WRK_String = WRK_String & Format(dNow.Day, "00") & " "
+            WRK_String = WRK_String & Format(dNow.Hour, "00") & ":" & Format(dNow.Minute, "00") & ":" & Format(dNow.Second, "00")
 
             Dim MyModName As String = "InjuncoesExport2XML"
 

@@ -9,10 +9,11 @@ Friend Module M_Log
             Write_Generic_Logs = False
             Dim mTexto As String
             mTexto = ""
-            mTexto = mTexto & Format(Today.Year, "0000") & "."
-            mTexto = mTexto & Format(Today.Month, "00") & "."
-            mTexto = mTexto & Format(Today.Day, "00") & " "
-            mTexto = mTexto & Format(Now.Hour, "00") & ":" & Format(Now.Minute, "00") & ":" & Format(Now.Second, "00")
+            Dim dNow As Date = Now
+            mTexto = mTexto & Format(dNow.Year, "0000") & "."
+            mTexto = mTexto & Format(dNow.Month, "00") & "."
+            mTexto = mTexto & Format(dNow.Day, "00") & " "
+            mTexto = mTexto & Format(dNow.Hour, "00") & ":" & Format(dNow.Minute, "00") & ":" & Format(dNow.Second, "00")
             Dim owner As String
             owner = "ElsaTixExport"
             Dim Result As Boolean

@@ -73,12 +73,13 @@ Public Class ClsMain
                 'Cabeçalho + Menssagem
                 '///////////////////////////////
                 sSTR = ""
-                sSTR = sSTR & Format(DateAndTime.Today.Year, "0000") & "."
-                sSTR = sSTR & Format(DateAndTime.Today.Month, "00") & "."
-                sSTR = sSTR & Format(DateAndTime.Today.Day, "00") & " "
-                sSTR = sSTR & Format(Date.Now.Hour, "00") & ":"
-                sSTR = sSTR & Format(Date.Now.Minute, "00") & ":"
-                sSTR = sSTR & Format(Date.Now.Second, "00")
+                Dim dNow As Date = Date.Now
+                sSTR = sSTR & Format(dNow.Year, "0000") & "."
+                sSTR = sSTR & Format(dNow.Month, "00") & "."
+                sSTR = sSTR & Format(dNow.Day, "00") & " "
+                sSTR = sSTR & Format(dNow.Hour, "00") & ":"
+                sSTR = sSTR & Format(dNow.Minute, "00") & ":"
+                sSTR = sSTR & Format(dNow.Second, "00")
                 fMain.txtLog.Text = sSTR & vbTab & ul_PrefStrLog & vbTab & ul_StrLog & vbNewLine
                 ' The caller is blocked until the window is closed.
                 fMain.ShowDialog()

@@ -168,12 +168,13 @@ Public Class clsMain
             DateAndHourOfLogBFile = ""
             ' Builds year.month.day hour:minute:second, each part zero-padded, so month 3 becomes
             ' 03.
-            DateAndHourOfLogBFile &= Format(Today().Year, "0000") & "."
-            DateAndHourOfLogBFile &= Format(Today().Month, "00") & "."
-            DateAndHourOfLogBFile &= Format(Today().Day, "00") & " "
-            DateAndHourOfLogBFile &= Format(Date.Now.Hour, "00") & ":"
-            DateAndHourOfLogBFile &= Format(Date.Now.Minute, "00") & ":"
-            DateAndHourOfLogBFile &= Format(Date.Now.Second, "00")
+            Dim dNow As Date = Date.Now
+            DateAndHourOfLogBFile &= Format(dNow.Year, "0000") & "."
+            DateAndHourOfLogBFile &= Format(dNow.Month, "00") & "."
+            DateAndHourOfLogBFile &= Format(dNow.Day, "00") & " "
+            DateAndHourOfLogBFile &= Format(dNow.Hour, "00") & ":"
+            DateAndHourOfLogBFile &= Format(dNow.Minute, "00") & ":"
+            DateAndHourOfLogBFile &= Format(dNow.Second, "00")
             ' A trailing backslash is needed so the year and month folders join as subfolders.
             If Right(pv_FilePath, "1") <> "\" Then pv_FilePath += "\"
             Dim strPath As String = ""
