@@ -311,6 +311,7 @@ TrataErr:
         Dim iHead As Integer
 
         Dim TagsCounter As Integer = 0
+        Dim ReplaceOk As Boolean = True
 
         WordApp = CreateObject("Word.Application")
         WordFiles = WordApp.Documents
@@ -326,11 +327,11 @@ TrataErr:
             WordFiles.Open(FileFullPath)
             Application.DoEvents()
 
-            Go_FindWordTags(WordFiles.Item(1).Range, ListaInfo2Replce, TagsCounter, ReplaceType)
+            ReplaceOk = Go_FindWordTags(WordFiles.Item(1).Range, ListaInfo2Replce, TagsCounter, ReplaceType) And ReplaceOk
 
             For iShape = 1 To WordFiles.Item(1).Shapes.Count
                 If WordFiles.Item(1).Shapes.Item(iShape).TextFrame.HasText Then
-                    Go_FindWordTags(WordFiles.Item(1).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter, ReplaceType)
+                    ReplaceOk = Go_FindWordTags(WordFiles.Item(1).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter, ReplaceType) And ReplaceOk
                 End If
                 Application.DoEvents()
                 If AbortReplacer Then
@@ -341,7 +342,7 @@ TrataErr:
 
             For ISec = 1 To WordFiles.Item(1).Sections.Count
                 For iHead = 1 To 3
-                    Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Range, ListaInfo2Replce, TagsCounter, ReplaceType)
+                    ReplaceOk = Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Range, ListaInfo2Replce, TagsCounter, ReplaceType) And ReplaceOk
                     Application.DoEvents()
                     If AbortReplacer Then
                         Go_WordTagsInDoc = 0
@@ -359,7 +360,7 @@ TrataErr:
                 For iHead = 1 To 3
                     For iShape = 1 To WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Count
                         If WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Item(iShape).TextFrame.HasText Then
-                            Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter, ReplaceType)
+                            ReplaceOk = Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Headers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter, ReplaceType) And ReplaceOk
                         End If
                         Application.DoEvents()
                         If AbortReplacer Then
@@ -382,7 +383,7 @@ TrataErr:
 
             For ISec = 1 To WordFiles.Item(1).Sections.Count
                 For iHead = 1 To 3
-                    Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Range, ListaInfo2Replce, TagsCounter, ReplaceType)
+                    ReplaceOk = Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Range, ListaInfo2Replce, TagsCounter, ReplaceType) And ReplaceOk
                     Application.DoEvents()
                     If AbortReplacer Then
                         Go_WordTagsInDoc = 0
@@ -400,7 +401,7 @@ TrataErr:
                 For iHead = 1 To 3
                     For iShape = 1 To WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Count
                         If WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Item(iShape).TextFrame.HasText Then
-                            Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter, ReplaceType)
+                            ReplaceOk = Go_FindWordTags(WordFiles.Item(1).Sections.Item(ISec).Footers.Item(iHead).Shapes.Item(iShape).TextFrame.TextRange, ListaInfo2Replce, TagsCounter, ReplaceType) And ReplaceOk
                         End If
                         Application.DoEvents()
                         If AbortReplacer Then
@@ -420,6 +421,11 @@ TrataErr:
                     Exit Function
                 End If
             Next ISec
+
+            ' A range that failed leaves the document part done: nothing is saved or printed.
+            If Not ReplaceOk Then
+                Exit Function
+            End If
 
             ' The file is overwritten in place only when replacing and SaveReplacedDoc is set.
             If ReplaceType <> 0 Then
