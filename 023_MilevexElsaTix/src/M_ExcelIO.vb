@@ -49,7 +49,7 @@ Module M_ExcelIO
                     xlsSheet = xlsBook.Worksheets.Item(1)
                 Else
                     ' Outras sheets
-                    xlsSheet = xlsBook.Worksheets.Add()
+                    xlsSheet = xlsBook.Worksheets.Add(After:=xlsBook.Worksheets(xlsBook.Worksheets.Count))
                 End If
                 ' Sheet names come from descricao. A name Excel refuses, such as one already used
                 ' in the workbook, throws, shows the message box and returns "".
