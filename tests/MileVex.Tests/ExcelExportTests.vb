@@ -66,6 +66,19 @@ Public Class ExcelExportTests
             CollectionAssert.AreEqual({"<<NOME>>", "Ana"}, rows(3))
             CollectionAssert.AreEqual({"<<NIF>>", "123456789012345"}, rows(4))
         End Using
+
+        ' A grid bound to a table with a NULL value exports that cell empty.
+        Using table As New System.Data.DataTable(), bound As New DataGridView With {.AllowUserToAddRows = False, .Tag = "Tags", .BindingContext = New BindingContext()}
+            table.Columns.Add("TAG") : table.Columns.Add("VALOR")
+            table.Rows.Add("<<MORADA>>", DBNull.Value)
+            bound.DataSource = table
+            Dim xls As New Util.o.Excel.ClsMain With {.FilePath = WorkDir, .FileName = "nulos.xlsx"}
+            Dim path As String
+            Using boxes = ReadMessageBoxes(New List(Of String))
+                path = xls.Go_ExcelIO(bound, "Tags do documento", "", "")
+            End Using
+            CollectionAssert.AreEqual({"<<MORADA>>", ""}, ReadSheet(path)(3))
+        End Using
     End Sub
 
     <Test>

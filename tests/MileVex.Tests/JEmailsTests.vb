@@ -34,9 +34,10 @@ Public Class JEmailsTests
 
     <Test>
     Public Sub Holidays_OfThisYearAndTheNext_BecomeAppointments_OnlyOnce()
-        Dim years As String = Today.Year & "/" & (Today.Year + 1)
+        Dim years As String = Today.Year & "/" & (Today.Year + 1), lastYears As String = (Today.Year - 1) & "/" & Today.Year
         Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Selnefen\Milevex")
             key.DeleteValue("MilevexEmails_" & years, False)
+            key.DeleteValue("MilevexEmails_" & lastYears, False)
         End Using
         Exec("INSERT INTO J_FERIADOS (DATA, DES, TIPO) VALUES ('" & Today.Year & "-12-25', 'Natal', 'N'), ('" & (Today.Year + 1) & "-06-13', 'Santo Antonio', 'L'), ('2001-01-01', 'Ano novo', 'N')")
         Dim t = AnswerMessageBoxes(DialogResult.OK)
@@ -47,6 +48,14 @@ Public Class JEmailsTests
         Assert.AreEqual({"Feriado Nacional - Natal", "Feriado Local - Santo Antonio"}, calendar.Select(Function(a) a.Subject).ToArray())
         Assert.AreEqual({True, False}, calendar.Select(Function(a) a.AllDayEvent).ToArray())
         Assert.AreEqual(New Date(Today.Year, 12, 25), calendar(0).Start)
+
+        ' Run last year as well (its pair's flag set): only next year's holidays are new.
+        Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Selnefen\Milevex")
+            key.DeleteValue("MilevexEmails_" & years, False)
+            key.SetValue("MilevexEmails_" & lastYears, "1")
+        End Using
+        JEmails.Principal.TrataFeriados()
+        Assert.AreEqual(3, App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar).Items.Count)
     End Sub
 
 End Class
