@@ -366,7 +366,7 @@ Public Class frmEntidade
 
                 ' Positive ids can always be edited; negative ids only when IdUtilizador is
                 ' 999999.
-                If IdEnt > 0 Or (IdEnt < 0 And IdUtilizador = 999999) Then
+                If IdEnt > 0 Or (IdEnt < 0 And IdUtilizador = MILEVEXUSER) Then
                     tmpFrm.ToolStripGestEcraAlterar.Enabled = True
                 Else
                     tmpFrm.ToolStripGestEcraAlterar.Enabled = False
@@ -417,10 +417,10 @@ Public Class frmEntidade
                                          txtTelefone2.Text, txtFax.Text, txtContacto.Text, _
                                          txtEmail1.Text, CType(IIf(chkExtinto.Checked, 1, IIf(chkDiversos.Checked, 2, 0)), Integer), _
                                          txtObs.Text, txtEmail2.Text, txtLocalMorada.Text, _
-                                         txtDataInsercao.Text, txtDataAlteracao.Text, txtWebPage.Text, CType(IIf(IdUtilizador = 999999, False, True), Boolean))
+                                         txtDataInsercao.Text, txtDataAlteracao.Text, txtWebPage.Text, CType(IIf(IdUtilizador = MILEVEXUSER, False, True), Boolean))
             ' The dialog leaves edit mode only when the save returned a positive id, or a negative
             ' one for user 999999. Otherwise the fields stay editable.
-            If fIdEnt > 0 Or (fIdEnt < 0 And IdUtilizador = 999999) Then
+            If fIdEnt > 0 Or (fIdEnt < 0 And IdUtilizador = MILEVEXUSER) Then
 
 
                 Call Set_EditState(False)

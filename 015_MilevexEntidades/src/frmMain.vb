@@ -123,7 +123,7 @@ Public Class frmMain
         Try
             ' Positive tags can be deleted. Negative tags can be deleted only when IdUtilizador is
             ' 999999.
-            If (TreeViewEnt.SelectedNode.Tag > 0) Or (TreeViewEnt.SelectedNode.Tag < 0 And IdUtilizador = 999999) Then
+            If (TreeViewEnt.SelectedNode.Tag > 0) Or (TreeViewEnt.SelectedNode.Tag < 0 And IdUtilizador = MILEVEXUSER) Then
                 ToolStripGestEntApagar.Enabled = True
             Else
                 ToolStripGestEntApagar.Enabled = False
