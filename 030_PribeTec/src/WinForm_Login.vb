@@ -46,7 +46,7 @@ Public Class WinForm_Login
                                                       PP.Password,
                                                       PP.IntegratedSecurity)
                         'SEE IF USER EXIST
-                        Sql = "SELECT ID_UTILIZA, ID_PESSOA FROM UTILIZA WHERE UPPER(LOGIN) = '" & Replace(UCase(Trim(JLogin)), "'", "''") & "'"
+                        Sql = "SELECT ID_UTILIZA, ID_PESSOA FROM UTILIZA WHERE UPPER(LOGIN) = '" & Replace(UCase(Trim(JLogin)), "'", "''") & "' and (inactivo is null or inactivo = 0) "
 
                         RGenerico = ClsSQL.JExecuteSQL(Sql, True, False)
                         If ClsSQL.ErrorDescription <> "" Then

@@ -33,12 +33,13 @@ Public Class OutlookAddInTests
         t.Stop()
     End Sub
 
-    ''' <summary>Logs in through the ribbon's Login window.</summary>
-    Private Sub LogIn(password As String)
+    ''' <summary>Logs in through the ribbon's Login window, in the domain when one is given.</summary>
+    Private Sub LogIn(password As String, Optional user As String = "rita", Optional domain As String = "")
         Dim t = AnswerMessageBoxes(DialogResult.OK)
         Ribbon.btnLogin.PerformClick()
         Dim login = Application.OpenForms.OfType(Of PribeTec.WinForm_Login).Single()
-        login.txtNome.Text = "rita"
+        login.cmbDominios.Text = domain
+        login.txtNome.Text = user
         login.txtPwd.Text = password
         login.cmdOk.PerformClick()
         t.Stop()
@@ -67,6 +68,20 @@ Public Class OutlookAddInTests
             Assert.IsTrue(login.ValidateLogin("ESCRITORIO", "ana", "Segredo1"))
             Assert.IsFalse(login.ValidateLogin("ESCRITORIO", "ana", "errada"))
         End Using
+        ' A user marked inactive is refused in the domain as with a password. Other fixtures' "ana"
+        ' rows are set aside meanwhile.
+        Exec("UPDATE UTILIZA SET LOGIN = 'ana.fora' WHERE LOGIN = 'ana'")
+        Exec("INSERT INTO UTILIZA (ID_UTILIZA, ID_PESSOA, INACTIVO, LOGIN, DOMINIO_AD) VALUES (3002, 3001, 1, 'ana', 'ESCRITORIO')")
+        Exec("INSERT INTO GR_UTIL (ID_GRUPO, ID_UTILIZA) VALUES (3001, 3002)")
+        Principal.PP.DefGeraisServer_49 = True
+        Try
+            LogIn("Segredo1", "ana", "ESCRITORIO")
+            Assert.IsFalse(Principal.Login_OK)
+        Finally
+            Principal.PP.DefGeraisServer_49 = False
+            Exec("DELETE FROM UTILIZA WHERE ID_UTILIZA = 3002")
+            Exec("UPDATE UTILIZA SET LOGIN = 'ana' WHERE LOGIN = 'ana.fora'")
+        End Try
     End Sub
 
     <Test>
