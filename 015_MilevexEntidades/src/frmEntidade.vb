@@ -123,10 +123,11 @@ Public Class frmEntidade
         tmpSql = ""
         Try
 
-            ' Every text column is cast to VARCHAR(200) with one collation so both branches of the
-            ' UNION ALL return identical column types. Values longer than 200 characters come back
-            ' cut, and the dates come back as text.
-            tmpSelectFields = "ID_ENT, CAST(NOME AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as NOME, CAST(MORADA AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as MORADA, CAST(LOCALMORADA AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as LOCALMORADA, CAST(CONTACTO AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as CONTACTO, CAST(CPOSTAL AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as CPOSTAL, CAST(LOCALIDADE AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as LOCALIDADE, CAST(TELEFONE1 AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as TELEFONE1, CAST(TELEFONE2 AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as TELEFONE2, CAST(EMAIL AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as EMAIL, CAST(EMAIL2 AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as EMAIL2, CAST(WEBPAGE AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as WEBPAGE, CAST(FAX AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as FAX, CAST(OBSERVA AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as OBSERVA, EXTINTO, CAST(DATAINSERCAO AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as DATAINSERCAO, CAST(DATAALTERACAO AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as DATAALTERACAO"
+            ' Every text column is cast to VARCHAR(200), and OBSERVA, which the form does not limit,
+            ' to VARCHAR(MAX), with one collation so both branches of the UNION ALL return identical
+            ' column types. Longer values of the other columns come back cut, and the dates come
+            ' back as text.
+            tmpSelectFields = "ID_ENT, CAST(NOME AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as NOME, CAST(MORADA AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as MORADA, CAST(LOCALMORADA AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as LOCALMORADA, CAST(CONTACTO AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as CONTACTO, CAST(CPOSTAL AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as CPOSTAL, CAST(LOCALIDADE AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as LOCALIDADE, CAST(TELEFONE1 AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as TELEFONE1, CAST(TELEFONE2 AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as TELEFONE2, CAST(EMAIL AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as EMAIL, CAST(EMAIL2 AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as EMAIL2, CAST(WEBPAGE AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as WEBPAGE, CAST(FAX AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as FAX, CAST(OBSERVA AS VARCHAR(MAX)) COLLATE Latin1_General_CI_AI as OBSERVA, EXTINTO, CAST(DATAINSERCAO AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as DATAINSERCAO, CAST(DATAALTERACAO AS VARCHAR(200)) COLLATE Latin1_General_CI_AI as DATAALTERACAO"
             tmpSql = "SELECT " & tmpSelectFields & " FROM ENT" & _
               " where ID_ENT = " & Trim(Str(IdE)) & " union all Select " & tmpSelectFields & " from j_ent" & _
               " where ID_ENT = " & Trim(Str(IdE))
@@ -404,9 +405,9 @@ Public Class frmEntidade
         Try
             Dim tmpIdtEnt As Long
 
-            ' Clearing the list resets SelectedIndex to -1, so with no subtype picked the
-            ' top-level type is saved. Picking the blank entry sends 0.
-            If cmbTipoEntidade2.SelectedIndex >= 0 Then
+            ' Clearing the list resets SelectedIndex to -1, so with no subtype picked, or the
+            ' blank entry, the top-level type is saved.
+            If cmbTipoEntidade2.SelectedIndex > 0 Then
                 tmpIdtEnt = CType(CType(cmbTipoEntidade2.SelectedItem, cItemData).Valor, Long)
             Else
                 tmpIdtEnt = CType(CType(cmbTipoEntidade1.SelectedItem, cItemData).Valor, Long)

@@ -141,9 +141,8 @@ Public Class frmMain
                     ToolStripGestEntApagar.Enabled = False
                 End If
             Else
-                ' At top level both buttons are enabled, overriding the tag check above.
+                ' At top level Add is enabled; Delete keeps the tag check above.
                 ToolStripGestEntAdicionar.Enabled = True
-                ToolStripGestEntApagar.Enabled = True
 
             End If
             ToolStripGestEntConsultar.Enabled = True

@@ -26,7 +26,7 @@ Module modPrincipal
             SQLStr = _
             "SELECT " & _
             "NOME " & _
-            "FROM UTILIZA INNER JOIN PESSOAS ON UTILIZA.ID_PESSOA = PESSOAS.ID_PESSDOA" & _
+            "FROM UTILIZA INNER JOIN PESSOAS ON UTILIZA.ID_PESSOA = PESSOAS.ID_PESSOA" & _
             " where ID_UTILIZA = " & IdUtiliza
 
             SQL.jdbConnectionString = _ConnectionString

@@ -10,6 +10,9 @@ Public Class EntidadesTests
     Public Sub Seed()
         Exec("INSERT INTO T_ENT (ID_T_ENT, ID_PARENT, DES, SEQUENCIA) VALUES (2801, 0, 'Peritos', 1)")
         Exec("INSERT INTO ENT (ID_ENT, ID_T_ENT, NOME) VALUES (2801, 2801, 'Perito Avaliador Lda')")
+        Exec("INSERT INTO J_ENT (ID_ENT, ID_T_ENT, NOME) VALUES (-2801, 2801, 'Perito Oficial')")
+        Exec("INSERT INTO T_ENT (ID_T_ENT, ID_PARENT, DES, SEQUENCIA) VALUES (2802, 2801, 'Tradutores', 1)")
+        Exec("INSERT INTO ENT (ID_ENT, ID_T_ENT, NOME, OBSERVA) VALUES (2803, 2802, 'Tradutor Ajuramentado', '" & New String("o"c, 300) & "')")
         modPrincipal._ConnectionString = ConnectionString()
     End Sub
 
@@ -35,18 +38,41 @@ Public Class EntidadesTests
     End Sub
 
     <Test>
-    Public Sub Picker_ReturnsTheChosenEntity()
+    Public Sub Picker_ReturnsTheChosenEntity_AndLetsNoOrdinaryUserDeleteASharedOne()
+        Dim canDelete As New List(Of Boolean)
         Dim timer As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    Dim form = Windows.Forms.Application.OpenForms.OfType(Of frmMain).FirstOrDefault()
                                    If form Is Nothing OrElse Not form.Visible Then Return
                                    timer.Stop()
+                                   form.TreeViewEnt.SelectedNode = form.TreeViewEnt.Nodes.Cast(Of Windows.Forms.TreeNode).First(Function(n) n.Text = "Perito Oficial")
+                                   canDelete.Add(form.ToolStripGestEntApagar.Enabled)
                                    form.TreeViewEnt.SelectedNode = form.TreeViewEnt.Nodes(0)
+                                   canDelete.Add(form.ToolStripGestEntApagar.Enabled)
                                    Handle(form, "ToolStripGestEcraOK_Click")
                                End Sub
         timer.Start()
         Dim picker As New ClsSelnefenMilevexEntidades With {.ConnectionString = ConnectionString(), .RemotePath = DataFolder(), .Pais = "PORTUGAL"}
         Assert.AreEqual("2801|Perito Avaliador Lda", picker.Go_SelnefenMilevexEntidades(1, 2801, 2801))
+        Assert.AreEqual({False, True}, canDelete)
+    End Sub
+
+    <Test>
+    Public Sub EntityEditedAndSaved_WithTheBlankSubtype_KeepsItsTopLevelTypeAndItsLongObservations()
+        Dim timer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   Dim form = Windows.Forms.Application.OpenForms.OfType(Of frmEntidade).FirstOrDefault()
+                                   If form Is Nothing OrElse Not form.Visible Then Return
+                                   timer.Stop()
+                                   Handle(form, "ToolStripGestEcraAlterar_Click")
+                                   form.cmbTipoEntidade2.SelectedIndex = 0
+                                   Handle(form, "ToolStripGestEcraGravar_Click")
+                                   form.Close()
+                               End Sub
+        timer.Start()
+        Assert.AreEqual(2803, frmEntidade.Go_frmEntidade(2803, 2801))
+        Assert.AreEqual(2801, Scalar("SELECT ID_T_ENT FROM ENT WHERE ID_ENT = 2803"))
+        Assert.AreEqual(300, Scalar("SELECT LEN(OBSERVA) FROM ENT WHERE ID_ENT = 2803"))
     End Sub
 
     <Test>
