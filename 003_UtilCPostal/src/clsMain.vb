@@ -263,13 +263,16 @@ Public Class ClsMain
                 For lngLoop As Integer = 0 To dtConcelhos.Rows.Count - 1
 
                     '--obter indice caso exista 
-                    If UCase(pv_Concelho) = UCase(dtConcelhos.Rows(lngLoop).Item(1)) Then
+                    ' Column 2 holds the name (DD, CC, DESIG).
+                    If UCase(pv_Concelho) = UCase(dtConcelhos.Rows(lngLoop).Item(2)) Then
                         lngDistritoIndex = lngLoop + 1
                         Exit For
                     End If
 
                     System.Threading.Thread.Sleep(0)
                 Next
+                ' The combo holds only the district's municipalities, so the match is found there by name.
+                If lngDistritoIndex > 0 Then obj_UI_CPostal.cmbConcelhos.SelectedIndex = obj_UI_CPostal.cmbConcelhos.FindStringExact(pv_Concelho)
 
                 '-------------------------
                 obj_UI_CPostal.txtFiltro.Text = pv_FiltroCP

@@ -18,8 +18,8 @@ Public Class CPostalTests
     End Function
 
     ''' <summary>Opens the dialog on district Lisboa and text, runs onOpen on it, and returns the dialog's results.</summary>
-    Private Function Pick(filter As String, onOpen As Action(Of Form)) As String
-        Dim cp As New ClsMain With {.FilesDBPath = Files(), .Distrito = "Lisboa", .FiltroCP = filter}
+    Private Function Pick(filter As String, onOpen As Action(Of Form), Optional concelho As String = "") As String
+        Dim cp As New ClsMain With {.FilesDBPath = Files(), .Distrito = "Lisboa", .Concelho = concelho, .FiltroCP = filter}
         Dim timer As New Timer With {.Interval = 200}
         Dim failure As Exception = Nothing
         AddHandler timer.Tick, Sub()
@@ -69,6 +69,16 @@ Public Class CPostalTests
     <Test>
     Public Sub KO_ReturnsNothing()
         Assert.AreEqual("|||", Pick("Rua", Sub(form) Handle(form, "Button1_Click")))
+    End Sub
+
+    <Test>
+    Public Sub MunicipalityGivenByTheCaller_IsPreselected()
+        Dim shown As String = Nothing
+        Pick("", Sub(form)
+                     shown = DirectCast(Ctl(form, "cmbConcelhos"), ComboBox).Text
+                     Handle(form, "Button1_Click")
+                 End Sub, "SINTRA")
+        Assert.AreEqual("Sintra", shown)
     End Sub
 
     <Test>
