@@ -364,10 +364,12 @@ Public Class Form_Documentos
             txtDescPasta.Text = ""
             txtDescricao.Text = ""
             txtKeyWords.Text = ""
-            cmbTipoDocumento.SelectedIndex = 0
+            ' -1 removes the document type filter, as at load. A bound combo takes -1 only when it
+            ' is set twice.
+            cmbTipoDocumento.SelectedIndex = -1
 
             If (cmbTipoDocumento.Items.Count > 0) Then
-                cmbTipoDocumento.SelectedIndex = 0
+                cmbTipoDocumento.SelectedIndex = -1
             End If
 
             If (cmbCentroResultados.Items.Count > 0) Then
@@ -416,7 +418,8 @@ Public Class Form_Documentos
     Private Sub butClearTipo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butClearTipo.Click
 
         Try
-            ' -1 removes the document type filter.
+            ' -1 removes the document type filter. A bound combo takes -1 only when it is set twice.
+            cmbTipoDocumento.SelectedIndex = -1
             cmbTipoDocumento.SelectedIndex = -1
 
         Catch ex As Exception

@@ -708,7 +708,7 @@ Public Module M_DatabaseIO
 
 #Region "Actividades"
 
-    Public Sub LoadGridDocuments(ByRef theDataGridView As DataGridView, ByRef theComboExecutantes As ComboBox, Optional ByVal theExecutantesIndex As Long = 0, Optional ByVal theDataIni As String = "", Optional ByVal thedataEnd As String = "", Optional ByVal innerSelect As String = "", Optional ByVal KEYWORDS As String = "", Optional ByRef theComboTDOC As ComboBox = Nothing, Optional ByVal ID_T_DOCidx As Long = 0, Optional ByVal DES As String = "")
+    Public Sub LoadGridDocuments(ByRef theDataGridView As DataGridView, ByRef theComboExecutantes As ComboBox, Optional ByVal theExecutantesIndex As Long = 0, Optional ByVal theDataIni As String = "", Optional ByVal thedataEnd As String = "", Optional ByVal innerSelect As String = "", Optional ByVal KEYWORDS As String = "", Optional ByRef theComboTDOC As ComboBox = Nothing, Optional ByVal ID_T_DOCidx As Long = -1, Optional ByVal DES As String = "")
         Dim rowData As Object()
         Dim theID_UTILIZA As Long
 

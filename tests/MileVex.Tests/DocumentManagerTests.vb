@@ -51,6 +51,13 @@ Public Class DocumentManagerTests
                                Dim tipo = CType(Ctl(f, "cmbTipoDocumento"), ComboBox)
                                tipo.SelectedIndex = tipo.Items.Cast(Of ValueDescriptionPair).ToList().FindIndex(Function(v) CLng(v.Value) = 71)
                            End Sub)
+        ' Limpar, and the type's own clear button, drop the type filter.
+        For Each clear In {"cmdLimpar_Click", "butClearTipo_Click"}
+            CollectionAssert.AreEquivalent({"Contrato 7001", "Carta 7002", "Contrato 7003"}, Search(Sub(f)
+                                                                                                         CType(Ctl(f, "cmbTipoDocumento"), ComboBox).SelectedIndex = 1
+                                                                                                         Handle(f, clear)
+                                                                                                     End Sub), clear)
+        Next
         If Today.Day = 1 Then Assert.Pass("the first of the month is also today")
         CollectionAssert.AreEquivalent({"Contrato 7001", "Contrato 7003"}, found)
     End Sub
