@@ -88,7 +88,7 @@ Public Class clsDelete_BLL
                     Dim DataValor As String = MyDALMov.Read_Custo_Data(IdCusto)
                     DataValor = Format(CDate(DataValor), "yyyy-MM-dd")
 
-                    If (DataValor >= (DataAtual + NrDiasEditar)) Or (DataValor = DataAtual) Then
+                    If (DataValor >= Format(CDate(DataAtual).AddDays(NrDiasEditar), "yyyy-MM-dd")) Or (DataValor = DataAtual) Then
                         Get_AllowChangingValoresCobrarData = True
                     End If
                 End If

@@ -36,15 +36,14 @@ Public Class clsValores_VO
         Public Property CustoGerarMovimento As Boolean
         Public Property CustoIdMov As Long
         ''' <summary>
-        ''' The backing field is a Double, but it can only be set through the Long setter, so it
-        ''' always holds a whole number. CLng on read therefore never rounds.
+        ''' A price with cents, such as 12.5, is kept as it is.
         ''' </summary>
         Private _CustoValor As Double
-        Public Property CustoValor As Long
+        Public Property CustoValor As Double
             Get
-                Return CLng(_CustoValor)
+                Return _CustoValor
             End Get
-            Set(value As Long)
+            Set(value As Double)
                 _CustoValor = value
             End Set
         End Property
@@ -63,15 +62,14 @@ Public Class clsValores_VO
         Public Property CobrarGerarMovimento As Boolean
         Public Property CobrarIdMov As Long
         ''' <summary>
-        ''' Same rule as CustoValor: only whole numbers are stored, so the value 125 reads back as
-        ''' 125.
+        ''' Same rule as CustoValor: 12.5 reads back as 12.5.
         ''' </summary>
         Private _CobrarValor As Double
-        Public Property CobrarValor As Long
+        Public Property CobrarValor As Double
             Get
-                Return CLng(_CobrarValor)
+                Return _CobrarValor
             End Get
-            Set(value As Long)
+            Set(value As Double)
                 _CobrarValor = value
             End Set
         End Property

@@ -427,9 +427,12 @@ Public Class clsValores_DAL
             sSQL = "SELECT pessoas.TIPO, pessoas.NACIONAL , UTILIZA.TARIFA_NI , UTILIZA.TARIFA_Nc, UTILIZA.TARIFA_EI , UTILIZA.TARIFA_EC " & _
                             "FROM PASTAS WITH (NOLOCK) " & _
                             "INNER JOIN CLIENTES On PASTAS.ID_CLIENTE=CLIENTES.ID_CLIENTE " & _
+                            "INNER JOIN PESSOAS On CLIENTES.ID_PESSOA=PESSOAS.ID_PESSOA " & _
                             "LEFT OUTER JOIN TAREFAS ON PASTAS.ID_PASTA=TAREFAS.ID_PASTA " & _
                             "LEFT OUTER JOIN [PROC] ON PASTAS.ID_PASTA=[PROC].ID_PASTA " & _
                             "LEFT OUTER JOIN ACTOS ON [PROC].ID_PROC=ACTOS.ID_PROC " & _
+                            "INNER JOIN DET ON DET.ID_DET=" & IdDet & " " & _
+                            "INNER JOIN UTILIZA ON DET.ID_PESSOA=UTILIZA.ID_PESSOA " & _
                             "WHERE TAREFAS.ID_DET=" & IdDet & " OR ACTOS.ID_DET=" & IdDet
 
             cSQLT.Go_SqlOpenConnection(_SQLConnectionString)

@@ -17,12 +17,19 @@ Public Class BllTests
         Exec("INSERT INTO PASTAS (ID_PASTA, ID_CLIENTE, NUMERO, DES) VALUES (2601, 2601, 'P2601', 'Pasta')")
         Exec("INSERT INTO [PROC] (ID_PROC, ID_PASTA, NUMERO, DES) VALUES (2601, 2601, 'PR2601', 'Processo')")
         Exec("INSERT INTO ACTOS (ID_ACTO, ID_PROC, ID_DET) VALUES (2601, 2601, 2602)")
+        ' Task 2603 of a company client's folder, done by user 2604.
+        Exec("INSERT INTO PESSOAS (ID_PESSOA, NOME, TIPO, NACIONAL) VALUES (2603, '', 'C', 0), (2604, '', 'I', 0)")
+        Exec("INSERT INTO UTILIZA (ID_UTILIZA, ID_PESSOA, INACTIVO, TARIFA_NI, TARIFA_NC, TARIFA_EI, TARIFA_EC) VALUES (2604, 2604, 0, 60, 75.5, 90, 105)")
+        Exec("INSERT INTO CLIENTES (ID_CLIENTE, ID_PESSOA, NUMERO) VALUES (2603, 2603, 'C2603')")
+        Exec("INSERT INTO PASTAS (ID_PASTA, ID_CLIENTE, NUMERO, DES) VALUES (2603, 2603, 'P2603', 'Pasta')")
+        Exec("INSERT INTO DET (ID_DET, ID_PESSOA, TIPO, DES) VALUES (2603, 2604, 1, '')")
+        Exec("INSERT INTO TAREFAS (ID_TAREFA, ID_PASTA, ID_DET) VALUES (2603, 2603, 2603)")
     End Sub
 
     ''' <summary>A value to bill for task 2601, with its movement, as Set_Valores writes it.</summary>
-    Private Shared Function NewValue(total As Double) As Long
+    Private Shared Function NewValue(total As Double, Optional price As Double = 120) As Long
         Dim valor As New clsValores_VO.clsValoresData_VO With {.IdDet = 2601, .IdPasta = 10, .IdCliente = 1, .IdTMov = 2601, .Data = "2026-12-15",
-            .Des = "Reunião", .CustoGerarMovimento = True, .CobrarValor = 120, .CobrarDuracaoTotal = 90, .CobrarValorTotal = total, .CobrarAuxQT = 1}
+            .Des = "Reunião", .CustoGerarMovimento = True, .CobrarValor = price, .CobrarDuracaoTotal = 90, .CobrarValorTotal = total, .CobrarAuxQT = 1}
         Call New clsValores_BLL With {.SQLConnectionString = ConnectionString()}.Set_Valores(valor)
         Return valor.IdCusto
     End Function
@@ -35,6 +42,14 @@ Public Class BllTests
         Dim rows = New clsValores_BLL With {.SQLConnectionString = ConnectionString()}.Get_Lst_Valores(New clsValores_VO.clsValoresFind_VO With {.IdDet = 2601}).Rows.Cast(Of DataRow).Where(Function(r) CLng(r("ID_CUSTO")) = idCusto).ToList()
         Assert.AreEqual(1, rows.Count)
         Assert.AreEqual({"180", "01:30", "Honorários", "Reunião"}, {CDbl(rows(0)("VALORTOTAL")).ToString(), rows(0)("DURACAOHHMM"), rows(0)("TIPO"), rows(0)("DES")})
+        ' A price with cents is stored as it is.
+        Assert.AreEqual(12.5, CDbl(Scalar("SELECT VALOR FROM CUSTOS WHERE TIPO = 2 AND ID_CUSTO = " & NewValue(18.75, 12.5))))
+    End Sub
+
+    <Test>
+    Public Sub ExecutantsRate_IsTheirTariffForTheKindOfClient()
+        Dim find As New clsValores_VO.clsMetodoCalculoValorFind_VO With {.MetodoCalculo = 9, .IdDet = 2603, .IdUtiliza = 2604}
+        Assert.AreEqual(75.5, New clsValores_BLL With {.SQLConnectionString = ConnectionString()}.Get_ValorFromMetodoCalculo(find))
     End Sub
 
     <Test>
