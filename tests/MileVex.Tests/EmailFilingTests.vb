@@ -51,6 +51,10 @@ Public Class EmailFilingTests
         Using cmb As New ComboBox
             Assert.IsTrue(Principal.Fill_cmbClientes(cmb, 0, 0))
             CollectionAssert.Contains(cmb.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToList(), "Cliente Correio - C2201")
+            ' Only the clients of lawyer 2201 as substitute (as the task window's Atualizar asks).
+            Exec("INSERT INTO ADV_SUB (ID_ADV, ID_CLIENTE) VALUES (2201, 2201)")
+            Assert.IsTrue(Principal.Fill_cmbClientes(cmb, 0, 0, 0, False, 2201, 2))
+            Assert.AreEqual({"Cliente Correio - C2201"}, cmb.Items.Cast(Of Object).Select(Function(i) i.ToString()).ToArray())
         End Using
     End Sub
 
