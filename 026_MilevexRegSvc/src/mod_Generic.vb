@@ -209,8 +209,13 @@ NotFound:
         Try
 
             WriteLog(Cmd2Execute)
-            Shell(Cmd2Execute, AppWinStyle.Hide, False, -1)
-            iReturnValue = 0
+            ' Waits for the program, so an unregister ends before its register starts, and
+            ' returns its exit code.
+            Dim Parts() As String = Split(Cmd2Execute, " ", 2)
+            Using Proc As Process = Process.Start(New ProcessStartInfo(Parts(0), If(Parts.Length > 1, Parts(1), "")) With {.UseShellExecute = False, .CreateNoWindow = True})
+                Proc.WaitForExit()
+                iReturnValue = Proc.ExitCode
+            End Using
 
         Catch ex As Exception
             WriteLog(ex.StackTrace)

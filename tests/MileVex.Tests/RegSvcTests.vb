@@ -20,7 +20,8 @@ Public Class RegSvcTests
         For Each f In {dlls & "a.dll", dlls & "a.tlb", install & "j.dll", install & "j.tlb"}
             File.WriteAllText(f, "")
         Next
-        File.WriteAllLines(install & "RawFile2Process.jus", {"net start ""Milevex RegSvc"""})
+        ' A command that starts and fails ("false" exits with 1).
+        File.WriteAllLines(install & "RawFile2Process.jus", {"net start ""Milevex RegSvc""", "false"})
         ' A library that is not there, then one of each technology.
         File.WriteAllLines(install & "FileSpecifyDll.jus", {"0;none.dll;" & dlls, "0;a.dll;" & dlls, "1;a.dll;" & dlls, "4;a.dll;" & dlls})
         File.WriteAllLines(install & "FileSpecifyDll4JurDir.jus", {"4;j.dll"})
@@ -51,6 +52,7 @@ Public Class RegSvcTests
         Dim text As String = File.ReadAllText(log)
         StringAssert.Contains("LocalDirPath : " & install, text)
         StringAssert.Contains("Command Processed OK : net start ""Milevex RegSvc""", text)
+        StringAssert.Contains("Command Processed KO : false", text)
         StringAssert.Contains("Dll Registered KO : 0;none.dll;", text)
         For Each line In {"0;a.dll;", "1;a.dll;", "4;a.dll;"}
             StringAssert.Contains("Dll Registered OK : " & line, text)
