@@ -445,6 +445,7 @@ Trap_Cancelar_Classificacao:
             While I <= myUBoundEmails
 
                 If myEmail2Classify(I).myGetEmail2Classificar = True Then
+                    eDET = 0
 
                     If Me.cmbData.SelectedIndex = 1 Then
                         ' With index 1 each message's own received time is used, not the selected
@@ -487,8 +488,7 @@ Trap_VerificarTres_eDET:
                     eIdEmail = 0
                     eIdEmail = InsereEmail(myEmail2Classify(I).myDataEmail, myEmail2Classify(I).mySenderName, myEmail2Classify(I).mySubject, myEmail2Classify(I).SenderEmailAddress, myEmail2Classify(I).myBody, eDET, eTarefaCorreioEnviado)
 
-                    ' The loop goes on to the next entry after this. The .msg save is skipped for
-                    ' this one because eIdEmail is 0.
+                    ' The loop stops here, with no success message.
                     If eIdEmail = 0 Then
                         MsgBox("Ocorreu um erro, Por favor, tente novamente!", MsgBoxStyle.Information)
 
@@ -514,6 +514,7 @@ Trap_VerificarTres_eDET:
 
                         Me.Close()
                         Application.DoEvents()
+                        Exit Sub
                     End If
 
 
