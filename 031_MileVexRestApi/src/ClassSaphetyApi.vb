@@ -259,7 +259,8 @@ Public Class ClassSaphetyApi
             Return response.StatusCode
 
         Catch ex As Exception
-            Return "Erro - SendFileCIUSPTAsync: " & ex.Message
+            MessageBox.Show("Erro - SendFileCIUSPTAsync: " & ex.Message)
+            Return HttpStatusCode.InternalServerError
         End Try
 
     End Function
@@ -302,7 +303,8 @@ Public Class ClassSaphetyApi
             Return response.StatusCode
 
         Catch ex As Exception
-            Return "Erro - GetStatusByRequestIDAsync: " & ex.Message
+            MessageBox.Show("Erro - GetStatusByRequestIDAsync: " & ex.Message)
+            Return HttpStatusCode.InternalServerError
         End Try
 
     End Function

@@ -153,14 +153,15 @@ Public Class Form2
         Dim myitem As String = ListaDocumentos.GetItemText(ListaDocumentos.SelectedItem)
 
 
-        myFileDocumentPath = "C:\Program Files (x86)\SELNEFEN\MileVex\FACTURAS\FT\2024\11\202401157_2024FT_1157.PDF"
-
-
         ' The item text starts with the ID, e.g. "42 ->A/7" gives 42. Appending " ->" makes sure
         ' the separator is found, so text without it is taken whole. With nothing selected the
         ' text is empty and nothing is sent.
         If myitem = "" Then Exit Sub
         myDocID = Mid(myitem, 1, InStr(myitem & " ->", " ->") - 1)
+
+        ' The user picks the selected document's PDF, as the main window's PDF button does.
+        Dim myOpenFileDialog As New OpenFileDialog With {.InitialDirectory = PP.FolderPath & "FACTURAS\", .Filter = "PDF Files (*.pdf)|*.pdf"}
+        myFileDocumentPath = If(myOpenFileDialog.ShowDialog() = DialogResult.OK, myOpenFileDialog.FileName, "")
 
         ' If neither of the first two buttons is checked, including when none is, the type is "D".
         If rbFaturas.Checked Then

@@ -80,6 +80,18 @@ Public Class RestApiTests
     End Sub
 
     <Test>
+    Public Sub SendThatFails_SaysWhy_AndEnds()
+        Dim send As Task(Of Net.HttpStatusCode) = Nothing
+        RunProgram("Segredo1", Sub(f)
+                                   ' No XML document loaded.
+                                   send = New ClassSaphetyApi().SendFileCIUSPTAsync(Nothing, "FT_X34_9.xml", "INVOICE", "PT500003101", myUserAuthentication, myPwdAuthentication, PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity, "")
+                                   WaitFor(Function() send.IsCompleted)
+                               End Sub)
+        Assert.AreEqual(TaskStatus.RanToCompletion, send.Status)
+        Assert.IsTrue(Messages.Any(Function(m) m.StartsWith("Erro - SendFileCIUSPTAsync: ")), String.Join("|", Messages))
+    End Sub
+
+    <Test>
     Public Sub WrongApiPassword_GetsNoToken_AndSendsNothing()
         Dim api As New ClassSaphetyApi
         Assert.IsFalse(api.GetTokenAsync("suporte@escritorio.example", "Errada").Result)
