@@ -295,6 +295,7 @@ Public Class Form_Classificar
                     ' changed.
                     sSQL = "UPDATE WF_ACTIVITIES set DES='" & Replace(Trim(txtActividade.Text), "'", "''") & "', FULLPATH='" & Replace(NewName, "'", "''") & "' WHERE ID_GLOBAL_ACTIVITY=" & lstWF_Activities(selectedActivity).theID_GLOBAL_ACTIVITY & " AND classificado = 0"
                     If (sql.JExecuteSQL(sSQL, True)) = 1 Then
+                        lstWF_Activities(selectedActivity).theDES = Trim(txtActividade.Text)
                         btnOK.Enabled = True
                     End If
                     sql.SqlCloseConnection()

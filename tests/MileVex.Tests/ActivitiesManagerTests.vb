@@ -28,6 +28,10 @@ Public Class ActivitiesManagerTests
             Using AnswerMessageBoxes(Windows.Forms.DialogResult.Yes)
                 Handle(f, "butSaveActividade_Click")
             End Using
+            ' Editing again and cancelling goes back to the saved name.
+            Ctl(f, "txtActividade").Text = "Contrato"
+            Handle(f, "ButCancelEditActividade_Click")
+            Assert.AreEqual("Contrato assinado 6001", Ctl(f, "txtActividade").Text)
         End Using
         Assert.IsTrue(IO.File.Exists(PP.Paths.DocPreClassificados & "Contrato assinado 6001.txt"))
         Assert.IsFalse(IO.File.Exists(PP.Paths.DocPreClassificados & "digitalizacao6001.txt"))
