@@ -148,33 +148,32 @@ Public Class Form_Regra
             If tmpSQL.ErrorNumber = 0 AndAlso dbDataReader.HasRows Then
                 dbDataReader.Read()
 
-                ' These columns are read without a null check. A NULL in any of them throws into
-                ' the empty Catch and leaves the remaining fields unset.
-                txtDES.Text = dbDataReader("DES")
-                txtKEYWORD.Text = dbDataReader("KEYWORD")
+                ' A NULL column leaves its field as the new form has it.
+                If Not IsDBNull(dbDataReader("DES")) Then txtDES.Text = dbDataReader("DES")
+                If Not IsDBNull(dbDataReader("KEYWORD")) Then txtKEYWORD.Text = dbDataReader("KEYWORD")
 
 
                 ' TIPO 1 is delegate and 2 is classify, the same codes Gravar writes.
-                rdBtnDelegar.Checked = dbDataReader("TIPO") = 1
-                rdBtnClassificar.Checked = dbDataReader("TIPO") = 2
+                If Not IsDBNull(dbDataReader("TIPO")) Then rdBtnDelegar.Checked = dbDataReader("TIPO") = 1
+                If Not IsDBNull(dbDataReader("TIPO")) Then rdBtnClassificar.Checked = dbDataReader("TIPO") = 2
 
-                selectedID_UTILIZA = dbDataReader("ID_UTILIZA")
-                selectedID_CLIENTE = dbDataReader("ID_CLIENTE")
-                selectedID_PC = dbDataReader("ID_PC")
-                selectedID_PASTA = dbDataReader("ID_PASTA")
-                selectedID_PROC = dbDataReader("ID_PROC")
-                selectedID_TAREFA = dbDataReader("ID_TAREFA")
-                selectedID_ACTO = dbDataReader("ID_ACTO")
+                If Not IsDBNull(dbDataReader("ID_UTILIZA")) Then selectedID_UTILIZA = dbDataReader("ID_UTILIZA")
+                If Not IsDBNull(dbDataReader("ID_CLIENTE")) Then selectedID_CLIENTE = dbDataReader("ID_CLIENTE")
+                If Not IsDBNull(dbDataReader("ID_PC")) Then selectedID_PC = dbDataReader("ID_PC")
+                If Not IsDBNull(dbDataReader("ID_PASTA")) Then selectedID_PASTA = dbDataReader("ID_PASTA")
+                If Not IsDBNull(dbDataReader("ID_PROC")) Then selectedID_PROC = dbDataReader("ID_PROC")
+                If Not IsDBNull(dbDataReader("ID_TAREFA")) Then selectedID_TAREFA = dbDataReader("ID_TAREFA")
+                If Not IsDBNull(dbDataReader("ID_ACTO")) Then selectedID_ACTO = dbDataReader("ID_ACTO")
 
-                selectedID_CLIENTE_FIND = dbDataReader("ID_CLIENTE_FIND")
-                selectedID_PC_FIND = dbDataReader("ID_PCT_FIND")
+                If Not IsDBNull(dbDataReader("ID_CLIENTE_FIND")) Then selectedID_CLIENTE_FIND = dbDataReader("ID_CLIENTE_FIND")
+                If Not IsDBNull(dbDataReader("ID_PCT_FIND")) Then selectedID_PC_FIND = dbDataReader("ID_PCT_FIND")
 
                 ' The checkboxes are set after the radio buttons on purpose. A delegating TIPO
                 ' clears chkCriarTarefaActo and the other options through
                 ' Set_TipoRegrasOptionStates, so setting them earlier would lose the stored
                 ' values.
-                chkCriarTarefaActo.Checked = dbDataReader("CRIARDET") = 1
-                chkActiva.Checked = dbDataReader("ACTIVA") = 1
+                If Not IsDBNull(dbDataReader("CRIARDET")) Then chkCriarTarefaActo.Checked = dbDataReader("CRIARDET") = 1
+                If Not IsDBNull(dbDataReader("ACTIVA")) Then chkActiva.Checked = dbDataReader("ACTIVA") = 1
 
                 ' SEARCHFIELD must be applied before REPLACECHAR and SPLITCHAR below. Changing the
                 ' index runs Set_SearchFieldsOptionStates, which overwrites both boxes with

@@ -75,6 +75,14 @@ Public Class WorkflowManagerTests
         End Using
         Assert.AreEqual(id, opened)
         Assert.AreEqual("Regra 8002", openedDes)
+
+        ' A rule stored before its search columns were filled (NULL there) opens whole.
+        Exec("INSERT INTO WF_REGRAS (ID_REGRA, DES, KEYWORD, TIPO, ID_UTILIZA, ID_CLIENTE, ID_PC, ID_PASTA, ID_PROC, ID_TAREFA, ID_ACTO, ID_DET, CRIARDET, ACTIVA, SEARCHFIELD, TASKNAME) " &
+             "VALUES (8003, 'Regra 8003', 'CHAVE8003', 2, 1, 1, 0, 10, 0, 0, 0, 0, 1, 0, 0, 'Tarefa 8003')")
+        Using regra As New MileVex.JalvoRa.Form_Regra With {.selectedID_REGRA = 8003}
+            regra.Show()
+            Assert.AreEqual("Tarefa 8003", Ctl(regra, "txtTaskName").Text)
+        End Using
     End Sub
 
     <Test>
