@@ -431,13 +431,14 @@ Public Class clsValores_DAL
                             "LEFT OUTER JOIN TAREFAS ON PASTAS.ID_PASTA=TAREFAS.ID_PASTA " & _
                             "LEFT OUTER JOIN [PROC] ON PASTAS.ID_PASTA=[PROC].ID_PASTA " & _
                             "LEFT OUTER JOIN ACTOS ON [PROC].ID_PROC=ACTOS.ID_PROC " & _
-                            "INNER JOIN DET ON DET.ID_DET=" & IdDet & " " & _
+                            "INNER JOIN DET ON DET.ID_DET=@ID_DET " & _
                             "INNER JOIN UTILIZA ON DET.ID_PESSOA=UTILIZA.ID_PESSOA " & _
                             "WHERE TAREFAS.ID_DET=" & IdDet & " OR ACTOS.ID_DET=" & IdDet
 
             cSQLT.Go_SqlOpenConnection(_SQLConnectionString)
             If cSQLT.dbConnection.State = ConnectionState.Open Then
                 If cSQLT.Go_SqlCreateCommand(False) Then
+                    cSQLT.dbcommand.Parameters.AddWithValue("@ID_DET", IdDet)
 
                     dr = cSQLT.Go_ExecuteCommand(sSQL, clsSQLT.sExecuteType.READER)
 
