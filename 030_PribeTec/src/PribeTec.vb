@@ -490,7 +490,8 @@ Public NotInheritable Class PribeTec
                     End If
 
                     'CRIAR DILIGÊNCIA E GRAVAR EMAIL
-                    Dim DataRe As DateTime = CType(Item.receivedtime, DateTime)
+                    ' A mail being sent has no received time yet, so the send time is used.
+                    Dim DataRe As DateTime = Now
                     Dim myI As Integer = 0
                     Dim myM As Integer = 0
                     Dim myD As Integer = 0
@@ -505,7 +506,7 @@ Public NotInheritable Class PribeTec
                     myMin = DataRe.Minute
                     mys = DataRe.Second
                     Dim myKey As String = ""
-                    ' This is a 14-digit key, yyyyMMddHHmmss, built from the item's ReceivedTime.
+                    ' This is a 14-digit key, yyyyMMddHHmmss, built from the send time.
                     ' For example, month 3, day 5 at 9:07:03 gives the four-digit year followed by
                     ' 0305090703.
                     myKey = Format(myI, "0000") & Format(myM, "00") & Format(myD, "00") & Format(myH, "00") &
@@ -864,13 +865,12 @@ NextrulePosItem:
                 NEntryID = 0
                 Do While NEntryID <= UBound(myCollection)
                     Dim myMailItem As Outlook.MailItem
-                    ' GetItemFromID returns an object that is assigned to a MailItem. An item that
-                    ' is not a MailItem throws here. The Catch below then logs it, and the
-                    ' remaining ids in this batch are not processed.
-                    myMailItem = Application.Session.GetItemFromID(myCollection(NEntryID))
+                    ' An item that is not a MailItem, such as a meeting request, is skipped, and the
+                    ' remaining ids in this batch are still checked.
+                    myMailItem = TryCast(Application.Session.GetItemFromID(myCollection(NEntryID)), Outlook.MailItem)
                     Dim iex As Integer = 0
                     Dim vermessage As String = ""
-                    MileVex.ValdeRia.Principal.VerificaRules(myMailItem, iex, vermessage)
+                    If myMailItem IsNot Nothing Then MileVex.ValdeRia.Principal.VerificaRules(myMailItem, iex, vermessage)
                     NEntryID = NEntryID + 1
                 Loop
 

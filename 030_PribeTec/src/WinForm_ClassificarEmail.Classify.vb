@@ -417,6 +417,7 @@ Trap_Cancelar_Classificacao:
         Dim eIdEmail As Long 'Email Novo
         Dim eTarefaCorreioEnviado As Long ' 1- Correio Enviado; 0-Email Recebido
         eTarefaCorreioEnviado = 0
+        If chkCorreioEnviado.Checked = True Then eTarefaCorreioEnviado = 1
 
         Dim nIdPasta As Long
         Dim nIdTarefa As Long
@@ -446,6 +447,7 @@ Trap_Cancelar_Classificacao:
 
                 If myEmail2Classify(I).myGetEmail2Classificar = True Then
                     eDET = 0
+                    eIdEmail = 0
 
                     If Me.cmbData.SelectedIndex = 1 Then
                         ' With index 1 each message's own received time is used, not the selected
@@ -541,8 +543,8 @@ Trap_VerificarTres_eDET:
 
             MsgBox("Ocorreu um erro. Por favor, tente novamente!", MsgBoxStyle.Information)
 
-            ' eIdEmail holds only the id of the entry being processed when the exception was
-            ' raised. Rows stored for earlier entries in the loop are not removed.
+            ' eIdEmail is reset for each entry, so only the rows of the entry being processed when
+            ' the exception was raised are removed. Rows stored for earlier entries are kept.
             mySql.JExecuteSQL("delete from r_demail where id_email=" & eIdEmail, True, False)
             mySql.JExecuteSQL("delete from r_cemail where id_email=" & eIdEmail, True, False)
             mySql.JExecuteSQL("delete from emails where id_email=" & eIdEmail, True, False)

@@ -841,9 +841,9 @@ Public Class WinForm_Task
         myForm.SetForm_Task(Me)
         myForm.Show()
 
-        ' Show returns at once. So this copies myContacts2Task as it stands before the user works
-        ' in the contacts form, and it replaces what txtPara held.
-        txtPara.Text = myContacts2Task
+        ' Show returns at once, before the user picks any contact. The contacts form adds the
+        ' picked ones through Add_ContactoEmail, so this only appends myContacts2Task, if set.
+        Add_ContactoEmail(myContacts2Task)
 
     End Sub
 

@@ -2,7 +2,7 @@
 ' Microsoft.Office.Interop.Outlook that the suite calls, with the enums at their documented values.
 ' The mailbox lives in memory: a store with the default folders (Inbox, Sent Items, Calendar,
 ' Contacts, Tasks, Drafts, Deleted Items) holding the items that a host or a test puts there.
-' Receive(mail) adds a mail to the Inbox and raises NewMailEx; Send(mail) raises ItemSend and, when
+' Receive(items) adds items to the Inbox and raises one NewMailEx with their EntryIDs; Send(mail) raises ItemSend and, when
 ' not cancelled, files the mail in Sent Items. CreateItem makes new items that Save files in their
 ' default folder; SaveAs writes the item as a MIME message (the format Outlook's .msg stands for
 ' here) and Attachment.SaveAsFile writes the attachment's bytes.
@@ -122,11 +122,13 @@ Namespace Microsoft.Office.Interop.Outlook
             End Select
         End Function
 
-        ''' <summary>Host side: a mail arrives in the Inbox and NewMailEx is raised with its EntryID.</summary>
-        Public Sub Receive(mail As MailItem)
-            mail.Application = Me
-            Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox).Items.Add(mail)
-            RaiseEvent NewMailEx(mail.EntryID)
+        ''' <summary>Host side: items arrive in the Inbox and NewMailEx is raised with their EntryIDs, comma-separated.</summary>
+        Public Sub Receive(ParamArray items() As OutlookItem)
+            For Each item In items
+                item.Application = Me
+                Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox).Items.Add(item)
+            Next
+            RaiseEvent NewMailEx(String.Join(",", items.Select(Function(i) i.EntryID)))
         End Sub
 
         ''' <summary>Host side: the user sends a mail; ItemSend may cancel it, else it goes to Sent Items.</summary>

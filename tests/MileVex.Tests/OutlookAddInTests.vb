@@ -117,7 +117,8 @@ Public Class OutlookAddInTests
         Exec("INSERT INTO REGRAS_MILEVEXEMAILS (ID_REGRAOUTLOOK, REGRA_NOME, ID_UTILIZADOR, TAG_EMAILDE, TAG_IDPASTA, TAG_CRIADILIGENCIA, TAG_ITEMSENT, TAG_ITEMTYPE) " &
              "VALUES (3002, 'Tribunal', 3001, 'secretaria@tribunal.example', 3001, 1, 0, 1)")
         LogIn("Segredo1")
-        App.Receive(Mail("Notificacao de sentenca", "secretaria@tribunal.example"))
+        ' A meeting request arriving in the same batch does not stop the mail after it.
+        App.Receive(New Outlook.AppointmentItem With {.Subject = "Reuniao"}, Mail("Notificacao de sentenca", "secretaria@tribunal.example"))
         Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO = 'Notificacao de sentenca' AND T.ID_PASTA = 3001"))
     End Sub
 
@@ -125,6 +126,7 @@ Public Class OutlookAddInTests
     Public Sub SendingAMailToARulesAddress_FilesItWithItsAttachmentAndItsMsg()
         LogIn("Segredo1")
         Dim sent = Mail("Nota de honorarios", "rita@escritorio.example", "contas@lopes.example")
+        sent.ReceivedTime = Nothing ' a mail being sent has not been received
         File.WriteAllText(WorkDir & "nota.txt", "Honorarios de dezembro")
         sent.Attachments.Add(WorkDir & "nota.txt")
         Assert.IsTrue(App.Send(sent))
@@ -136,6 +138,7 @@ Public Class OutlookAddInTests
         Assert.AreEqual("Honorarios de dezembro", File.ReadAllText(Principal.PP.DocPath & docs(0)))
         StringAssert.Contains("Subject: Nota de honorarios", File.ReadAllText(Principal.PP.DocPath & docs(1)))
         Assert.AreEqual(docs(1), Scalar("SELECT FULLPATH_MSG FROM EMAILS WHERE ID_EMAIL = " & id))
+        StringAssert.StartsWith(Today.ToString("yyyyMMdd"), CStr(Scalar("SELECT TDATA FROM EMAILS WHERE ID_EMAIL = " & id)))
     End Sub
 
     <Test>
@@ -174,6 +177,7 @@ Public Class OutlookAddInTests
         Dim t = AnswerMessageBoxes(DialogResult.OK)
         Ribbon.btnNovaTarefa.PerformClick()
         Dim f = Application.OpenForms.OfType(Of PribeTec.WinForm_Task).Single()
+        f.txtPara.Text = "rita@escritorio.example"
         f.cmdGetContactos.PerformClick()
         Dim contacts = Application.OpenForms.OfType(Of PribeTec.WinForm_ExportarContactos).Single()
         For Each i As ListViewItem In contacts.ListView1.Items
@@ -191,7 +195,7 @@ Public Class OutlookAddInTests
 
         Assert.AreEqual(count + 1, CInt(Scalar(tasks)))
         Dim appt = App.Session.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderCalendar).Items.Cast(Of Outlook.AppointmentItem).Single(Function(a) a.Subject = "Reuniao com cliente")
-        Assert.AreEqual("joao@lopes.example", appt.Recipients(1).Address)
+        Assert.AreEqual({"rita@escritorio.example", "joao@lopes.example"}, appt.Recipients.Cast(Of Outlook.Recipient).Select(Function(r) r.Address).ToArray())
     End Sub
 
     ''' <summary>Opens the ribbon's "Classificar Email" on the selected mails and picks the client's folder.</summary>
@@ -238,14 +242,15 @@ Public Class OutlookAddInTests
     End Sub
 
     <Test>
-    Public Sub ClassifyTwoSelectedMails_FilesBoth()
+    Public Sub ClassifyTwoSelectedMails_FilesBoth_AsSentMailWhenTicked()
         LogIn("Segredo1")
         Dim t = AnswerMessageBoxes(DialogResult.Yes)
         Dim f = OpenClassify(Mail("Renda de janeiro", "geral@lopes.example"), Mail("Renda de fevereiro", "geral@lopes.example"))
         Assert.AreEqual(2, f.cmbAssunto.Items.Count)
+        f.chkCorreioEnviado.Checked = True
         f.cmdClassificar.PerformClick()
         t.Stop()
-        Assert.AreEqual(2, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO IN ('Renda de janeiro', 'Renda de fevereiro') AND T.ID_PASTA = 3001"))
+        Assert.AreEqual(2, Scalar("SELECT COUNT(*) FROM EMAILS E INNER JOIN TAREFAS T ON E.ID_DET = T.ID_DET WHERE E.ASSUNTO IN ('Renda de janeiro', 'Renda de fevereiro') AND T.ID_PASTA = 3001 AND E.ENVIADO = 1"))
     End Sub
 
     <Test>
