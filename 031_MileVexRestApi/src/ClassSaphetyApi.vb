@@ -165,9 +165,7 @@ Public Class ClassSaphetyApi
             Dim request As New HttpRequestMessage(HttpMethod.Post, EndpointUrl)
             request.Headers.Add("User-Agent", "ENIGMA AGENT")
             request.Headers.Authorization = New AuthenticationHeaderValue("Bearer", Principal.KeepToken)
-            ' ASCII encoding turns every character outside ASCII into '?', so accented text in the
-            ' XML reaches the service changed.
-            request.Content = New StringContent(theStringContent, System.Text.Encoding.ASCII, "application/xml")
+            request.Content = New StringContent(theStringContent, System.Text.Encoding.UTF8, "application/xml")
 
             Dim response As HttpResponseMessage = Await theHttpClient.SendAsync(request)
 

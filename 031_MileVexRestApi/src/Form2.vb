@@ -46,10 +46,12 @@ Public Class Form2
 
                 Dim saph As New ClassSaphetyApi
 
-                ' Any selection other than "Fatura" is sent as CREDIT_NOTE, including the
-                ' placeholder and "Nota de Débito".
+                ' Any selection other than "Fatura" or "Nota de Débito" is sent as CREDIT_NOTE,
+                ' including the placeholder.
                 If cmbTipo.SelectedItem = "Fatura" Then
                     docType = "INVOICE"
+                ElseIf cmbTipo.SelectedItem = "Nota de Débito" Then
+                    docType = "DEBIT_NOTE"
                 Else
                     docType = "CREDIT_NOTE"
                 End If

@@ -71,14 +71,15 @@ Public Module Principal
             'connection string
             AuxConnStr = R.Get_RegistryValue(Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", "ConnectionString")
             If AuxConnStr <> "" Then
+                If Right(AuxConnStr, 1) <> ";" Then AuxConnStr = AuxConnStr & ";"
 
                 'Initial Catalog (Database)
                 AuxStr = "INITIAL CATALOG="
                 ' Each key is matched case-insensitively, but the value keeps its original case.
                 ' Example: in "Data Source=SRV1;Initial Catalog=JG;..." the key starts at position
                 ' 18, the value at 34, and the next ";" is 3 characters on, so Database = "JG".
-                ' The value must be followed by ";". Without it the length is -1, Mid throws, and
-                ' the function returns False.
+                ' A ";" is appended above when the string lacks a final one, so the last value is
+                ' read too.
                 AuxPos = InStr(UCase(AuxConnStr), AuxStr)
                 PP.Database = Mid(AuxConnStr,
                             AuxPos + Len(AuxStr),
@@ -112,6 +113,7 @@ Public Module Principal
                 ' case-insensitive, so WOW6432Node matches Wow6432Node.
                 AuxConnStr = R.Get_RegistryValue(Win32.RegistryHive.LocalMachine, "SOFTWARE\WOW6432Node\SELNEFEN\MILEVEX", "ConnectionString")
                 If AuxConnStr <> "" Then
+                    If Right(AuxConnStr, 1) <> ";" Then AuxConnStr = AuxConnStr & ";"
 
                     'Initial Catalog (Database)
                     AuxStr = "INITIAL CATALOG="

@@ -5,7 +5,7 @@
 ' Each document sent is kept with its request id: a CIUS-PT XML is Finished when it is well formed
 ' and names the issuer's NIF of its address as a CompanyID, a PDF when its content is a PDF with a
 ' recipient's e-mail and the issuer's VAT code; else the request ends in Error. A finished request
-' makes an outbound document, whose state is read back and whose link serves the PDF sent.
+' makes an outbound document, whose state is read back and whose link serves the document sent.
 Imports System.Collections.Concurrent
 Imports System.IO
 Imports System.Net
@@ -69,7 +69,7 @@ Module Program
                         finished = xml.GetElementsByTagName("CompanyID", "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2").Cast(Of Xml.XmlNode).Any(Function(n) n.InnerText = nif)
                     Catch ex As Xml.XmlException
                     End Try
-                    Answer(ctx, True, JsonValue.Create(NewRequest(finished, parts(3), "", "", "CountryFormat", Nothing)))
+                    Answer(ctx, True, JsonValue.Create(NewRequest(finished, parts(3), "", "", "CountryFormat", Encoding.UTF8.GetBytes(body))))
                 Case "PdfAsyncRequest/processDocument"
                     Dim p = JsonNode.Parse(body)
                     Dim pdf() As Byte = {}

@@ -66,7 +66,7 @@ Public Class RestApiTests
     <Test>
     Public Sub SendCiusPtXml_OfTheIssuer_IsFinishedAndStored_AnotherIssuersIsNot()
         Dim xml As New Xml.XmlDocument
-        xml.LoadXml("<Invoice xmlns:cbc=""urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2""><cbc:CompanyID>PT500003101</cbc:CompanyID></Invoice>")
+        xml.LoadXml("<Invoice xmlns:cbc=""urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2""><cbc:CompanyID>PT500003101</cbc:CompanyID><cbc:Name>Lâmpadas e Ação</cbc:Name></Invoice>")
         RunProgram("Segredo1", Sub(f)
                                    Dim api As New ClassSaphetyApi
                                    api.SendFileCIUSPTAsync(xml, "FT_X31_9.xml", "INVOICE", "PT500003101", myUserAuthentication, myPwdAuthentication, PP.DataSource, PP.Database, PP.UserName, PP.Password, PP.IntegratedSecurity, "")
@@ -77,6 +77,9 @@ Public Class RestApiTests
         Assert.AreEqual({"O seu pedido foi concluída sem erros.", "O seu pedido apresenta erros, não foi submetido."}, Messages.Where(Function(m) m.StartsWith("O seu pedido")).ToArray())
         Assert.AreEqual(1, Scalar("SELECT COUNT(*) FROM DOCFACTAPI WHERE ID_DOCFACTURACAO = 3101 AND SERIE = 'X31' AND NRDOC = '9' AND TIPOFICHEIRO = 'xml'"))
         Assert.AreEqual(0, Scalar("SELECT COUNT(*) FROM DOCFACTAPI WHERE SERIE = 'X32'"))
+        ' The service keeps the XML as it was sent, accents included.
+        Dim sent As String = New Net.WebClient With {.Encoding = Text.Encoding.UTF8}.DownloadString(New Util.o.GenericLib.Registry().Get_RegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\SELNEFEN\MILEVEX", "SaphetyServer") & "/api/documents/" & CStr(Scalar("SELECT OUTBOUNDID FROM DOCFACTAPI WHERE SERIE = 'X31'")))
+        StringAssert.Contains("Lâmpadas e Ação", sent)
     End Sub
 
     <Test>
