@@ -78,11 +78,13 @@ Public Module M_Main
       Dim ConnectionString As String
       ConnectionString = Get_MileVexProperty("ConnectionString", True)
       If ConnectionString <> "" Then
+        If Right(ConnectionString, 1) <> ";" Then ConnectionString = ConnectionString & ";"
         Sub_Str = "INITIAL CATALOG="
         IPos = InStr(UCase(ConnectionString), Sub_Str)
-        ' The value runs from after the key up to the next ";". Each of the four keys must be
-        ' present and followed by ";". Example: "Data Source=S1;Initial Catalog=Db1;" gives
-        ' Database "Db1". The key match ignores case, but the value keeps its case.
+        ' The value runs from after the key up to the next ";", which is appended above when the
+        ' string lacks a final one. Initial Catalog and Data Source must be present. Example:
+        ' "Data Source=S1;Initial Catalog=Db1;" gives Database "Db1". The key match ignores case,
+        ' but the value keeps its case.
         PP.Database = Mid(ConnectionString, IPos + Len(Sub_Str), InStr(Mid(ConnectionString, IPos + Len(Sub_Str)), ";") - 1)
 
         Sub_Str = "DATA SOURCE="

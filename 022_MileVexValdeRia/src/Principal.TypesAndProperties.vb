@@ -210,9 +210,10 @@ Public Structure tBCC : Dim BccRecipientes As String : End Structure
 
             ' Each key is found case-insensitively, and its value runs up to the next ";". For
             ' "Data Source=SRV;Initial Catalog=DB;" this gives DataSource "SRV" and Database "DB".
-            ' A value with no ";" after it makes Mid throw, and the function then returns False.
+            ' A ";" is appended when the string lacks a final one, so the last value is read too.
             CS_Prop = Get_MileVexProperty("ConnectionString")
             If CS_Prop <> "" Then
+                If Right(CS_Prop, 1) <> ";" Then CS_Prop = CS_Prop & ";"
                 CS_String = "INITIAL CATALOG="
                 p = InStr(UCase(CS_Prop), CS_String)
                 PP.Database = Mid(CS_Prop, p + Len(CS_String), InStr(Mid(CS_Prop, p + Len(CS_String)), ";") - 1)

@@ -44,12 +44,13 @@ Module M_PridaTec
             ' The built-in defaults above are only kept when the ConnectionString property is
             ' empty.
             If DB_Auth <> "" Then
+                If Right(DB_Auth, 1) <> ";" Then DB_Auth = DB_Auth & ";"
                 ConexProperty = "INITIAL CATALOG="
                 i = InStr(UCase(DB_Auth), ConexProperty)
                 ' Key matching is case-insensitive because the connection string is upper-cased,
-                ' but values keep their case. Each key must be present and end with ";". A value
-                ' at the very end without ";" makes Mid raise, and the function returns False. For
-                ' example, "Initial Catalog=Milevex;" gives Database "Milevex".
+                ' but values keep their case. Each value runs up to the next ";", which is appended
+                ' above when the string lacks a final one. For example, "Initial Catalog=Milevex;"
+                ' gives Database "Milevex".
                 PP.Database = Mid(DB_Auth, i + Len(ConexProperty), InStr(Mid(DB_Auth, i + Len(ConexProperty)), ";") - 1)
 
                 ConexProperty = "DATA SOURCE="

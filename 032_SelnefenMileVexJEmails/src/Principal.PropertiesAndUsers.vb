@@ -68,6 +68,7 @@ Partial Public Module Principal
             If AuxConnStr <> "" Then
                 '' ANALISA DA STRING DE CONEXÃO
                 ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+                If Right(AuxConnStr, 1) <> ";" Then AuxConnStr = AuxConnStr & ";"
 
                 tmpCode = "INITIAL CATALOG="
                 RCords = InStr(UCase(AuxConnStr), tmpCode)
@@ -89,9 +90,8 @@ Partial Public Module Principal
 
                 tmpCode = "USER ID="
                 RCords = InStr(UCase(AuxConnStr), tmpCode)
-                ' A missing key leaves the value as it was. The value must end with ";". Without
-                ' the ";" the length becomes -1, Mid raises, and the outer Catch makes the whole
-                ' load return False.
+                ' A missing key leaves the value as it was. The value runs up to the next ";"; one
+                ' is appended above when the string lacks a final one, so the last value is read.
                 If RCords > 0 Then PP.UserName = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
 
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -112,10 +112,10 @@ Partial Public Module Principal
 
                     '' ANALISA DA STRING DE CONEXÃO
                     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
+                    If Right(AuxConnStr, 1) <> ";" Then AuxConnStr = AuxConnStr & ";"
                     tmpCode = "INITIAL CATALOG="
                     RCords = InStr(UCase(AuxConnStr), tmpCode)
-                    ' This parsing is the same as in the native-key branch and has the same rule
-                    ' that each value ends with ";".
+                    ' This parsing is the same as in the native-key branch.
                     PP.Database = Mid(AuxConnStr, RCords + Len(tmpCode), InStr(Mid(AuxConnStr, RCords + Len(tmpCode)), ";") - 1)
 
                     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''

@@ -18,6 +18,21 @@ Public Class JEmailsTests
     End Sub
 
     <Test>
+    Public Sub Properties_AreRead_FromAConnectionStringWithNoFinalSemicolon()
+        Dim cnn As String = ConnectionString()
+        ' The key as the library's Registry class names it, so that Mono's registry shows it the change.
+        Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\SELNEFEN\MILEVEX\")
+            key.SetValue("ConnectionString", cnn.TrimEnd(";"c))
+            Try
+                Assert.IsTrue(JEmails.Principal.Fill_ProgramProperties())
+                Assert.AreEqual("milevex", JEmails.Principal.PP.Password)
+            Finally
+                key.SetValue("ConnectionString", cnn)
+            End Try
+        End Using
+    End Sub
+
+    <Test>
     Public Sub StateOfTheRules_IsReadBackAsItWasWritten()
         JEmails.Principal.SetStateRegras(False)
         Assert.IsFalse(JEmails.Principal.GetStateRegras())
