@@ -423,6 +423,7 @@ Public Module M_DatabaseIO
                     .DataSource = arrayExecutantes
                 End With
             End If
+            ClsSQL.SqlCloseConnection()
         Catch ex As Exception
         End Try
 
@@ -1784,6 +1785,8 @@ TryAJAIPD:
                 End If
                 If closeAll Then
                     If criarTarefaActo Then
+                        ' CriarTAREFA and CriarACTO put their own connection in ClsSQL.
+                        ClsSQL.SqlCloseConnection()
                         If selectedID_PROC = 0 Then
                             lstWF_Activities(theSelectedList(theI - 1)).theTABELA = "TAREFAS"
                             lstWF_Activities(theSelectedList(theI - 1)).theCAMPO = "ID_TAREFA"

@@ -481,8 +481,7 @@ JGetNextValue_ERR:
         XSQL = "SELECT " + theValueField + " FROM " + theTABLE + " WHERE " + theKEY + "=" + CStr(theKeyValue)
         recordset = JExecuteSQL(XSQL, True, True)
         If Not IsNothing(recordset) Then
-            recordset.Read()
-            If IsNumeric(recordset(theValueField)) Then
+            If recordset.Read() AndAlso IsNumeric(recordset(theValueField)) Then
                 GetValueFromID = CLng(Val(recordset(theValueField)))
             End If
             JEndExecuteSQL(recordset)
@@ -502,8 +501,7 @@ JGetValueFromID_ERR:
         XSQL = "SELECT " + theValueField + " FROM " + theTABLE + " WHERE " + theKEY + "='" + PrepareStringToSQL(theKeyValueStr) + "'"
         recordset = JExecuteSQL(XSQL, True, True)
         If Not IsNothing(recordset) Then
-            recordset.Read()
-            If IsNumeric(recordset(theValueField)) Then
+            If recordset.Read() AndAlso IsNumeric(recordset(theValueField)) Then
                 GetValueFromStr = CLng(Val(recordset(theValueField)))
             End If
             JEndExecuteSQL(recordset)
