@@ -352,7 +352,8 @@ Public Class Form_Documentos
 
         Try
 
-            cmbExecutantes.SelectedIndex = 0
+            ' A producer filter locked at load stays as it is.
+            If cmbExecutantes.Enabled Then cmbExecutantes.SelectedIndex = 0
             dateIni.Value = DateSerial(Now.Year, Now.Month, 1)
             dateEnd.Value = DateSerial(Now.Year, Now.Month, Now.Day)
             txtNumCliente.Text = ""

@@ -71,6 +71,13 @@ Public Class DocumentManagerTests
     Public Sub SearchByExecutant_FindsOnlyTheirDocuments()
         Assert.AreEqual(3, Search(Sub(f) ChooseExecutant(f, 1)).Count)
         CollectionAssert.IsEmpty(Search(Sub(f) ChooseExecutant(f, 2)))
+        ' A user who may not change the producer keeps it after Limpar.
+        theStartupID_UTILIZA = 2 : isPARTNER_SENIOR_ADMIN = False
+        Try
+            CollectionAssert.IsEmpty(Search(Sub(f) Handle(f, "cmdLimpar_Click")))
+        Finally
+            theStartupID_UTILIZA = 0 : isPARTNER_SENIOR_ADMIN = True
+        End Try
     End Sub
 
     <Test>
