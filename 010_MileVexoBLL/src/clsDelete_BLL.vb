@@ -67,6 +67,9 @@ Public Class clsDelete_BLL
         Dim MyDALMov As New clsValores_DAL
         Get_AllowChangingValoresCobrarData = False
         Try
+            MyDAL.SQLConnectionString = _SQLConnectionString
+            MyDalFact.SQLConnectionString = _SQLConnectionString
+            MyDALMov.SQLConnectionString = _SQLConnectionString
             ' Id 0 is a new entry and can always be edited. A configured day limit of 0 also
             ' allows editing.
             If IdCusto = 0 Then
