@@ -316,10 +316,8 @@ Public Class FRMCampos
 
             If CHKDataVencimento.Checked = True Then
 
-                ' Mid takes the first 10 characters of the date as the current culture formats it,
-                ' and CDate parses them back. With a dd/MM/yyyy culture, "01/06/2023 00:00:00"
-                ' becomes "01/06/2023" and then "2023-06-01".
-                CampoExtra_DataVencimento = Mid(DTPDataVencimento.Value.ToString, 1, 10)
+                ' The date is written as yyyy-MM-dd whatever the culture, and CDate reads it back.
+                CampoExtra_DataVencimento = DTPDataVencimento.Value.ToString("yyyy-MM-dd")
                 CampoExtra_DataVencimento = CDate(CampoExtra_DataVencimento).ToString("yyyy-MM-dd")
 
                 RECORD_CRUD_FTE(IDCAMPO, "DataVencimento", CampoExtra_DataVencimento, Novo)
@@ -357,7 +355,7 @@ Public Class FRMCampos
             ' and the dialog stays open.
             Me.Close()
         Catch exWrite As Exception
-
+            MsgBox("Erro : " & exWrite.Message, MsgBoxStyle.Critical, "Atenção")
         End Try
 
     End Sub

@@ -62,9 +62,10 @@ Public Class FteTests
                                  act.Stop()
                                  DirectCast(Ctl(f, "TxtNrContrato"), TextBox).Text = contract
                                  DirectCast(Ctl(f, "CHKDataVencimento"), CheckBox).Checked = True
-                                 DirectCast(Ctl(f, "DTPDataVencimento"), DateTimePicker).Value = New Date(2026, 12, 31)
+                                 DirectCast(Ctl(f, "DTPDataVencimento"), DateTimePicker).Value = New Date(2026, 1, 5)
                                  If email IsNot Nothing Then Ctl(f, "TXTEmailCliente").Text = email
                                  Handle(f, "BtnGuardar_Click")
+                                 f.Close() ' a save that failed leaves it open
                              End Sub
         act.Start()
         Using f As New FRMCampos
@@ -95,11 +96,18 @@ Public Class FteTests
     <Test>
     Public Sub Guardar_Twice_UpdatesTheDocumentsRows()
         Save("CT-A")
-        Save("CT-B")
+        ' A Windows in English (United States) writes dates as M/d/yyyy.
+        Dim before = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            Save("CT-B")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = before
+        End Try
         Assert.AreEqual(1, Scalar("SELECT COUNT(DISTINCT ID_CAMPO) FROM R_FTE WHERE NOME = 'NrDocumento' AND VALOR = 'T20/7'"))
         Assert.AreEqual(0, Scalar("SELECT COUNT(*) FROM (SELECT NOME FROM R_FTE GROUP BY ID_CAMPO, NOME HAVING COUNT(*) > 1) d"))
         Assert.AreEqual("CT-B", Scalar("SELECT VALOR FROM R_FTE WHERE NOME = 'NrContrato'"))
-        Assert.AreEqual("2026-12-31", Scalar("SELECT VALOR FROM R_FTE WHERE NOME = 'DataVencimento'"))
+        Assert.AreEqual("2026-01-05", Scalar("SELECT VALOR FROM R_FTE WHERE NOME = 'DataVencimento'"))
         Exec("DELETE FROM R_FTE")
     End Sub
 
