@@ -2,8 +2,8 @@
 ' Microsoft.Office.Interop.Outlook that the suite calls, with the enums at their documented values.
 ' The mailbox lives in memory: a store with the default folders (Inbox, Sent Items, Calendar,
 ' Contacts, Tasks, Drafts, Deleted Items) holding the items that a host or a test puts there.
-' Receive(items) adds items to the Inbox and raises one NewMailEx with their EntryIDs; Send(mail) raises ItemSend and, when
-' not cancelled, files the mail in Sent Items. CreateItem makes new items that Save files in their
+' Receive(items) adds items to the Inbox and raises one NewMailEx with their EntryIDs; Send(mail)
+' raises ItemSend and, when not cancelled, files the mail in Sent Items. CreateItem makes new items that Save files in their
 ' default folder; SaveAs writes the item as a MIME message (the format Outlook's .msg stands for
 ' here) and Attachment.SaveAsFile writes the attachment's bytes.
 Imports System.IO

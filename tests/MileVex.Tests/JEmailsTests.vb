@@ -20,7 +20,8 @@ Public Class JEmailsTests
     <Test>
     Public Sub Properties_AreRead_FromAConnectionStringWithNoFinalSemicolon()
         Dim cnn As String = ConnectionString()
-        ' The key as the library's Registry class names it, so that Mono's registry shows it the change.
+        ' The key as the library's Registry class names it, so that Mono's registry shows it the
+        ' change.
         Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\SELNEFEN\MILEVEX\")
             key.SetValue("ConnectionString", cnn.TrimEnd(";"c))
             Try
