@@ -316,9 +316,8 @@ Public Class FRMCampos
 
             If CHKDataVencimento.Checked = True Then
 
-                ' The date is written as yyyy-MM-dd whatever the culture, and CDate reads it back.
+                ' The date is written as yyyy-MM-dd whatever the culture.
                 CampoExtra_DataVencimento = DTPDataVencimento.Value.ToString("yyyy-MM-dd")
-                CampoExtra_DataVencimento = CDate(CampoExtra_DataVencimento).ToString("yyyy-MM-dd")
 
                 RECORD_CRUD_FTE(IDCAMPO, "DataVencimento", CampoExtra_DataVencimento, Novo)
             ElseIf CHKDataVencimento.Checked = False Then
